@@ -1,0 +1,53 @@
+Imports PSC.Framework.Net.Ftp
+
+Namespace Connects
+
+
+  Public Module FtpClientHelper
+
+
+#Region "Delegate"
+
+
+#End Region
+
+
+#Region "Methods"
+
+
+  ''' <summary>
+  ''' Visits each prefix from the root, e.g. "a//b/" gives "/a" then "/a/b". Empty segments are
+  ''' skipped, and the client is always left at "/".
+  ''' </summary>
+  Public Sub MakeDirectoryRecursively(ByVal ftp As IFtpClient, ByVal remoteDirectory As String)
+    ftp.SetDirectory("/")
+
+    Dim path As String = ""
+    For Each item As String In remoteDirectory.Split(New [String]() {"/"}, StringSplitOptions.RemoveEmptyEntries)
+      path &= "/" & item
+      Dim result As Invoke = ftp.Invoke(FtpCommand.ListDetails, path, False)
+      ftp.SetDirectory(path)
+    Next item
+    ftp.SetDirectory("/")
+
+  End Sub
+
+
+#End Region
+
+
+#Region "Get/Set"
+
+
+#End Region
+
+
+#Region "Event"
+
+
+#End Region
+
+  End Module
+
+
+End Namespace
