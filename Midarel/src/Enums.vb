@@ -1,0 +1,724 @@
+' The product's shared enums. Member names are written to settings and data files (ToString, [Enum].Parse, XML attributes), so they keep the spelling the code uses.
+
+Public Enum SystemTypes
+    brk_ocs_server
+    tph_Linux_server
+    chl_Linux_server
+    chl_Linux_client
+    WifiController
+    WifiHost
+    DynamicMapCreate
+    DynamicMapCreateCompact
+    DynamicMapServer
+    DynamicMapServerCompact
+    SiS
+    EMS
+    FCU_MULTI
+    KEYMODUL_HC
+    CompliantLocal
+    CompliantMultiRemote
+    CompliantOutdoorRemote
+    Compliant485Steel
+    BACnetLocal
+    BACnetMultiRemote
+    SmartFacilityⅡDsp
+    Compliant4U
+    Compliant36
+    CheckSheet36
+    CheckSheetPAC
+    PAC_IF
+    USB_IF
+    HC06
+    Ontime
+    CompliantModel
+    SmartWeb
+    KNX
+    P1P2
+    EnOcean
+    CSM
+    CSML
+    Simple
+    Simplel
+    MultiRemote70
+    Touch15
+    C_WHS
+    C_WMS
+    C_WLS
+    C_WGS
+    CompliantSimple
+    CompliantAdvance
+    CompliantStandard
+    CompliantFlat
+    IntegrationServer
+    NewVersion
+    CypressExpressII
+    Compliant_Windows
+    Compliant_Linux
+    Compliant_BACnet
+    Compliant_ModBus
+    SiteRemote
+    Tsc1
+    Tsc2
+    Cm1
+    Cm2
+    Cm3
+    Cm4
+    Wifi
+    MultiNormal
+    MultiLtnc
+    Multi2Pipe5Cr
+    TCTc
+    MultiMulti
+    MultiCmb
+    MultiHp
+    MultiHr
+    BacnetSys
+    MultiremoteSys
+    TypeABL
+    S50000TUE
+    S8000TUE
+    DT868
+    ITZ
+    Compliant
+    ActiveControl2
+    Unicenter
+    Trigen
+    V2ActiveControl2
+    Harris
+    V2Unicenter
+    Siserver
+    DigitalControl
+    SystemB
+    log_ocs_server
+    cmd_ocs_server
+    tfm_Linux_server
+    tfm_Linux_client
+    UnKnown
+    Amtc
+    all
+    B
+    BACIF
+    SFCDefault
+    PC
+    CLE
+    BasicSettingServer
+    WebConfig
+    CameraSetting
+    GroupB
+    AE200
+    GROUPSYSTEM_EX
+    GROUPSYSTEM_EX_U
+    CITY_MULTI_VPN
+    SERIESTYPE
+    AHU
+    SkyEye
+    CentralControllerBasic
+    RemoteControllerCascadeMaster
+    WebBased
+    Controller
+    MultiConDefault
+    InterConEx
+    ConveniConSuper
+    ConveniConSuperCity
+    ConveniConSuperHP
+    ConveniConBuilding
+    UnregisteredSystem
+    BACnet
+    CloudWebCarrier
+    IncreasedUnitControl
+    SystemH
+    Undefined
+    WifiServer
+    WifiCamera
+    WifiPcServer
+    MultiLocal
+    DualLocal
+    ConventionalMonoBlock
+    ConventionalLocal
+    ConventionalMini
+    ConventionalLyt
+    MultiRemote
+    WifiControl
+    Web
+    ChillerRemote
+    IntelligentTouchManager
+    TouchScreen4point0
+    TouchScreen
+    CmbLite
+    Wagon
+    Professional
+    Standard
+    GC_System
+    TORTENIX_System
+    IG
+    CSC
+    Touch10
+    SmartWebBMS
+    IntelligentTouchController
+    IntelligentTouch
+    WebBased_ControlSystem
+    BACnetDriver
+    TypeBACnet
+    TypeANU
+    TypeANT
+    TypeABM
+    TypeADH
+    TypeAJDH
+    TypeIM_BACnet
+    TypeIM
+    TypeACPDOL
+    TypeSPP
+    MultiSET
+    MultiHotelSET
+    FCU
+    MultiPackage
+    TemperatureSetting
+    OutdoorInformation
+    WaterTemperature
+    SUTEC7
+    None
+End Enum
+
+Public Enum ServerTypes
+    Undefined
+    Standalone
+    bac_ess_bact
+    bac_ess_mmsgw
+    bac_ess_web
+    Vnet
+    BacNetServerLite
+    BACnetServer
+    BACnetEX
+    ECO_BACnet
+    ModbusServer
+    JciMetasys4
+    ECC
+    WhmTouchScreen
+    BACnetMultiRemoto
+    BACnetProtocolConvertor137
+    BACnetProtocolConvertor152
+    DL850E1S
+    FCU4E1S
+    FCUD4E1S
+    FCU8E1S
+    VAM10E1S
+    FCU2E1S
+    FCU2E
+    DLC2500
+    MiniSFC4
+    Mini_VRF
+    Double_VRF
+    S34
+    S11
+    BacSingleAirCon
+    TouchScreenShort
+    TouchScreen1
+    BACnetBACnetHow2
+    BACnetBgs
+    BACnetModbus
+    BACnetModbusMulti
+    BACnetBACnetHow1
+    BACnetLonWorks
+    TCCIF_BACnet
+    Compliant_WEB
+    Compliant_BACnet_SELECT
+    Compliant_BACnet_SELECT_JAPAN
+    Windows
+    Unicenter
+    Siserver
+    V2ActiveControl2
+    V2Unicenter
+    ActiveControl2
+    None
+    AAC_ReplaceTCP
+    MMS_GW
+    ROUTER
+    MainServer
+    N650
+    TZ4CM3
+    DgbInner
+    TZ4CAM
+    TZ3CAM
+    VPN
+    Intelli_500BX
+    BACnet
+    Modbus
+    CBC
+    ModbusGateway
+    CM
+    Jcm
+    L2
+    Common
+    Wifi
+    DynamicMap
+    DynamicMapCompact
+    SiS
+    Inno
+    ALL
+    BNIF
+    BacNetInterWorksServer
+    ModbusInterWorksServer
+    CT
+    Intelligent
+    DaikinAC
+    RoomPac
+    TCS
+    PCS
+    AirServer
+    LocalServer
+    BacBNIF
+    Compliant_BACnet_JAPAN
+    Compliant_BACnet_GC
+    Compliant_BACnet_USA
+    Corresponding_BACnet_GC
+    Corresponding_BACnet_SELECT
+End Enum
+
+Public Enum UnitTypes
+    CtGb
+    none
+    SMMS_i
+    MINI_SMMS
+    SHRM
+    SMMS
+    IDUMCRC1
+    PACK
+    DI
+    Unit02_SMMS
+    Unit04_SHRM
+    Unit01_MiniSMMS
+    Unit16_SMMS_i
+    UNIT512_SHRM_i
+    Unit128
+    UNIT1024_SMMS_e
+    UNIT2048_SHRM_e
+    None_UNIT0
+    NullType
+    Empty
+    D7SeriesOutdoor
+    Unknown
+End Enum
+
+Public Enum ModelTypes
+    WHM_R410A_econo_i
+    Outdoor
+    CP
+    PACBLP
+    None
+    NullType
+    RDA
+    PairPlan
+    Empty
+    EnergyMonitoring
+    ModelNone
+    EnergyMonitoring3
+    Unknown
+    Generic
+    GeneralPurpose
+    HeatExchange
+    ArithmeticResistance
+    Dio
+    FSU_PACKAIR
+    Ventilation_Corresponding_BACnet_SELECT_FUSION
+End Enum
+
+Public Enum CountryTypes
+    EU
+    Europe
+    ASEAN
+    MiddleEast
+    TAIWAN
+    Unknown
+    China
+    USA
+    US
+    Korea
+    Japan
+    N
+    INDIA
+    JP
+    JPN
+    Chinese
+    ControllerBuildIn
+End Enum
+
+Public Enum ProcessTypes
+    Upload
+    UploadAdjustment
+    UploadAdditional
+    UploadAddOn
+End Enum
+
+Public Enum TemperatureUnits
+    Fahrenheit
+    CelsiusKansaiElectronic
+    ExcludingWbcCelsius
+    Celsius
+End Enum
+
+Public Enum IOFunctions
+    FaultSignalOutput
+    RemoteCtrlOrStatusMonitoring
+    OnOffPulse
+    PulseOut
+    Status
+    Alarm
+    DemandControl
+    Pulse
+    DigitalInput
+    Demand
+    ElectricPowerMeter
+    AutoLockInput
+    FireAlarmInput
+    FireAlarm
+    ElectricEnergy
+    DoorLock
+    PowerMeter
+    None
+    Unuse
+    Echo
+    Pluse
+    Door
+    Fire
+    FilterTerm
+    PulseMeter
+    DemandNo
+    Null
+    DemandOutput
+    ElectricalBreakdown
+    MonitoringPanel
+    PrivatePowerGeneration
+    Passage
+    PowerOutage
+    Security
+    General
+    PowerMeterChannel
+    ControlDemand
+    ElectricLock
+    Lock
+    Alrm
+    Pls
+    DIO
+    [Nothing]
+    IndoorPowerMeter
+End Enum
+
+Public Enum EnergyMonitorings
+    Supported
+    None
+    Yes
+End Enum
+
+Public Enum Permissions
+    OFF
+    Inaccessible
+    Forbidden
+    Enieble
+    Gatway
+    Web
+    Compliant
+    Allow
+    Permitted
+    Available
+    None
+    Use
+    Granted
+    Denied
+    Enable
+    Disable
+    Writeable
+    Free
+    Valid
+    Accessible
+    Permit
+    [Optional]
+End Enum
+
+Public Enum IndoorCountTypes
+    Normal
+    PerFamily
+    MultiControl
+    Type2
+    ServerSetValue
+End Enum
+
+Public Enum OperationTypes
+    FullBackup
+    SystemInitialize
+    Restore
+    Upgrade
+    Download
+    SettingDelete
+    SearchObjectLogDownload
+    SettingInitialize
+End Enum
+
+Public Enum SettingModeType
+    Maintenance
+    Expert
+    SELF
+End Enum
+
+Public Enum IFFunctions
+    Dio
+    DigitalIoInterface
+    IOKitIoInterface
+    ControllerIoInterface
+    ControllerPulseInterface
+    DigitalIO
+    PulseInput
+    PulseInterface
+    ContactInputFunction
+    BuiltInContactInput
+    PluseCount
+    Controller
+    IOKit
+    IODevice
+    Pulse
+    Relay
+    TouchScreen
+    Indoor
+    IoGroup
+    DigitaalIO
+    Build_InIO
+    Ext_dedicatedIO
+    Pulse3Intput
+    Power
+End Enum
+
+Public Enum FormatAreas
+    [Format]
+    Header
+    Item
+    Shot
+    VersionFormat
+    VersionValue
+    FooterShot
+    Body
+    Content
+    FormatStartColumn
+    DeviceSpec
+    Footer
+    DirFile
+    [Optional]
+    Details
+    DetailItems
+    Title
+    Master
+    Calc
+    Column
+    Detail
+    物件Body
+    データ
+    OBJECT_AREA
+    FORMAT_AREA
+    SOURCE_AREA
+    LABEL_AREA
+    HeaderLine
+    ConvertSource
+    BodyColumns
+    Version
+    TopLine1
+    Line
+    BottomLine
+    FilePath
+    OutputStart
+    OutputEnd
+    SourceFile
+    Columns
+    Source
+    Extension
+    Header1
+    Detail1
+    Detail2
+    Detail3
+    Footer1
+End Enum
+
+Public Enum CustomTypes
+    SPE_SDI
+    SME_DI
+    None
+End Enum
+
+Public Enum CustomCombinations
+    None
+End Enum
+
+Public Enum TallyClassifications
+    Ignore
+    None
+End Enum
+
+Public Enum InterfaceNos
+    None
+End Enum
+
+Public Enum SettingMethodType
+    Manual
+    [Static]
+End Enum
+
+Public Enum ControlObjects
+    AI_05
+    AI_06
+    AO_05
+    AO_06
+    AI_07
+    AO_07
+    AO_08
+    MI_03
+    MI_04
+    MO_03
+    MO_04
+    EnergyControl
+    CoolHeatModeSwitch
+    CoolingControl
+    HeatingControl
+    RemoteControl
+    CoolHeatCommon_HeatingControl
+    TemperatureRange
+    HumidityRange
+    CoolHeatCommon_SetpointAdjustment
+    LeaveLatency
+    ReturnLatency
+    ElectricityPriceRange
+    CalendarWarningRange
+    HighLowLimitEnable
+    TemperatureControlRange
+    HumidifierControlRange
+    VentilationMode
+    VentilationStatus
+    VentilationCapacity
+    VentilationCapacityStatus
+    AccumulatedTimeFilterTime
+    CentralizedLockVMode
+End Enum
+
+Public Enum ReturnMethod
+    Apply
+End Enum
+
+Public Enum IOKitChannelCountTypes
+    Counter16
+    HAVE_DI
+    HAVE_NO_DI
+End Enum
+
+Public Enum ControlInputTypes
+    Contact
+    Digital
+    Link
+    ControlLink
+    IO
+End Enum
+
+Public Enum SignalLogics
+    OpenContact
+    [On]
+    ContactB
+    ContactA
+End Enum
+
+Public Enum ControlObjectTypes
+    AI
+    AO
+    CoolingOrHeating
+End Enum
+
+Public Enum ControlPriorityObjects
+    TemperatureController
+    ThermostatController
+    SchedulerController
+    RemoteController
+    ThermostatErrorStatus
+    CommandStatus
+    SchedulerApplyStatus
+    PeakcontrolForceContact
+    PlanRunning
+End Enum
+
+Public Enum ListDisplays
+    Displayed
+    None
+End Enum
+
+Public Enum SendAuthenticationMethod
+    None
+    PopBeforeSmtp
+    SmtpAuth
+End Enum
+
+Public Enum PopAuthenticationMethod
+    Pop
+    Apop
+End Enum
+
+Public Enum SmtpAuthenticationMethod
+    None
+End Enum
+
+Public Enum TemperatureIntervals
+    Ten
+End Enum
+
+Public Enum ObjectTypes
+    Files
+    File
+End Enum
+
+Public Enum IndoorModels
+    CT1
+    CT202
+    CT41
+    GmLw
+    Otherwise
+End Enum
+
+Public Enum ServerType
+    Compliant
+End Enum
+
+Public Enum OutdoorModels
+    WtSw
+    AtSw
+    WtGUV
+    Modbus
+    GmLw
+    StlwMelcon
+    DxSD
+End Enum
+
+Public Enum DivideTypes
+    ROW
+End Enum
+
+Public Enum IndoorGroupTypes
+    ControlJunction
+    ZoneControl
+    FloorGroup
+End Enum
+
+Public Enum FirstDayOfWeeks
+    MONDAY
+End Enum
+
+Public Enum DateTimeFormats
+    MMDDYY
+End Enum
+
+Public Enum CovSendAddressTypes
+    Broadcast
+End Enum
+
+Public Enum StartModeTypes
+    Maintenance
+End Enum
+
+Public Enum DeviceInstanceNumberTypes
+    CountryType
+End Enum
+
+Public Enum CovTransmissionMethodTypes
+    Broadcast
+End Enum
