@@ -21,65 +21,65 @@ Partial Class IndoorModelSelectDialog
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(IndoorModelSelectDialog))
-        Dim MessageManager1 As VALRIVIA.Framework.UI.Forms.Control.MessageManager = New VALRIVIA.Framework.UI.Forms.Control.MessageManager
+        Dim MessageManager1 As PSC.Framework.UI.Forms.Control.MessageManager = New PSC.Framework.UI.Forms.Control.MessageManager
         Dim SheetSetting1 As Global.Midarel.SFC.Entity.SheetSetting = New Global.Midarel.SFC.Entity.SheetSetting
         Dim SheetInputCollection1 As Global.Midarel.SFC.Entity.SheetInputCollection = New Global.Midarel.SFC.Entity.SheetInputCollection
         Dim SheetSizeCollection1 As Global.Midarel.SFC.Entity.SheetSizeCollection = New Global.Midarel.SFC.Entity.SheetSizeCollection
-        Dim ColumnCompare1 As VALRIVIA.Framework.UI.Forms.Control.ColumnCompare = New VALRIVIA.Framework.UI.Forms.Control.ColumnCompare
-        Me.MultiRadioButton = New VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-        Me.PackageRadioButton = New VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-        Me.CustomRadioButton = New VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
+        Dim ColumnCompare1 As PSC.Framework.UI.Forms.Control.ColumnCompare = New PSC.Framework.UI.Forms.Control.ColumnCompare
+        Me.MultiRadioButton = New PSC.Framework.UI.Forms.Control.BasicRadioButton
+        Me.PackageRadioButton = New PSC.Framework.UI.Forms.Control.BasicRadioButton
+        Me.CustomRadioButton = New PSC.Framework.UI.Forms.Control.BasicRadioButton
         Me.pnlIndoorUnit = New System.Windows.Forms.FlowLayoutPanel
-        Me.rdoIndoor01 = New VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-        Me.rdoIndoor02 = New VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-        Me.rdoIndoor03 = New VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-        Me.rdoIndoor04 = New VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-        Me.rdoIndoor05 = New VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-        Me.rdoIndoor06 = New VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-        Me.rdoIndoor07 = New VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-        Me.rdoIndoor08 = New VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-        Me.rdoIndoor09 = New VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-        Me.rdoIndoor10 = New VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-        Me.rdoIndoor23 = New VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-        Me.rdoIndoor11 = New VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-        Me.rdoIndoor12 = New VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-        Me.rdoIndoor13 = New VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-        Me.rdoIndoor14 = New VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-        Me.rdoIndoor15 = New VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-        Me.rdoIndoor16 = New VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-        Me.rdoIndoor17 = New VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-        Me.rdoIndoor18 = New VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-        Me.rdoIndoor19 = New VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-        Me.rdoIndoor21 = New VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-        Me.rdoIndoor24 = New VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-        Me.rdoIndoor25 = New VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-        Me.rdoIndoor20 = New VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-        Me.rdoIndoor26 = New VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
+        Me.rdoIndoor01 = New PSC.Framework.UI.Forms.Control.BasicRadioButton
+        Me.rdoIndoor02 = New PSC.Framework.UI.Forms.Control.BasicRadioButton
+        Me.rdoIndoor03 = New PSC.Framework.UI.Forms.Control.BasicRadioButton
+        Me.rdoIndoor04 = New PSC.Framework.UI.Forms.Control.BasicRadioButton
+        Me.rdoIndoor05 = New PSC.Framework.UI.Forms.Control.BasicRadioButton
+        Me.rdoIndoor06 = New PSC.Framework.UI.Forms.Control.BasicRadioButton
+        Me.rdoIndoor07 = New PSC.Framework.UI.Forms.Control.BasicRadioButton
+        Me.rdoIndoor08 = New PSC.Framework.UI.Forms.Control.BasicRadioButton
+        Me.rdoIndoor09 = New PSC.Framework.UI.Forms.Control.BasicRadioButton
+        Me.rdoIndoor10 = New PSC.Framework.UI.Forms.Control.BasicRadioButton
+        Me.rdoIndoor23 = New PSC.Framework.UI.Forms.Control.BasicRadioButton
+        Me.rdoIndoor11 = New PSC.Framework.UI.Forms.Control.BasicRadioButton
+        Me.rdoIndoor12 = New PSC.Framework.UI.Forms.Control.BasicRadioButton
+        Me.rdoIndoor13 = New PSC.Framework.UI.Forms.Control.BasicRadioButton
+        Me.rdoIndoor14 = New PSC.Framework.UI.Forms.Control.BasicRadioButton
+        Me.rdoIndoor15 = New PSC.Framework.UI.Forms.Control.BasicRadioButton
+        Me.rdoIndoor16 = New PSC.Framework.UI.Forms.Control.BasicRadioButton
+        Me.rdoIndoor17 = New PSC.Framework.UI.Forms.Control.BasicRadioButton
+        Me.rdoIndoor18 = New PSC.Framework.UI.Forms.Control.BasicRadioButton
+        Me.rdoIndoor19 = New PSC.Framework.UI.Forms.Control.BasicRadioButton
+        Me.rdoIndoor21 = New PSC.Framework.UI.Forms.Control.BasicRadioButton
+        Me.rdoIndoor24 = New PSC.Framework.UI.Forms.Control.BasicRadioButton
+        Me.rdoIndoor25 = New PSC.Framework.UI.Forms.Control.BasicRadioButton
+        Me.rdoIndoor20 = New PSC.Framework.UI.Forms.Control.BasicRadioButton
+        Me.rdoIndoor26 = New PSC.Framework.UI.Forms.Control.BasicRadioButton
         Me.pnlUnit = New System.Windows.Forms.FlowLayoutPanel
-        Me.OtherRadioButton = New VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-        Me.btnCancel = New VALRIVIA.Framework.UI.Forms.Control.BasicButton
-        Me.btnOK = New VALRIVIA.Framework.UI.Forms.Control.BasicButton
+        Me.OtherRadioButton = New PSC.Framework.UI.Forms.Control.BasicRadioButton
+        Me.btnCancel = New PSC.Framework.UI.Forms.Control.BasicButton
+        Me.btnOK = New PSC.Framework.UI.Forms.Control.BasicButton
         Me.ModelToolTip = New System.Windows.Forms.ToolTip(Me.components)
-        Me.SMMSiRadioButton = New VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-        Me.UpdateRadioButton = New VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-        Me.MiniRadioButton = New VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-        Me.SHRMRadioButton = New VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-        Me.SMMSRadioButton = New VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-        Me.CustomPanel = New VALRIVIA.Framework.UI.Forms.Control.BasicPanel
-        Me.CustomComboBox = New VALRIVIA.Framework.UI.Forms.Control.BasicComboBox
-        Me.SME_DIRadioButton = New VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-        Me.SPE_SDIRadioButton = New VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
+        Me.SMMSiRadioButton = New PSC.Framework.UI.Forms.Control.BasicRadioButton
+        Me.UpdateRadioButton = New PSC.Framework.UI.Forms.Control.BasicRadioButton
+        Me.MiniRadioButton = New PSC.Framework.UI.Forms.Control.BasicRadioButton
+        Me.SHRMRadioButton = New PSC.Framework.UI.Forms.Control.BasicRadioButton
+        Me.SMMSRadioButton = New PSC.Framework.UI.Forms.Control.BasicRadioButton
+        Me.CustomPanel = New PSC.Framework.UI.Forms.Control.BasicPanel
+        Me.CustomComboBox = New PSC.Framework.UI.Forms.Control.BasicComboBox
+        Me.SME_DIRadioButton = New PSC.Framework.UI.Forms.Control.BasicRadioButton
+        Me.SPE_SDIRadioButton = New PSC.Framework.UI.Forms.Control.BasicRadioButton
         Me.Panel1 = New System.Windows.Forms.Panel
         Me.MultiLayoutPanel = New System.Windows.Forms.FlowLayoutPanel
-        Me.SMMSeRadioButton = New VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-        Me.SHRMeRadioButton = New VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-        Me.SHRMiRadioButton = New VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
+        Me.SMMSeRadioButton = New PSC.Framework.UI.Forms.Control.BasicRadioButton
+        Me.SHRMeRadioButton = New PSC.Framework.UI.Forms.Control.BasicRadioButton
+        Me.SHRMiRadioButton = New PSC.Framework.UI.Forms.Control.BasicRadioButton
         Me.Panel2 = New System.Windows.Forms.Panel
         Me.shtIndoor = New Midarel.SFC.UI.Forms.Control.SettingSheet
         Me.Panel3 = New System.Windows.Forms.Panel
-        Me.rdoIndoor27 = New VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-        Me.rdoIndoor29 = New VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-        Me.rdoIndoor30 = New VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
+        Me.rdoIndoor27 = New PSC.Framework.UI.Forms.Control.BasicRadioButton
+        Me.rdoIndoor29 = New PSC.Framework.UI.Forms.Control.BasicRadioButton
+        Me.rdoIndoor30 = New PSC.Framework.UI.Forms.Control.BasicRadioButton
         Me.pnlIndoorUnit.SuspendLayout()
         Me.pnlUnit.SuspendLayout()
         Me.CustomPanel.SuspendLayout()
@@ -820,58 +820,58 @@ Partial Class IndoorModelSelectDialog
         Me.PerformLayout()
 
     End Sub
-    Friend WithEvents MultiRadioButton As VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-    Friend WithEvents PackageRadioButton As VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-    Friend WithEvents CustomRadioButton As VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
+    Friend WithEvents MultiRadioButton As PSC.Framework.UI.Forms.Control.BasicRadioButton
+    Friend WithEvents PackageRadioButton As PSC.Framework.UI.Forms.Control.BasicRadioButton
+    Friend WithEvents CustomRadioButton As PSC.Framework.UI.Forms.Control.BasicRadioButton
     Friend WithEvents pnlIndoorUnit As System.Windows.Forms.FlowLayoutPanel
     Friend WithEvents pnlUnit As System.Windows.Forms.FlowLayoutPanel
-    Friend WithEvents btnCancel As VALRIVIA.Framework.UI.Forms.Control.BasicButton
-    Friend WithEvents btnOK As VALRIVIA.Framework.UI.Forms.Control.BasicButton
-    Friend WithEvents rdoIndoor01 As VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-    Friend WithEvents rdoIndoor02 As VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-    Friend WithEvents rdoIndoor03 As VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-    Friend WithEvents rdoIndoor04 As VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-    Friend WithEvents rdoIndoor05 As VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-    Friend WithEvents rdoIndoor06 As VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-    Friend WithEvents rdoIndoor07 As VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-    Friend WithEvents rdoIndoor08 As VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-    Friend WithEvents rdoIndoor09 As VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-    Friend WithEvents rdoIndoor10 As VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-    Friend WithEvents rdoIndoor11 As VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-    Friend WithEvents rdoIndoor12 As VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-    Friend WithEvents rdoIndoor13 As VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-    Friend WithEvents rdoIndoor14 As VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-    Friend WithEvents OtherRadioButton As VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-    Friend WithEvents rdoIndoor15 As VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-    Friend WithEvents rdoIndoor16 As VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-    Friend WithEvents rdoIndoor17 As VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-    Friend WithEvents rdoIndoor18 As VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-    Friend WithEvents rdoIndoor19 As VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-    Friend WithEvents rdoIndoor20 As VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
+    Friend WithEvents btnCancel As PSC.Framework.UI.Forms.Control.BasicButton
+    Friend WithEvents btnOK As PSC.Framework.UI.Forms.Control.BasicButton
+    Friend WithEvents rdoIndoor01 As PSC.Framework.UI.Forms.Control.BasicRadioButton
+    Friend WithEvents rdoIndoor02 As PSC.Framework.UI.Forms.Control.BasicRadioButton
+    Friend WithEvents rdoIndoor03 As PSC.Framework.UI.Forms.Control.BasicRadioButton
+    Friend WithEvents rdoIndoor04 As PSC.Framework.UI.Forms.Control.BasicRadioButton
+    Friend WithEvents rdoIndoor05 As PSC.Framework.UI.Forms.Control.BasicRadioButton
+    Friend WithEvents rdoIndoor06 As PSC.Framework.UI.Forms.Control.BasicRadioButton
+    Friend WithEvents rdoIndoor07 As PSC.Framework.UI.Forms.Control.BasicRadioButton
+    Friend WithEvents rdoIndoor08 As PSC.Framework.UI.Forms.Control.BasicRadioButton
+    Friend WithEvents rdoIndoor09 As PSC.Framework.UI.Forms.Control.BasicRadioButton
+    Friend WithEvents rdoIndoor10 As PSC.Framework.UI.Forms.Control.BasicRadioButton
+    Friend WithEvents rdoIndoor11 As PSC.Framework.UI.Forms.Control.BasicRadioButton
+    Friend WithEvents rdoIndoor12 As PSC.Framework.UI.Forms.Control.BasicRadioButton
+    Friend WithEvents rdoIndoor13 As PSC.Framework.UI.Forms.Control.BasicRadioButton
+    Friend WithEvents rdoIndoor14 As PSC.Framework.UI.Forms.Control.BasicRadioButton
+    Friend WithEvents OtherRadioButton As PSC.Framework.UI.Forms.Control.BasicRadioButton
+    Friend WithEvents rdoIndoor15 As PSC.Framework.UI.Forms.Control.BasicRadioButton
+    Friend WithEvents rdoIndoor16 As PSC.Framework.UI.Forms.Control.BasicRadioButton
+    Friend WithEvents rdoIndoor17 As PSC.Framework.UI.Forms.Control.BasicRadioButton
+    Friend WithEvents rdoIndoor18 As PSC.Framework.UI.Forms.Control.BasicRadioButton
+    Friend WithEvents rdoIndoor19 As PSC.Framework.UI.Forms.Control.BasicRadioButton
+    Friend WithEvents rdoIndoor20 As PSC.Framework.UI.Forms.Control.BasicRadioButton
     Friend WithEvents ModelToolTip As System.Windows.Forms.ToolTip
-    Friend WithEvents rdoIndoor21 As VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-    Friend WithEvents SMMSRadioButton As VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-    Friend WithEvents MiniRadioButton As VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-    Friend WithEvents SHRMRadioButton As VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-    Friend WithEvents UpdateRadioButton As VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-    Friend WithEvents CustomPanel As VALRIVIA.Framework.UI.Forms.Control.BasicPanel
-    Friend WithEvents SPE_SDIRadioButton As VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-    Friend WithEvents SME_DIRadioButton As VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-    Friend WithEvents CustomComboBox As VALRIVIA.Framework.UI.Forms.Control.BasicComboBox
-    Friend WithEvents SMMSiRadioButton As VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-    Friend WithEvents rdoIndoor24 As VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-    Friend WithEvents rdoIndoor25 As VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-    Friend WithEvents rdoIndoor23 As VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
+    Friend WithEvents rdoIndoor21 As PSC.Framework.UI.Forms.Control.BasicRadioButton
+    Friend WithEvents SMMSRadioButton As PSC.Framework.UI.Forms.Control.BasicRadioButton
+    Friend WithEvents MiniRadioButton As PSC.Framework.UI.Forms.Control.BasicRadioButton
+    Friend WithEvents SHRMRadioButton As PSC.Framework.UI.Forms.Control.BasicRadioButton
+    Friend WithEvents UpdateRadioButton As PSC.Framework.UI.Forms.Control.BasicRadioButton
+    Friend WithEvents CustomPanel As PSC.Framework.UI.Forms.Control.BasicPanel
+    Friend WithEvents SPE_SDIRadioButton As PSC.Framework.UI.Forms.Control.BasicRadioButton
+    Friend WithEvents SME_DIRadioButton As PSC.Framework.UI.Forms.Control.BasicRadioButton
+    Friend WithEvents CustomComboBox As PSC.Framework.UI.Forms.Control.BasicComboBox
+    Friend WithEvents SMMSiRadioButton As PSC.Framework.UI.Forms.Control.BasicRadioButton
+    Friend WithEvents rdoIndoor24 As PSC.Framework.UI.Forms.Control.BasicRadioButton
+    Friend WithEvents rdoIndoor25 As PSC.Framework.UI.Forms.Control.BasicRadioButton
+    Friend WithEvents rdoIndoor23 As PSC.Framework.UI.Forms.Control.BasicRadioButton
     Friend WithEvents Panel1 As System.Windows.Forms.Panel
     Friend WithEvents Panel2 As System.Windows.Forms.Panel
     Friend WithEvents Panel3 As System.Windows.Forms.Panel
     Friend WithEvents shtIndoor As Midarel.SFC.UI.Forms.Control.SettingSheet
-    Friend WithEvents rdoIndoor26 As VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
+    Friend WithEvents rdoIndoor26 As PSC.Framework.UI.Forms.Control.BasicRadioButton
     Friend WithEvents MultiLayoutPanel As System.Windows.Forms.FlowLayoutPanel
-    Friend WithEvents SHRMiRadioButton As VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-    Friend WithEvents SMMSeRadioButton As VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-    Friend WithEvents SHRMeRadioButton As VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-    Friend WithEvents rdoIndoor27 As VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-    Friend WithEvents rdoIndoor29 As VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
-    Friend WithEvents rdoIndoor30 As VALRIVIA.Framework.UI.Forms.Control.BasicRadioButton
+    Friend WithEvents SHRMiRadioButton As PSC.Framework.UI.Forms.Control.BasicRadioButton
+    Friend WithEvents SMMSeRadioButton As PSC.Framework.UI.Forms.Control.BasicRadioButton
+    Friend WithEvents SHRMeRadioButton As PSC.Framework.UI.Forms.Control.BasicRadioButton
+    Friend WithEvents rdoIndoor27 As PSC.Framework.UI.Forms.Control.BasicRadioButton
+    Friend WithEvents rdoIndoor29 As PSC.Framework.UI.Forms.Control.BasicRadioButton
+    Friend WithEvents rdoIndoor30 As PSC.Framework.UI.Forms.Control.BasicRadioButton
 End Class

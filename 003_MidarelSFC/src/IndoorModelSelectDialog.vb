@@ -1,7 +1,7 @@
 Imports System.ComponentModel
 Imports Midarel.SFC.Entity
 Imports Midarel.SFC.Manager
-Imports VALRIVIA.Framework.Collections
+Imports PSC.Framework.Collections
 Imports Midarel.Entity
 
 Public Class IndoorModelSelectDialog

@@ -4,9 +4,9 @@ Option Explicit On
 Option Strict On
 
 Imports System.Windows.Forms
-Imports VALRIVIA.Framework.Common
-Imports VALRIVIA.Framework.UI.Forms.ElTabelle
-Imports VALRIVIA.Framework.UI.Forms.Control
+Imports PSC.Framework.Common
+Imports PSC.Framework.UI.Forms.ElTabelle
+Imports PSC.Framework.UI.Forms.Control
 Imports SFC.Uploader
 Imports Midarel.SFC.Sheets
 Imports Midarel.SFC.Library

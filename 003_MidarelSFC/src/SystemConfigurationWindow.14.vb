@@ -1,8 +1,8 @@
 #Region "using"
 
-Imports VALRIVIA.Framework.UI.Forms
-Imports VALRIVIA.Framework.Globalization
-Imports VALRIVIA.Framework.Globalization.Localizer
+Imports PSC.Framework.UI.Forms
+Imports PSC.Framework.Globalization
+Imports PSC.Framework.Globalization.Localizer
 Imports Midarel.SFC.Manager
 Imports Midarel.SFC.Entity
 Imports Midarel.SFC.Utility
@@ -10,9 +10,9 @@ Imports Midarel.SFC.Machine
 Imports Midarel.SFC.Sheets
 Imports Midarel.SFC.UI.Forms
 Imports Midarel.SFC.UI.Forms.Control
-Imports VALRIVIA.Framework
-Imports VALRIVIA.Framework.Collections
-Imports VALRIVIA.Framework.Net
+Imports PSC.Framework
+Imports PSC.Framework.Collections
+Imports PSC.Framework.Net
 Imports SFC.Uploader.Entity
 Imports Midarel.Components
 Imports GrapeCity.Win.ElTabelleSheet

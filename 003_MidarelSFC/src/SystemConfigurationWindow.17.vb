@@ -1,14 +1,14 @@
 Option Strict On
 Option Explicit On
 
-Imports VALRIVIA.Framework.Windows.Forms
+Imports PSC.Framework.Windows.Forms
 Imports Midarel.Entity
 Imports Midarel.SFC.IO
 Imports Midarel.SFC.Translator
 Imports Midarel.SFC.Sheets
 Imports Midarel.SFC.Utility
-Imports VALRIVIA.Framework.UI.Forms.ElTabelle
-Imports VALRIVIA.Framework.Resources
+Imports PSC.Framework.UI.Forms.ElTabelle
+Imports PSC.Framework.Resources
 Imports Midarel
 Imports Midarel.SFC.OpcTag
 

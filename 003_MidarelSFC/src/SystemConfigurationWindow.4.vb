@@ -1,12 +1,12 @@
-Imports VALRIVIA.Framework.Net
+Imports PSC.Framework.Net
 Imports ElTabelleForm41 = GrapeCity.Win.ElTabelleSheet
 Imports GrapeCity.Win.ElTabelleSheet
-Imports VALRIVIA.Framework.UI.Forms
-Imports VALRIVIA.Framework.UI.Forms.Control
+Imports PSC.Framework.UI.Forms
+Imports PSC.Framework.UI.Forms.Control
 
 Imports Midarel.Components.Forms.Helpers
 Imports Midarel.SFC.Utility
-Imports VALRIVIA.Framework.Util
+Imports PSC.Framework.Util
 
 Partial Public Class SystemConfigurationWindow
     Inherits BaseWindow

@@ -1,6 +1,6 @@
-Imports VALRIVIA.Framework.Util
-Imports VALRIVIA.Framework.UI.Forms
-Imports VALRIVIA.Framework.Collections
+Imports PSC.Framework.Util
+Imports PSC.Framework.UI.Forms
+Imports PSC.Framework.Collections
 Imports Midarel.Entity
 Imports Midarel.Components.Entity
 Imports Midarel.SFC.Utility

@@ -1,6 +1,6 @@
-Imports VALRIVIA.Framework.Util
-Imports VALRIVIA.Framework.UI.Forms
-Imports VALRIVIA.Framework.UI.Forms.Control
+Imports PSC.Framework.Util
+Imports PSC.Framework.UI.Forms
+Imports PSC.Framework.UI.Forms.Control
 Imports GrapeCity.Win.ElTabelleSheet
 Imports GrapeCity.Win.ElTabelleSheet.Editors
 Imports Midarel.SFC.Sheets

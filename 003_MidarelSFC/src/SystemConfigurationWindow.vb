@@ -1,7 +1,7 @@
 Imports System.ComponentModel
-Imports VALRIVIA.Framework.Common
-Imports VALRIVIA.Framework.UI.Forms
-Imports VALRIVIA.Framework.UI.Forms.Control
+Imports PSC.Framework.Common
+Imports PSC.Framework.UI.Forms
+Imports PSC.Framework.UI.Forms.Control
 Imports GrapeCity.Win.ElTabelleSheet
 Imports Midarel.SFC.Entity
 Imports SFC.Common.Properties
@@ -150,8 +150,8 @@ Partial Public Class SystemConfigurationWindow
 
     Friend WithEvents ControlForeignDeviceSheet As Midarel.SFC.UI.Forms.Control.SettingSheet
     Friend WithEvents ControlForeignDeviceRightPanel As System.Windows.Forms.Panel
-    Friend WithEvents ControlForeignDeviceDeleteButton As VALRIVIA.Framework.UI.Forms.Control.BasicButton
-    Friend WithEvents ControlForeignDeviceAddButton As VALRIVIA.Framework.UI.Forms.Control.BasicButton
+    Friend WithEvents ControlForeignDeviceDeleteButton As PSC.Framework.UI.Forms.Control.BasicButton
+    Friend WithEvents ControlForeignDeviceAddButton As PSC.Framework.UI.Forms.Control.BasicButton
     Friend WithEvents FileUsbOutputToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents UsbOutputToolStripButton As System.Windows.Forms.ToolStripButton
     Friend WithEvents FileAllFileOutputToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem

@@ -20,58 +20,58 @@ Partial Class UploadWindow
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(UploadWindow))
-        Dim CustomFormatter1 As VALRIVIA.Framework.Globalization.Formatter.CustomFormatter = New VALRIVIA.Framework.Globalization.Formatter.CustomFormatter()
-        Dim CustomFormatter2 As VALRIVIA.Framework.Globalization.Formatter.CustomFormatter
-        Dim CustomFormatter3 As VALRIVIA.Framework.Globalization.Formatter.CustomFormatter = New VALRIVIA.Framework.Globalization.Formatter.CustomFormatter()
-        Dim CustomFormatter4 As VALRIVIA.Framework.Globalization.Formatter.CustomFormatter = New VALRIVIA.Framework.Globalization.Formatter.CustomFormatter()
-        Dim CustomFormatter5 As VALRIVIA.Framework.Globalization.Formatter.CustomFormatter = New VALRIVIA.Framework.Globalization.Formatter.CustomFormatter()
-        Dim CustomFormatter6 As VALRIVIA.Framework.Globalization.Formatter.CustomFormatter = New VALRIVIA.Framework.Globalization.Formatter.CustomFormatter()
-        Dim CustomFormatter7 As VALRIVIA.Framework.Globalization.Formatter.CustomFormatter = New VALRIVIA.Framework.Globalization.Formatter.CustomFormatter()
-        Dim CustomFormatter8 As VALRIVIA.Framework.Globalization.Formatter.CustomFormatter = New VALRIVIA.Framework.Globalization.Formatter.CustomFormatter()
-        Dim CustomFormatter9 As VALRIVIA.Framework.Globalization.Formatter.CustomFormatter = New VALRIVIA.Framework.Globalization.Formatter.CustomFormatter()
-        Dim CustomFormatter10 As VALRIVIA.Framework.Globalization.Formatter.CustomFormatter = New VALRIVIA.Framework.Globalization.Formatter.CustomFormatter()
-        CustomFormatter2 = New VALRIVIA.Framework.Globalization.Formatter.CustomFormatter()
-        Dim CustomFormatter11 As VALRIVIA.Framework.Globalization.Formatter.CustomFormatter
-        CustomFormatter11 = New VALRIVIA.Framework.Globalization.Formatter.CustomFormatter()
-        Dim MessageManager1 As VALRIVIA.Framework.UI.Forms.Control.MessageManager
-        MessageManager1 = New VALRIVIA.Framework.UI.Forms.Control.MessageManager()
+        Dim CustomFormatter1 As PSC.Framework.Globalization.Formatter.CustomFormatter = New PSC.Framework.Globalization.Formatter.CustomFormatter()
+        Dim CustomFormatter2 As PSC.Framework.Globalization.Formatter.CustomFormatter
+        Dim CustomFormatter3 As PSC.Framework.Globalization.Formatter.CustomFormatter = New PSC.Framework.Globalization.Formatter.CustomFormatter()
+        Dim CustomFormatter4 As PSC.Framework.Globalization.Formatter.CustomFormatter = New PSC.Framework.Globalization.Formatter.CustomFormatter()
+        Dim CustomFormatter5 As PSC.Framework.Globalization.Formatter.CustomFormatter = New PSC.Framework.Globalization.Formatter.CustomFormatter()
+        Dim CustomFormatter6 As PSC.Framework.Globalization.Formatter.CustomFormatter = New PSC.Framework.Globalization.Formatter.CustomFormatter()
+        Dim CustomFormatter7 As PSC.Framework.Globalization.Formatter.CustomFormatter = New PSC.Framework.Globalization.Formatter.CustomFormatter()
+        Dim CustomFormatter8 As PSC.Framework.Globalization.Formatter.CustomFormatter = New PSC.Framework.Globalization.Formatter.CustomFormatter()
+        Dim CustomFormatter9 As PSC.Framework.Globalization.Formatter.CustomFormatter = New PSC.Framework.Globalization.Formatter.CustomFormatter()
+        Dim CustomFormatter10 As PSC.Framework.Globalization.Formatter.CustomFormatter = New PSC.Framework.Globalization.Formatter.CustomFormatter()
+        CustomFormatter2 = New PSC.Framework.Globalization.Formatter.CustomFormatter()
+        Dim CustomFormatter11 As PSC.Framework.Globalization.Formatter.CustomFormatter
+        CustomFormatter11 = New PSC.Framework.Globalization.Formatter.CustomFormatter()
+        Dim MessageManager1 As PSC.Framework.UI.Forms.Control.MessageManager
+        MessageManager1 = New PSC.Framework.UI.Forms.Control.MessageManager()
         Dim SheetSetting1 As Midarel.SFC.Entity.SheetSetting
         SheetSetting1 = New Midarel.SFC.Entity.SheetSetting()
         Dim SheetInputCollection1 As Midarel.SFC.Entity.SheetInputCollection
         SheetInputCollection1 = New Midarel.SFC.Entity.SheetInputCollection()
         Dim SheetSizeCollection1 As Midarel.SFC.Entity.SheetSizeCollection
         SheetSizeCollection1 = New Midarel.SFC.Entity.SheetSizeCollection()
-        Dim ColumnCompare1 As VALRIVIA.Framework.UI.Forms.Control.ColumnCompare = New VALRIVIA.Framework.UI.Forms.Control.ColumnCompare()
-        Me.FileGroupBox = New VALRIVIA.Framework.UI.Forms.Control.BasicGroupBox()
-        Me.TargetSystemModelComboBox = New VALRIVIA.Framework.UI.Forms.Control.BasicComboBox()
-        Me.TargetSystemModelLabel = New VALRIVIA.Framework.UI.Forms.Control.BasicLabel()
-        Me.FileOutlineTextBox = New VALRIVIA.Framework.UI.Forms.Control.BasicTextBox()
-        Me.FileOutlineLabel = New VALRIVIA.Framework.UI.Forms.Control.BasicLabel()
-        Me.FileSaveCheckBox = New VALRIVIA.Framework.UI.Forms.Control.BasicCheckBox()
-        Me.TargetSystemComboBox = New VALRIVIA.Framework.UI.Forms.Control.BasicComboBox()
-        Me.TargetSystemLabel = New VALRIVIA.Framework.UI.Forms.Control.BasicLabel()
-        Me.FileFolderButton = New VALRIVIA.Framework.UI.Forms.Control.BasicButton()
-        Me.FileFolderTextBox = New VALRIVIA.Framework.UI.Forms.Control.BasicTextBox()
-        Me.FileFolderLabel = New VALRIVIA.Framework.UI.Forms.Control.BasicLabel()
-        Me.DataFileBrowseButton = New VALRIVIA.Framework.UI.Forms.Control.BasicButton()
-        Me.DataFileTextBox = New VALRIVIA.Framework.UI.Forms.Control.BasicTextBox()
-        Me.DataFileLabel = New VALRIVIA.Framework.UI.Forms.Control.BasicLabel()
-        Me.AddressGroupBox = New VALRIVIA.Framework.UI.Forms.Control.BasicGroupBox()
-        Me.PingButton = New VALRIVIA.Framework.UI.Forms.Control.BasicButton()
-        Me.GatewayNetworkBox = New VALRIVIA.Framework.UI.Forms.Control.NetworkBox()
-        Me.SubnetNetworkBox = New VALRIVIA.Framework.UI.Forms.Control.NetworkBox()
-        Me.GatewayLabel = New VALRIVIA.Framework.UI.Forms.Control.BasicLabel()
-        Me.SubnetLabel = New VALRIVIA.Framework.UI.Forms.Control.BasicLabel()
-        Me.IpAddressNetworkBox = New VALRIVIA.Framework.UI.Forms.Control.NetworkBox()
-        Me.IpAddressLabel = New VALRIVIA.Framework.UI.Forms.Control.BasicLabel()
-        Me.FileListGroupBox = New VALRIVIA.Framework.UI.Forms.Control.BasicGroupBox()
+        Dim ColumnCompare1 As PSC.Framework.UI.Forms.Control.ColumnCompare = New PSC.Framework.UI.Forms.Control.ColumnCompare()
+        Me.FileGroupBox = New PSC.Framework.UI.Forms.Control.BasicGroupBox()
+        Me.TargetSystemModelComboBox = New PSC.Framework.UI.Forms.Control.BasicComboBox()
+        Me.TargetSystemModelLabel = New PSC.Framework.UI.Forms.Control.BasicLabel()
+        Me.FileOutlineTextBox = New PSC.Framework.UI.Forms.Control.BasicTextBox()
+        Me.FileOutlineLabel = New PSC.Framework.UI.Forms.Control.BasicLabel()
+        Me.FileSaveCheckBox = New PSC.Framework.UI.Forms.Control.BasicCheckBox()
+        Me.TargetSystemComboBox = New PSC.Framework.UI.Forms.Control.BasicComboBox()
+        Me.TargetSystemLabel = New PSC.Framework.UI.Forms.Control.BasicLabel()
+        Me.FileFolderButton = New PSC.Framework.UI.Forms.Control.BasicButton()
+        Me.FileFolderTextBox = New PSC.Framework.UI.Forms.Control.BasicTextBox()
+        Me.FileFolderLabel = New PSC.Framework.UI.Forms.Control.BasicLabel()
+        Me.DataFileBrowseButton = New PSC.Framework.UI.Forms.Control.BasicButton()
+        Me.DataFileTextBox = New PSC.Framework.UI.Forms.Control.BasicTextBox()
+        Me.DataFileLabel = New PSC.Framework.UI.Forms.Control.BasicLabel()
+        Me.AddressGroupBox = New PSC.Framework.UI.Forms.Control.BasicGroupBox()
+        Me.PingButton = New PSC.Framework.UI.Forms.Control.BasicButton()
+        Me.GatewayNetworkBox = New PSC.Framework.UI.Forms.Control.NetworkBox()
+        Me.SubnetNetworkBox = New PSC.Framework.UI.Forms.Control.NetworkBox()
+        Me.GatewayLabel = New PSC.Framework.UI.Forms.Control.BasicLabel()
+        Me.SubnetLabel = New PSC.Framework.UI.Forms.Control.BasicLabel()
+        Me.IpAddressNetworkBox = New PSC.Framework.UI.Forms.Control.NetworkBox()
+        Me.IpAddressLabel = New PSC.Framework.UI.Forms.Control.BasicLabel()
+        Me.FileListGroupBox = New PSC.Framework.UI.Forms.Control.BasicGroupBox()
         Me.FileListSheet = New Midarel.SFC.UI.Forms.Control.SettingSheet()
-        Me.CancelActionButton = New VALRIVIA.Framework.UI.Forms.Control.BasicButton()
-        Me.UploadButton = New VALRIVIA.Framework.UI.Forms.Control.BasicButton()
+        Me.CancelActionButton = New PSC.Framework.UI.Forms.Control.BasicButton()
+        Me.UploadButton = New PSC.Framework.UI.Forms.Control.BasicButton()
         Me.PingBackgroundWorker = New System.ComponentModel.BackgroundWorker()
         Me.StatusMessageLabel = New System.Windows.Forms.Label()
         Me.MessageBackgroundWorker = New System.ComponentModel.BackgroundWorker()
-        Me.FileAddButton = New VALRIVIA.Framework.UI.Forms.Control.BasicButton()
+        Me.FileAddButton = New PSC.Framework.UI.Forms.Control.BasicButton()
         Me.FileGroupBox.SuspendLayout()
         Me.AddressGroupBox.SuspendLayout()
         Me.FileListGroupBox.SuspendLayout()
@@ -468,34 +468,34 @@ Partial Class UploadWindow
         Me.PerformLayout()
 
     End Sub
-    Friend WithEvents FileGroupBox As VALRIVIA.Framework.UI.Forms.Control.BasicGroupBox
-    Friend WithEvents FileOutlineTextBox As VALRIVIA.Framework.UI.Forms.Control.BasicTextBox
-    Friend WithEvents FileOutlineLabel As VALRIVIA.Framework.UI.Forms.Control.BasicLabel
-    Friend WithEvents FileSaveCheckBox As VALRIVIA.Framework.UI.Forms.Control.BasicCheckBox
-    Friend WithEvents TargetSystemComboBox As VALRIVIA.Framework.UI.Forms.Control.BasicComboBox
-    Friend WithEvents TargetSystemLabel As VALRIVIA.Framework.UI.Forms.Control.BasicLabel
-    Friend WithEvents FileFolderButton As VALRIVIA.Framework.UI.Forms.Control.BasicButton
-    Friend WithEvents FileFolderTextBox As VALRIVIA.Framework.UI.Forms.Control.BasicTextBox
-    Friend WithEvents FileFolderLabel As VALRIVIA.Framework.UI.Forms.Control.BasicLabel
-    Friend WithEvents DataFileBrowseButton As VALRIVIA.Framework.UI.Forms.Control.BasicButton
-    Friend WithEvents DataFileTextBox As VALRIVIA.Framework.UI.Forms.Control.BasicTextBox
-    Friend WithEvents DataFileLabel As VALRIVIA.Framework.UI.Forms.Control.BasicLabel
-    Friend WithEvents AddressGroupBox As VALRIVIA.Framework.UI.Forms.Control.BasicGroupBox
-    Friend WithEvents IpAddressNetworkBox As VALRIVIA.Framework.UI.Forms.Control.NetworkBox
-    Friend WithEvents IpAddressLabel As VALRIVIA.Framework.UI.Forms.Control.BasicLabel
-    Friend WithEvents GatewayNetworkBox As VALRIVIA.Framework.UI.Forms.Control.NetworkBox
-    Friend WithEvents SubnetNetworkBox As VALRIVIA.Framework.UI.Forms.Control.NetworkBox
-    Friend WithEvents GatewayLabel As VALRIVIA.Framework.UI.Forms.Control.BasicLabel
-    Friend WithEvents SubnetLabel As VALRIVIA.Framework.UI.Forms.Control.BasicLabel
-    Friend WithEvents PingButton As VALRIVIA.Framework.UI.Forms.Control.BasicButton
-    Friend WithEvents FileListGroupBox As VALRIVIA.Framework.UI.Forms.Control.BasicGroupBox
+    Friend WithEvents FileGroupBox As PSC.Framework.UI.Forms.Control.BasicGroupBox
+    Friend WithEvents FileOutlineTextBox As PSC.Framework.UI.Forms.Control.BasicTextBox
+    Friend WithEvents FileOutlineLabel As PSC.Framework.UI.Forms.Control.BasicLabel
+    Friend WithEvents FileSaveCheckBox As PSC.Framework.UI.Forms.Control.BasicCheckBox
+    Friend WithEvents TargetSystemComboBox As PSC.Framework.UI.Forms.Control.BasicComboBox
+    Friend WithEvents TargetSystemLabel As PSC.Framework.UI.Forms.Control.BasicLabel
+    Friend WithEvents FileFolderButton As PSC.Framework.UI.Forms.Control.BasicButton
+    Friend WithEvents FileFolderTextBox As PSC.Framework.UI.Forms.Control.BasicTextBox
+    Friend WithEvents FileFolderLabel As PSC.Framework.UI.Forms.Control.BasicLabel
+    Friend WithEvents DataFileBrowseButton As PSC.Framework.UI.Forms.Control.BasicButton
+    Friend WithEvents DataFileTextBox As PSC.Framework.UI.Forms.Control.BasicTextBox
+    Friend WithEvents DataFileLabel As PSC.Framework.UI.Forms.Control.BasicLabel
+    Friend WithEvents AddressGroupBox As PSC.Framework.UI.Forms.Control.BasicGroupBox
+    Friend WithEvents IpAddressNetworkBox As PSC.Framework.UI.Forms.Control.NetworkBox
+    Friend WithEvents IpAddressLabel As PSC.Framework.UI.Forms.Control.BasicLabel
+    Friend WithEvents GatewayNetworkBox As PSC.Framework.UI.Forms.Control.NetworkBox
+    Friend WithEvents SubnetNetworkBox As PSC.Framework.UI.Forms.Control.NetworkBox
+    Friend WithEvents GatewayLabel As PSC.Framework.UI.Forms.Control.BasicLabel
+    Friend WithEvents SubnetLabel As PSC.Framework.UI.Forms.Control.BasicLabel
+    Friend WithEvents PingButton As PSC.Framework.UI.Forms.Control.BasicButton
+    Friend WithEvents FileListGroupBox As PSC.Framework.UI.Forms.Control.BasicGroupBox
     Friend WithEvents FileListSheet As Midarel.SFC.UI.Forms.Control.SettingSheet
-    Friend WithEvents CancelActionButton As VALRIVIA.Framework.UI.Forms.Control.BasicButton
-    Friend WithEvents UploadButton As VALRIVIA.Framework.UI.Forms.Control.BasicButton
+    Friend WithEvents CancelActionButton As PSC.Framework.UI.Forms.Control.BasicButton
+    Friend WithEvents UploadButton As PSC.Framework.UI.Forms.Control.BasicButton
     Friend WithEvents PingBackgroundWorker As System.ComponentModel.BackgroundWorker
     Friend WithEvents StatusMessageLabel As System.Windows.Forms.Label
     Friend WithEvents MessageBackgroundWorker As System.ComponentModel.BackgroundWorker
-    Friend WithEvents FileAddButton As VALRIVIA.Framework.UI.Forms.Control.BasicButton
-    Friend WithEvents TargetSystemModelComboBox As VALRIVIA.Framework.UI.Forms.Control.BasicComboBox
-    Friend WithEvents TargetSystemModelLabel As VALRIVIA.Framework.UI.Forms.Control.BasicLabel
+    Friend WithEvents FileAddButton As PSC.Framework.UI.Forms.Control.BasicButton
+    Friend WithEvents TargetSystemModelComboBox As PSC.Framework.UI.Forms.Control.BasicComboBox
+    Friend WithEvents TargetSystemModelLabel As PSC.Framework.UI.Forms.Control.BasicLabel
 End Class

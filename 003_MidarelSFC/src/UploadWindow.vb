@@ -2,9 +2,9 @@ Imports System.IO
 Imports System.Text.RegularExpressions
 Imports System.Text
 Imports System.Net.NetworkInformation
-Imports VALRIVIA.Framework.Util
-Imports VALRIVIA.Framework.Net.Scripts
-Imports VALRIVIA.Framework.UI.Forms.Control
+Imports PSC.Framework.Util
+Imports PSC.Framework.Net.Scripts
+Imports PSC.Framework.UI.Forms.Control
 Imports Midarel.SFC.Manager
 Imports Midarel.Manager
 Imports Midarel.Entity
@@ -366,7 +366,7 @@ Public Class UploadWindow
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub IpAddressNetworkBox_FieldChanged(ByVal sender As Object, ByVal e As VALRIVIA.Framework.UI.Forms.Control.NetworkBoxFieldChangedEventArgs) Handles IpAddressNetworkBox.FieldChanged
+    Private Sub IpAddressNetworkBox_FieldChanged(ByVal sender As Object, ByVal e As PSC.Framework.UI.Forms.Control.NetworkBoxFieldChangedEventArgs) Handles IpAddressNetworkBox.FieldChanged
         ' Reusing the Validated handler keeps the Ping and Upload buttons current while fields are
         ' edited, not only when focus leaves.
         IpAddressNetworkBox_Validated(sender, e)
@@ -427,7 +427,7 @@ Public Class UploadWindow
         Dim builder As New StringBuilder
 
         builder.AppendLine(String.Format(Me.MessageManager.GetMessage(1401), address))
-        Dim socketPing As New VALRIVIA.Framework.Net.Sockets.Ping
+        Dim socketPing As New PSC.Framework.Net.Sockets.Ping
         ' Sends four echo requests. The 500 ms pause follows successful replies only, so failures
         ' run back to back.
         Dim totalCount As Integer = 4
@@ -594,13 +594,13 @@ Public Class UploadWindow
 #End Region
 
 #Region "状態遷移"
-    Private Sub StatusChanged(ByVal sender As Object, ByVal e As VALRIVIA.Framework.Net.Scripts.StatusChangedEventArgs)
+    Private Sub StatusChanged(ByVal sender As Object, ByVal e As PSC.Framework.Net.Scripts.StatusChangedEventArgs)
         Try
             Select Case e.EventType
                 Case EventTypes.ErrorFileDownload, EventTypes.ErrorFileUpload, EventTypes.ErrorFileRemove
 
                     Dim folderPath As String = FileFolderTextBox.Text
-                    Dim defNo As String = VALRIVIA.Framework.Util.AppUtils.GetAppSetting("DefNo")
+                    Dim defNo As String = PSC.Framework.Util.AppUtils.GetAppSetting("DefNo")
                     Dim targetFilePath As String = Path.Combine(folderPath, defNo)
                     ' The temporary copy has the DefNo name with its extension replaced by .$$$,
                     ' so setting.def gives setting.$$$. DefNo needs an extension, because
@@ -643,11 +643,11 @@ Public Class UploadWindow
         ' matches no item. Only ResourceItem entries with Int32 values count. The loop does not
         ' stop at a match, so the last match wins.
         For index = 0 To TargetSystemComboBox.Items.Count - 1
-            If Not (TypeOf TargetSystemComboBox.Items(index) Is VALRIVIA.Framework.Globalization.Localizer.ResourceItem) Then
+            If Not (TypeOf TargetSystemComboBox.Items(index) Is PSC.Framework.Globalization.Localizer.ResourceItem) Then
                 Continue For
             End If
 
-            Dim resource As VALRIVIA.Framework.Globalization.Localizer.ResourceItem = CType(TargetSystemComboBox.Items(index), VALRIVIA.Framework.Globalization.Localizer.ResourceItem)
+            Dim resource As PSC.Framework.Globalization.Localizer.ResourceItem = CType(TargetSystemComboBox.Items(index), PSC.Framework.Globalization.Localizer.ResourceItem)
             If Not (TypeOf (resource.Value) Is Int32) Then
                 Continue For
             End If
@@ -940,7 +940,7 @@ Public Class UploadWindow
         End Select
 
         ' The property is always read from SystemSetting.
-        Dim testValue As String = VALRIVIA.Framework.Util.ReflectionUtils.GetPropertyValue(propertyName, settings.SystemSetting).ToString
+        Dim testValue As String = PSC.Framework.Util.ReflectionUtils.GetPropertyValue(propertyName, settings.SystemSetting).ToString
 
         Return String.Equals(value, testValue, StringComparison.OrdinalIgnoreCase)
     End Function

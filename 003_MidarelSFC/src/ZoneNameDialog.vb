@@ -1,4 +1,4 @@
-Imports VALRIVIA.Framework.Common
+Imports PSC.Framework.Common
 Imports Midarel.Entity
 Imports System.Text
 Imports System.IO

@@ -4,14 +4,14 @@ Imports System.Net.NetworkInformation
 Imports System.Text
 Imports System.Threading
 Imports System.ComponentModel
-Imports VALRIVIA.Framework.Collections
-Imports VALRIVIA.Framework.Net
-Imports VALRIVIA.Framework.Net.Ftp
-Imports VALRIVIA.Framework.Net.Scripts
-Imports VALRIVIA.Framework.Serialization
-Imports VALRIVIA.Framework.Security.Cryptography
-Imports VALRIVIA.Framework.UI.Forms.Control
-Imports VALRIVIA.Framework.Util
+Imports PSC.Framework.Collections
+Imports PSC.Framework.Net
+Imports PSC.Framework.Net.Ftp
+Imports PSC.Framework.Net.Scripts
+Imports PSC.Framework.Serialization
+Imports PSC.Framework.Security.Cryptography
+Imports PSC.Framework.UI.Forms.Control
+Imports PSC.Framework.Util
 Imports Midarel.Common.Util
 Imports Midarel.Entity
 Imports Midarel.File
@@ -21,7 +21,7 @@ Imports Midarel.IT.Manager
 Imports Midarel.Manager
 Imports Midarel.Net.Scripts
 Imports System.Net
-Imports VALRIVIA.Framework.Attribute
+Imports PSC.Framework.Attribute
 Imports Midarel.Attribute
 
 Namespace Controller
@@ -60,7 +60,7 @@ Namespace Controller
         Public Sub New()
             ' The script path comes from the "Script" app setting, combined with the application
             ' folder. A rooted setting is used as it stands.
-            _path = Path.Combine(VALRIVIA.Framework.Util.AppUtils.GetAppPath(), VALRIVIA.Framework.Util.AppUtils.GetAppSetting("Script"))
+            _path = Path.Combine(PSC.Framework.Util.AppUtils.GetAppPath(), PSC.Framework.Util.AppUtils.GetAppSetting("Script"))
         End Sub
 
         Public Overrides Sub Load()
@@ -478,7 +478,7 @@ Namespace Controller
                 Dim version = versionManager.GetVersion(server.SystemType, server.Version)
                 ' 該当データが見つかればZipファイル特定
                 If version IsNot Nothing Then
-                    Dim versionFile = IO.Path.Combine(VALRIVIA.Framework.Util.AppUtils.GetAppPath(), version.Path)
+                    Dim versionFile = IO.Path.Combine(PSC.Framework.Util.AppUtils.GetAppPath(), version.Path)
                     directory = IO.Path.GetFileName(versionFile)
                     path = IO.Path.GetDirectoryName(versionFile)
                 End If
@@ -1387,7 +1387,7 @@ Namespace Controller
                 Dim version = versionManager.GetVersion(server.SystemType, server.Version)
                 ' 該当データが見つかればZipファイル特定
                 If version IsNot Nothing Then
-                    Dim versionFile = IO.Path.Combine(VALRIVIA.Framework.Util.AppUtils.GetAppPath(), version.Path)
+                    Dim versionFile = IO.Path.Combine(PSC.Framework.Util.AppUtils.GetAppPath(), version.Path)
                     directory = IO.Path.GetFileName(versionFile)
                     path = IO.Path.GetDirectoryName(versionFile)
                 End If
@@ -2227,7 +2227,7 @@ Namespace Controller
         End Sub
 
         ''' <summary>アクションコレクションにスキップを行う</summary>
-        ''' <param name="args">パラメータ(Midarel.Entity.ServerEntity, VALRIVIA.Framework.Net.Scripts.ActionEntity, VALRIVIA.Framework.Net.Scripts.ActionCollection, 現アクションインデックス, Upgradeキー)</param>
+        ''' <param name="args">パラメータ(Midarel.Entity.ServerEntity, PSC.Framework.Net.Scripts.ActionEntity, PSC.Framework.Net.Scripts.ActionCollection, 現アクションインデックス, Upgradeキー)</param>
         <InvokeAttribute("skip_collection")>
         Private Sub SkipCollection(ByVal args() As Object)
             Dim server As ServerEntity = CType(args(0), ServerEntity)
@@ -2251,7 +2251,7 @@ Namespace Controller
             End If
         End Sub
 
-        ''' <param name="args">パラメータ(Midarel.Entity.ServerEntity, VALRIVIA.Framework.Net.Scripts.ActionEntity, VALRIVIA.Framework.Net.Scripts.ActionCollection, 現アクションインデックス, プロパティ, 一致確認文字列)</param>
+        ''' <param name="args">パラメータ(Midarel.Entity.ServerEntity, PSC.Framework.Net.Scripts.ActionEntity, PSC.Framework.Net.Scripts.ActionCollection, 現アクションインデックス, プロパティ, 一致確認文字列)</param>
         <InvokeAttribute("skip_collection_checkdefault")>
         Private Sub SkipCollectionWithCheckDefaultSetting(ByVal args() As Object)
             Dim server As ServerEntity = CType(args(0), ServerEntity)
@@ -2491,7 +2491,7 @@ Namespace Controller
                 End Select
                 ' 該当データが見つかればZipファイル特定
                 If Not version Is Nothing Then
-                    Dim filePath = Path.Combine(VALRIVIA.Framework.Util.AppUtils.GetAppPath(), version.Path)
+                    Dim filePath = Path.Combine(PSC.Framework.Util.AppUtils.GetAppPath(), version.Path)
                     fileName = Path.GetFileName(filePath)
                     directory = Path.GetDirectoryName(filePath)
                 End If

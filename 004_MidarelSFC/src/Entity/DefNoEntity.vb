@@ -1,4 +1,4 @@
-Imports VALRIVIA.Framework
+Imports PSC.Framework
 
 Namespace Entity
     ''' <summary>

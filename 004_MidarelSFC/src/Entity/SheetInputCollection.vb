@@ -1,4 +1,4 @@
-Imports VALRIVIA.Framework.Collections
+Imports PSC.Framework.Collections
 
 Namespace Entity
     ''' <summary>

@@ -1,6 +1,6 @@
 Imports System.Collections.Generic
 Imports GrapeCity.Win.ElTabelleSheet
-Imports VALRIVIA.Framework.Collections
+Imports PSC.Framework.Collections
 Imports System.Windows.Forms
 
 Namespace Entity

@@ -413,11 +413,11 @@ Namespace Entity
 		Public Function GetTemplateFullPath() As String
 			' A relative TemplateFilePath resolves under the application folder. Path.Combine
 			' returns a rooted path unchanged.
-			Return System.IO.Path.Combine(VALRIVIA.Framework.Util.AppUtils.GetAppPath(), TemplateFilePath)
+			Return System.IO.Path.Combine(PSC.Framework.Util.AppUtils.GetAppPath(), TemplateFilePath)
 		End Function
 
 		Public Function GetAddressFullPath() As String
-			Return System.IO.Path.Combine(VALRIVIA.Framework.Util.AppUtils.GetAppPath(), AddressFilePath)
+			Return System.IO.Path.Combine(PSC.Framework.Util.AppUtils.GetAppPath(), AddressFilePath)
 		End Function
 
 		Public Function HasConnectableOutdoorFlags(target As UnitTypes) As Boolean

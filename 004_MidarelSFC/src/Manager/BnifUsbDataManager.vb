@@ -1,6 +1,6 @@
 Imports System.IO
-Imports VALRIVIA.Framework.Common
-Imports VALRIVIA.Framework.Util
+Imports PSC.Framework.Common
+Imports PSC.Framework.Util
 Imports Midarel.Common.Util
 Imports Midarel.Entity
 Imports Midarel.File

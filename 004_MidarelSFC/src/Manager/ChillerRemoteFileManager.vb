@@ -1,4 +1,4 @@
-Imports VALRIVIA.Framework.Common
+Imports PSC.Framework.Common
 Imports System.IO
 Imports Midarel.Common.Util
 Imports Midarel.Entity

@@ -3,8 +3,8 @@ Imports Midarel.Entity
 Imports Midarel.SFC.Controller
 Imports Midarel.SFC.Utility
 Imports Midarel.SFC.Manager
-Imports VALRIVIA.Framework.Common.Utility
-Imports VALRIVIA.Framework.UI.Forms.Control
+Imports PSC.Framework.Common.Utility
+Imports PSC.Framework.UI.Forms.Control
 
 Namespace Manager
     ''' <summary>
@@ -70,7 +70,7 @@ Namespace Manager
         ''' <remarks></remarks>
         ''' <history>
         ''' </history>
-        Public Sub New(ByVal messageManager As VALRIVIA.Framework.UI.Forms.Control.MessageManager, _
+        Public Sub New(ByVal messageManager As PSC.Framework.UI.Forms.Control.MessageManager, _
                   ByVal systemDefault As Midarel.SFC.Entity.SystemModelDefault, ByVal paramater As Midarel.SFC.Entity.Parameter)
             MyBase.New(messageManager, systemDefault, paramater)
 
@@ -505,7 +505,7 @@ Namespace Manager
                             ' Any other column type is taken as the name of an indoor setting
                             ' property and is set by reflection after conversion.
                             Dim proValue As Object = ConvertValue(equpmentValue.ToString, columnFormatEntity.Type)
-                            VALRIVIA.Framework.Util.ReflectionUtils.SetPropertyValue(valueType, currentIndoorSetting, proValue)
+                            PSC.Framework.Util.ReflectionUtils.SetPropertyValue(valueType, currentIndoorSetting, proValue)
                     End Select
                 Next
 

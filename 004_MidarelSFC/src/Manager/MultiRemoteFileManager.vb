@@ -8,7 +8,7 @@ Option Strict On
 Imports Midarel.SFC.Entity
 Imports Midarel.SFC.Utility
 Imports Midarel.Entity
-Imports VALRIVIA.Framework.Util
+Imports PSC.Framework.Util
 Imports System.IO
 Imports System.Text
 Imports System.Text.RegularExpressions

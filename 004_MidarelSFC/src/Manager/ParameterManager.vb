@@ -3,8 +3,8 @@ Option Infer Off
 Option Strict On
 
 Imports Midarel.SFC.Entity
-Imports VALRIVIA.Framework.Util
-Imports VALRIVIA.Framework.Serialization
+Imports PSC.Framework.Util
+Imports PSC.Framework.Serialization
 
 Namespace Manager
 Public Class ParameterManager

@@ -5,8 +5,8 @@ Option Strict On
 
 Imports Midarel.SFC.Entity
 Imports Midarel.Entity
-Imports VALRIVIA.Framework.Util
-Imports VALRIVIA.Framework.Collections
+Imports PSC.Framework.Util
+Imports PSC.Framework.Collections
 Imports System.IO
 Imports System.Text
 Imports System.Globalization
@@ -182,7 +182,7 @@ Public Class PulseCheckFileManager
 
                     Dim changeValue() As String = tempFormatValue.Value.Split(CChar(","))
                     Dim searchKey As String = changeValue(0)
-                    Dim contentValue As Object = VALRIVIA.Framework.Util.ReflectionUtils.GetPropertyValue(searchKey, pulse)
+                    Dim contentValue As Object = PSC.Framework.Util.ReflectionUtils.GetPropertyValue(searchKey, pulse)
 
                     ' A missing property prints as empty text rather than failing.
                     If contentValue Is Nothing Then

@@ -1,11 +1,11 @@
 Imports Midarel.SFC.UI.Forms.Control
-Imports VALRIVIA.Framework.UI.Forms.Control
-Imports VALRIVIA.Framework.UI.Forms
-Imports VALRIVIA.Framework.Common
-Imports VALRIVIA.Framework.Util
-Imports VALRIVIA.Framework.Attribute
+Imports PSC.Framework.UI.Forms.Control
+Imports PSC.Framework.UI.Forms
+Imports PSC.Framework.Common
+Imports PSC.Framework.Util
+Imports PSC.Framework.Attribute
 Imports GrapeCity.Win.ElTabelleSheet
-Imports VALRIVIA.Framework.Resources
+Imports PSC.Framework.Resources
 
 Namespace Sheets
     Public Class BACnetSettingSheets

@@ -1,14 +1,14 @@
 Imports Midarel.SFC.UI.Forms.Control
 Imports GrapeCity.Win.ElTabelleSheet
-Imports VALRIVIA.Framework.Resources
-Imports VALRIVIA.Framework.UI.Forms.Control
+Imports PSC.Framework.Resources
+Imports PSC.Framework.UI.Forms.Control
 Imports Midarel.Entity
 Imports Midarel.SFC.Manager
 Imports Midarel.SFC.Entity
 Imports Midarel.SFC.UI.Forms
-Imports VALRIVIA.Framework.UI.Forms
-Imports VALRIVIA.Framework.Util
-Imports VALRIVIA.Framework.Attribute
+Imports PSC.Framework.UI.Forms
+Imports PSC.Framework.Util
+Imports PSC.Framework.Attribute
 
 Namespace Sheets
     Public Class BuiltInIOSheets

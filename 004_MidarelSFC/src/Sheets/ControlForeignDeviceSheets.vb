@@ -1,9 +1,9 @@
 Imports Midarel.SFC.UI.Forms.Control
-Imports VALRIVIA.Framework.UI.Forms.Control
+Imports PSC.Framework.UI.Forms.Control
 Imports Midarel.Entity
-Imports VALRIVIA.Framework.Util
-Imports VALRIVIA.Framework.Attribute
-Imports VALRIVIA.Framework.UI.Forms
+Imports PSC.Framework.Util
+Imports PSC.Framework.Attribute
+Imports PSC.Framework.UI.Forms
 Imports GrapeCity.Win.ElTabelleSheet
 
 Namespace Sheets

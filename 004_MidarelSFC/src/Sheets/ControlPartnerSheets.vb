@@ -2,7 +2,7 @@ Imports System.Net
 Imports Midarel.SFC.Entity
 Imports Midarel.SFC.Manager
 Imports Midarel.SFC.Utility
-Imports VALRIVIA.Framework.UI.Forms.Control.AbstractSheet
+Imports PSC.Framework.UI.Forms.Control.AbstractSheet
 
 Namespace Sheets
 

@@ -1,6 +1,6 @@
 Imports Midarel.SFC.Entity
 Imports Midarel.SFC.Utility
-Imports VALRIVIA.Framework.UI.Forms.Control.AbstractSheet
+Imports PSC.Framework.UI.Forms.Control.AbstractSheet
 
 Namespace Sheets
     ''' <summary>

@@ -231,7 +231,7 @@ Namespace Sheets
 
         End Function
 
-        Public Sub SetDemandSheetEditer(ByVal comboBoxData As List(Of VALRIVIA.Framework.Globalization.Localizer.ResourceItem))
+        Public Sub SetDemandSheetEditer(ByVal comboBoxData As List(Of PSC.Framework.Globalization.Localizer.ResourceItem))
             ' Column 5 must already carry a SuperiorComboEditor with at least one item. Item 0
             ' stays as the first entry and is the template for every added item.
             Dim tmpEditor As GrapeCity.Win.ElTabelleSheet.Editors.SuperiorComboEditor = CType(Me.Sheets.Columns(5).Editor.Clone, GrapeCity.Win.ElTabelleSheet.Editors.SuperiorComboEditor)
@@ -245,7 +245,7 @@ Namespace Sheets
                 tmpItems.RemoveAt(comboBoxCount)
             Next
 
-            Dim resourceItem As VALRIVIA.Framework.Globalization.Localizer.ResourceItem
+            Dim resourceItem As PSC.Framework.Globalization.Localizer.ResourceItem
             For Each resourceItem In comboBoxData
                 Dim itemList As GrapeCity.Win.ElTabelleSheet.Editors.ComboItem
                 itemList = tmpItems.Item(0).Clone

@@ -1,15 +1,15 @@
 Option Strict On
 Option Explicit On
 
-Imports VALRIVIA.Framework.Util
+Imports PSC.Framework.Util
 Imports Midarel.SFC.Utility
 Imports Midarel.SFC.Manager
-Imports VALRIVIA.Framework.Common
-Imports VALRIVIA.Framework.UI.Forms
-Imports VALRIVIA.Framework.UI.Forms.Control
-Imports VALRIVIA.Framework.UI.Forms.Messages
+Imports PSC.Framework.Common
+Imports PSC.Framework.UI.Forms
+Imports PSC.Framework.UI.Forms.Control
+Imports PSC.Framework.UI.Forms.Messages
 Imports Midarel.SFC.UI.Forms.Control
-Imports VALRIVIA.Framework.UI.Forms.ElTabelle.Extensions
+Imports PSC.Framework.UI.Forms.ElTabelle.Extensions
 Imports Midarel.Common.Util
 Imports GrapeCity.Win.ElTabelleSheet
 Imports GrapeCity.Win.ElTabelleSheet.Editors

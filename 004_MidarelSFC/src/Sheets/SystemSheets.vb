@@ -1,7 +1,7 @@
 Imports GrapeCity.Win.ElTabelleSheet
 Imports GrapeCity.Win.ElTabelleSheet.Editors
-Imports VALRIVIA.Framework.UI.Forms.Control
-Imports VALRIVIA.Framework.Util
+Imports PSC.Framework.UI.Forms.Control
+Imports PSC.Framework.Util
 Imports Midarel.SFC.UI.Forms.Control
 Imports Midarel.SFC.Utility
 Imports Midarel.SFC.Entity

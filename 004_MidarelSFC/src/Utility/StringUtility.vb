@@ -1,5 +1,5 @@
 Imports System.Text.RegularExpressions
-Imports VALRIVIA.Framework.Util
+Imports PSC.Framework.Util
 
 Namespace Utility
     ''' <summary>文字列を便利にするクラス</summary>

@@ -57,7 +57,7 @@ Namespace Manager
                     For tempIndex As Integer = 0 To inifo.Length - 1
                         Dim tempF As FormatEntity = template.Items.GetFormat(FormatAreas.Detail2, tempIndex.ToString)
                         If tempF Is Nothing Then Continue For
-                        VALRIVIA.Framework.Util.ReflectionUtils.SetPropertyValue(tempF.Value, enty, ConvertValueInvariant(inifo(tempIndex), tempF.Type))
+                        PSC.Framework.Util.ReflectionUtils.SetPropertyValue(tempF.Value, enty, ConvertValueInvariant(inifo(tempIndex), tempF.Type))
                     Next
                     pulseList.Add(enty)
                 End While
@@ -119,7 +119,7 @@ Namespace Manager
                                     enty = pulseList(index)
                                 End If
                             Case enty IsNot Nothing
-                                VALRIVIA.Framework.Util.ReflectionUtils.SetPropertyValue(tempF.Value, enty, ConvertValueInvariant(inifo(tempIndex), tempF.Type))
+                                PSC.Framework.Util.ReflectionUtils.SetPropertyValue(tempF.Value, enty, ConvertValueInvariant(inifo(tempIndex), tempF.Type))
                         End Select
                     Next
                 End While
