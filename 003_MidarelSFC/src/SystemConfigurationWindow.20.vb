@@ -3,7 +3,6 @@ Option Strict On
 Imports Midarel.Entity
 Imports Midarel.SFC.General
 Imports Midarel.SFC.UI.Forms
-Imports PSC = PSC.Framework
 Imports GrapeCity.Win.ElTabelleSheet
 Imports Midarel.Commons
 

@@ -1,4 +1,4 @@
-Imports VALRIVIA
+Imports PSC
 
 ''' <summary>
 ''' Each value is a row index on the BACnet settings sheet, running from 0 to 27 with no gaps,

@@ -1,4 +1,4 @@
-Imports VALRIVIA
+Imports PSC
 
 #Region "制御設定 伝送設定"
 
