@@ -1017,6 +1017,79 @@ Public Class MainWindow
         Me.Execute(value)
     End Sub
 
+    ''' <summary>
+    ''' Runs the script of the server's operation against the selected model on a worker thread,
+    ''' and shows the progress dialog until the run ends. The files go to the folder named with
+    ''' "Specify Folder Name", or else to the backup folder under the all-users application data.
+    ''' </summary>
+    Private Sub Execute(ByVal server As Midarel.Entity.ServerEntity)
+        Dim modelDefault As SystemModelDefault = Me.GetSystemDefaultOfSelectedModel()
+        server.SystemType = Me._targetSystem
+        server.ServerType = Me._targetServer
+        server.SetParameter("SystemDefault", modelDefault)
+
+        Dim workDirectory As String = String.Format("{0}\backup", PSC.Framework.Util.AppUtils.GetAllUsersAppDataPath())
+        If Me.BackupFolderCheckBox.Checked Then
+            workDirectory = Me.BackupFolderTextBox.Text
+        End If
+        System.IO.Directory.CreateDirectory(workDirectory)
+
+        ' The scripts name their progress texts by message number.
+        Dim messages As New Dictionary(Of String, String)
+        For Each id As MessageID In [Enum].GetValues(GetType(MessageID))
+            messages(CInt(id).ToString()) = Me.MessageManager.GetMessage(CInt(id))
+        Next
+
+        Using progress As New ProgressDialog()
+            progress.Server = server
+
+            Dim invoker As New Controller.ProxyInvoker()
+            invoker.SynchronizingObject = progress
+            invoker.WorkDirectory = workDirectory
+            AddHandler invoker.StatusChanged, AddressOf progress.StatusChanged
+            AddHandler invoker.ProcessStateChanged, AddressOf progress.ProcessStateChanged
+            AddHandler invoker.ActionExecuting, AddressOf progress.ActionExecuting
+
+            Dim run As Action(Of Integer, Midarel.Entity.ServerEntity)
+            If server.SystemType = SystemTypes.BACnet Then
+                Dim manager As New Manager.BACnetCommandManager(invoker)
+                AddHandler manager.StatusChanged, AddressOf progress.StatusChanged
+                AddHandler manager.ProcessStateChanged, AddressOf progress.ProcessStateChanged
+                AddHandler manager.ProgressChanged, AddressOf progress.ProgressChanged
+                manager.SynchronizingObject = progress
+                manager.WorkDirectory = workDirectory
+                manager.Messages = messages
+                manager.Load()
+                run = AddressOf manager.Execute
+            Else
+                Dim manager As New Manager.CommandManager(invoker)
+                AddHandler manager.StatusChanged, AddressOf progress.StatusChanged
+                AddHandler manager.ProcessStateChanged, AddressOf progress.ProcessStateChanged
+                AddHandler manager.ProgressChanged, AddressOf progress.ProgressChanged
+                manager.SynchronizingObject = progress
+                manager.WorkDirectory = workDirectory
+                manager.Messages = messages
+                manager.Load()
+                run = AddressOf manager.Execute
+            End If
+
+            ' The managers report a failure through ProcessStateChanged before they rethrow it, so
+            ' the worker only traces it.
+            Dim worker As New System.Threading.Thread(
+                Sub()
+                    Try
+                        run(CInt(server.Operation), server)
+                    Catch ex As Exception
+                        Trace.TraceError(ex.ToString())
+                    End Try
+                End Sub)
+            worker.IsBackground = True
+            ' The events are marshalled onto the dialog, so the run starts once it is shown.
+            AddHandler progress.Shown, Sub() worker.Start()
+            progress.ShowDialog(Me)
+        End Using
+    End Sub
+
     Private Sub ChangeModelName()
         Dim model As CorrespondenceModelCollection = Me._systemModelList.GetCorrespondenceModelCollection(Me._targetSystem)
 

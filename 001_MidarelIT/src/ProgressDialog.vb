@@ -16,7 +16,7 @@ Public Class ProgressDialog
     Private _canceled As Boolean
     Private _remainingWatch As RemainingWatch
 
-    Public Property Server As Entity.ServerEntity
+    Public Property Server As Midarel.Entity.ServerEntity
 
     Private Sub ProgressDialog_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         Try
@@ -218,7 +218,7 @@ Public Class ProgressDialog
 
     Public Sub StatusChanged(ByVal sender As System.Object, ByVal e As StatusChangedEventArgs)
         Try
-            Dim deviceEntity As Entity.ServerEntity = CType(e.Device, Entity.ServerEntity)
+            Dim deviceEntity As Midarel.Entity.ServerEntity = CType(e.Device, Midarel.Entity.ServerEntity)
             Select Case e.EventType
                 Case 18
                     CancelActionButton.Enabled = True

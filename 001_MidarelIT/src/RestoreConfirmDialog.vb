@@ -117,7 +117,7 @@ Public Class RestoreConfirmDialog
 
         ' The default is the "backup" folder under the all-users application data path. It is
         ' shown only when it exists.
-        path = String.Format("{0}\backup", Midarel.Common.Util.AppUtils.GetAllUsersAppDataPath())
+        path = String.Format("{0}\backup", PSC.Framework.Util.AppUtils.GetAllUsersAppDataPath())
 
         If Directory.Exists(path) Then
             FolderTextBox.Text = path

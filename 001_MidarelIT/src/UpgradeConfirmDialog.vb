@@ -1,6 +1,6 @@
 Imports PSC.Framework.Constant
 Imports PSC.Framework.UI.Forms
-Imports Midarel.File
+Imports Midarel.Entity
 Imports Midarel.IT.ApplicationSetting
 
 ''' <summary>

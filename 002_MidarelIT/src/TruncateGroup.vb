@@ -58,4 +58,12 @@ Imports PSC.Framework.Attribute
 	''' <summary>ROM管理設定時制御機器バックアップ</summary>
 	<ValueAttribute("truncate_controller_backup")> _
 	ControllerBackup = 8192
+
+	''' <summary>The ITZ initialize of everything, hard disk included (a name handed on as a parameter).</summary>
+	<ValueAttribute(Nothing)> _
+	All = 16384
+
+	''' <summary>The ITZ initialize of the ITZ data only (a name handed on as a parameter).</summary>
+	<ValueAttribute(Nothing)> _
+	ITZOnly = 32768
 End Enum

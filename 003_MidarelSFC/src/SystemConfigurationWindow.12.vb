@@ -229,7 +229,7 @@ Partial Public Class SystemConfigurationWindow
         ' An empty label is cancelled with no message. Forbidden characters are checked before the
         ' 32-character limit.
         If e.Label.Length > 0 Then
-            If Not StringUtils.HasExclusionCharacter(e.Label) Then
+            If Not PSC.Framework.Util.StringUtils.HasExclusionCharacter(e.Label) Then
                 If e.Label.Length > 32 Then
                     MessageManager.Show(MessageId.SFC231, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     e.CancelEdit = True

@@ -187,7 +187,7 @@ Partial Public Class SystemConfigurationWindow
         Dim dioTypes() As IOFunctions = New IOFunctions() {IOFunctions.Status, IOFunctions.Alarm, IOFunctions.DemandControl}
         For Each dioType As IOFunctions In dioTypes
             '必要な設定となる端子台情報を取得
-            Dim targetChannels As New List(Of Entity.Channel)
+            Dim targetChannels As New List(Of Midarel.Entity.Channel)
             ' Any other system type leaves targetChannels empty, so the count is 0 and always
             ' passes.
             Select Case Me.Settings.SystemType
@@ -232,7 +232,7 @@ Partial Public Class SystemConfigurationWindow
 
             '設定されている端子台の数をカウントする
             Dim no As Integer = 0
-            For Each targetChannel As Entity.Channel In targetChannels
+            For Each targetChannel As Midarel.Entity.Channel In targetChannels
                 If targetChannel.IOFunction = dioType Then
                     no += 1
                 End If
@@ -293,7 +293,7 @@ Partial Public Class SystemConfigurationWindow
                 End If
 
                 For ch As Integer = 0 To pulseInterface.Channels.Length - 1
-                    Dim pulseChannel As Entity.Channel = pulseInterface.Channels(ch)
+                    Dim pulseChannel As Midarel.Entity.Channel = pulseInterface.Channels(ch)
                     If pulseChannel.IOFunction = IOFunctions.Pulse Then
                         '倍率
                         If pulseChannel.PulseConstants < 0.1 OrElse 99.9 < pulseChannel.PulseConstants Then
@@ -338,7 +338,7 @@ Partial Public Class SystemConfigurationWindow
                             End If
 
                             For c As Integer = 0 To pulseIf.Channels.Length - 1
-                                Dim cnl As Entity.Channel = pulseIf.Channels(c)
+                                Dim cnl As Midarel.Entity.Channel = pulseIf.Channels(c)
                                 ' Reference identity skips the channel being checked, so only
                                 ' other channels with the same serial fail.
                                 If pulseChannel Is cnl Then Continue For
@@ -445,7 +445,7 @@ Partial Public Class SystemConfigurationWindow
             End If
 
             '接続室内機の存在確認
-            Dim indoorList As List(Of Entity.IndoorSetting) = Me.Settings.ZoneSetting.GetConnectedIndoorList(outdoor, False)
+            Dim indoorList As List(Of Midarel.Entity.IndoorSetting) = Me.Settings.ZoneSetting.GetConnectedIndoorList(outdoor, False)
             ' Each outdoor unit needs at least one connected indoor unit.
             If indoorList.Count = 0 Then
                 SetSheetFocus(2, rowIndex, shtOutdoor)
@@ -454,7 +454,7 @@ Partial Public Class SystemConfigurationWindow
                 ' This stays True until some connected indoor unit is a parent, so True means no
                 ' parent was found.
                 Dim existParent As Boolean = True
-                For Each connectedIndoor As Entity.IndoorSetting In indoorList
+                For Each connectedIndoor As Midarel.Entity.IndoorSetting In indoorList
                     If outdoor.IsMulti = True Then
                         ' A multi outdoor unit accepts only multi indoor units.
                         If Not connectedIndoor.IsMulti Then
@@ -521,7 +521,7 @@ Partial Public Class SystemConfigurationWindow
             End If
 
             For if_no As Integer = 0 To serverConfig.TcsNetCount - 1
-                Dim getTCS As Entity.RelayInterface
+                Dim getTCS As Midarel.Entity.RelayInterface
                 getTCS = serverConfig.TcsNetInterface(if_no)
                 ' Each Tcs interface accepts at most 64 indoor units.
                 If Me.Settings.ZoneSetting.GetindoorListToInterface(serverConfig.No, getTCS.InterfaceNo).Count > 64 Then
@@ -534,7 +534,7 @@ Partial Public Class SystemConfigurationWindow
         'フラグを初期化
         Dim isMultiFamily As Boolean = False
 
-        For Each zone As Entity.ZoneComposite In Me.Settings.ZoneSetting.GetZoneList
+        For Each zone As Midarel.Entity.ZoneComposite In Me.Settings.ZoneSetting.GetZoneList
             If StringUtility.HasExclusionCharacter(SystemDefault.ExclusionString, zone.Name, Me.Settings.SystemType) = True Then
                 SetZoneFocus(zone)
                 Me.tabSetting.SelectTab(Me.IndoorTabPage)
@@ -543,13 +543,13 @@ Partial Public Class SystemConfigurationWindow
 
             ' Each row index doubles as the indoor sheet row once SetZoneFocus has shown this
             ' zone.
-            Dim indoors As List(Of Entity.IndoorSetting) = zone.GetIndoorList(False)
+            Dim indoors As List(Of Midarel.Entity.IndoorSetting) = zone.GetIndoorList(False)
 
             '全系統の情報を取得
-            Dim allINDOORs As List(Of Entity.IndoorSetting) = Me.Settings.ZoneSetting.GetIndoorList()
+            Dim allINDOORs As List(Of Midarel.Entity.IndoorSetting) = Me.Settings.ZoneSetting.GetIndoorList()
 
             For row As Integer = 0 To indoors.Count - 1
-                Dim indoorConfig As Entity.IndoorSetting = indoors(row)
+                Dim indoorConfig As Midarel.Entity.IndoorSetting = indoors(row)
 
                 ' Values of 0 in these number fields mean not selected. Each is reported with its
                 ' column caption and 1-based row.
@@ -618,7 +618,7 @@ Partial Public Class SystemConfigurationWindow
                         Throw New ApplicationException(Me.MessageManager.GetMessage(219))
                     End If
 
-                    Dim indoorCap As Entity.IndoorCapacity = Parameter.EquipmentEntity.GetIndoorCapacity(indoorConfig.ModelType, indoorConfig.CapacityNo)
+                    Dim indoorCap As Midarel.Entity.IndoorCapacity = Parameter.EquipmentEntity.GetIndoorCapacity(indoorConfig.ModelType, indoorConfig.CapacityNo)
                     ' Bit-mask test: the indoor capacity's UnitType must contain every bit of the
                     ' outdoor UnitType. With outdoor 0b0100, indoor 0b0110 passes and indoor
                     ' 0b0010 fails.
@@ -626,8 +626,8 @@ Partial Public Class SystemConfigurationWindow
                         SetZoneFocus(zone)
                         SetSheetFocus(7, row, shtIndoor)
 
-                        Dim outdoorModelInfo As Entity.OutdoorModel = Parameter.EquipmentEntity.GetOutdoorModel(outdoorConfig.UnitType)
-                        Dim indoorModelInfo As Entity.IndoorModel = Parameter.EquipmentEntity.GetIndoorModel(indoorConfig.ModelType)
+                        Dim outdoorModelInfo As Midarel.Entity.OutdoorModel = Parameter.EquipmentEntity.GetOutdoorModel(outdoorConfig.UnitType)
+                        Dim indoorModelInfo As Midarel.Entity.IndoorModel = Parameter.EquipmentEntity.GetIndoorModel(indoorConfig.ModelType)
                         ' If the model master has no entry, the message falls back to the enum
                         ' text.
                         Throw New ApplicationException(Me.MessageManager.GetMessage(241, If(outdoorModelInfo IsNot Nothing, outdoorModelInfo.Name, outdoorConfig.UnitType.ToString), outdoorConfig.ModelName, If(indoorModelInfo IsNot Nothing, indoorModelInfo.Name, indoorConfig.ModelType.ToString), indoorConfig.ModelName))
@@ -644,7 +644,7 @@ Partial Public Class SystemConfigurationWindow
 
                 'TenantごとのIFチェック
                 Dim countRefresh As Integer = 1
-                For Each indore As Entity.IndoorSetting In allINDOORs
+                For Each indore As Midarel.Entity.IndoorSetting In allINDOORs
                     If indore Is indoorConfig Then
                         Continue For
                     End If
@@ -713,14 +713,14 @@ Partial Public Class SystemConfigurationWindow
             End If
 
             For row As Integer = 0 To indoors.Count - 1
-                Dim indoorConfig As Entity.IndoorSetting = indoors(row)
+                Dim indoorConfig As Midarel.Entity.IndoorSetting = indoors(row)
 
                 'シリアルNoチェック
                 If indoorConfig.LocalSerialNo = 0 Then
                     'PCSの管理外となっている機器があるため未採番エラーを削除する
                     Continue For
                 End If
-                For Each ind As Entity.IndoorSetting In allINDOORs
+                For Each ind As Midarel.Entity.IndoorSetting In allINDOORs
                     If indoorConfig.Equals(ind) Then
                         Continue For
                     End If
@@ -756,9 +756,9 @@ Partial Public Class SystemConfigurationWindow
             indoorSheet.NumberingSerialNoMissing()
 
             For row As Integer = 0 To indoors.Count - 1
-                Dim indoorConfig As Entity.IndoorSetting = indoors(row)
+                Dim indoorConfig As Midarel.Entity.IndoorSetting = indoors(row)
 
-                For Each ind As Entity.IndoorSetting In allINDOORs
+                For Each ind As Midarel.Entity.IndoorSetting In allINDOORs
                     If indoorConfig Is ind Then
                         Continue For
                     End If

@@ -505,7 +505,7 @@ Partial Public Class SystemConfigurationWindow
 
             Dim title As String
 
-            If usbOutputType = UsbOutputTypes.Setting Then
+            If usbOutputType = UsbOutputTypes.Usually Then
                 title = Me.FileUsbOutputToolStripMenuItem.Text
             Else
                 title = Me.FileAllFileOutputToolStripMenuItem.Text

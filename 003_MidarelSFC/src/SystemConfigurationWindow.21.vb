@@ -20,13 +20,13 @@ Partial Public Class SystemConfigurationWindow
 
         ' Only a web-based system with something other than a zone selected skips the indoor
         ' pass. The outdoor rows above are updated in every case.
-        If TypeOf (Me.ZoneTreeView.SelectedNode.Tag) Is Entity.ZoneComposite = False AndAlso Me.Settings.SystemType = SystemTypes.WebBased Then
+        If TypeOf (Me.ZoneTreeView.SelectedNode.Tag) Is Midarel.Entity.ZoneComposite = False AndAlso Me.Settings.SystemType = SystemTypes.WebBased Then
             Exit Sub
         End If
 
         ' This cast needs the selected node's Tag to be a ZoneComposite. Only the web-based
         ' case is screened above.
-        Dim composite = DirectCast(Me.ZoneTreeView.SelectedNode.Tag, Entity.ZoneComposite)
+        Dim composite = DirectCast(Me.ZoneTreeView.SelectedNode.Tag, Midarel.Entity.ZoneComposite)
         Dim indoorSheets = New Sheets.IndoorSheets(shtIndoor, Me.Settings, composite)
 
         For i = 0 To Me.shtIndoor.MaxRows - 1
@@ -73,9 +73,9 @@ Partial Public Class SystemConfigurationWindow
     ''' </summary>
     Private Sub ChangeOutdoorItem()
 
-        If TypeOf (Me.ZoneTreeView.SelectedNode.Tag) Is Entity.ZoneComposite Then
+        If TypeOf (Me.ZoneTreeView.SelectedNode.Tag) Is Midarel.Entity.ZoneComposite Then
 
-            Dim composite = DirectCast(Me.ZoneTreeView.SelectedNode.Tag, Entity.ZoneComposite)
+            Dim composite = DirectCast(Me.ZoneTreeView.SelectedNode.Tag, Midarel.Entity.ZoneComposite)
             Dim indoorSheets = New Sheets.IndoorSheets(shtIndoor, Me.Settings, composite)
 
             For i = 0 To Me.shtIndoor.MaxRows - 1
@@ -138,7 +138,7 @@ Partial Public Class SystemConfigurationWindow
     ''' <param name="value"></param>
     Private Sub ChangeChildrenUnitValue(column As Integer, row As Integer, value As Object)
 
-        Dim outdoor = TryCast(Me.shtOutdoor.Rows(row).Tag, Entity.OutdoorSetting)
+        Dim outdoor = TryCast(Me.shtOutdoor.Rows(row).Tag, Midarel.Entity.OutdoorSetting)
         If outdoor Is Nothing Then
             Exit Sub
         End If
@@ -391,16 +391,16 @@ Partial Public Class SystemConfigurationWindow
         ' Zones can only be appended on web-based systems and under a node tagged with a
         ' ZoneComposite.
         If Me.Settings.SystemType = SystemTypes.WebBased Then
-            If TypeOf (Me.ZoneTreeView.SelectedNode.Tag) Is Entity.ZoneComposite = False Then
+            If TypeOf (Me.ZoneTreeView.SelectedNode.Tag) Is Midarel.Entity.ZoneComposite = False Then
                 Exit Sub
             End If
             ' The new zone is named from the level entry at the parent's depth. For example, a
             ' child of the root (Level 0) takes the name of Levels(0).
             Dim childNode = New TreeNode(Me.Settings.LevelSetting.Levels(Me.ZoneTreeView.SelectedNode.Level).Name)
-            Dim composite = New Entity.ZoneComposite(childNode.Text)
+            Dim composite = New Midarel.Entity.ZoneComposite(childNode.Text)
             childNode.Tag = composite
             ' The zone is added to the model and to the tree together, so both stay in step.
-            DirectCast(Me.ZoneTreeView.SelectedNode.Tag, Entity.ZoneComposite).Add(composite)
+            DirectCast(Me.ZoneTreeView.SelectedNode.Tag, Midarel.Entity.ZoneComposite).Add(composite)
             Me.ZoneTreeView.SelectedNode.Nodes.Add(childNode)
             Me.ZoneTreeView.SelectedNode.Expand()
             Me.ZoneTreeView.SelectedNode = childNode
@@ -433,16 +433,16 @@ Partial Public Class SystemConfigurationWindow
                 Exit Sub
             End If
 
-            If TypeOf (Me.ZoneTreeView.SelectedNode.Parent.Tag) Is Entity.ZoneComposite = False Then
+            If TypeOf (Me.ZoneTreeView.SelectedNode.Parent.Tag) Is Midarel.Entity.ZoneComposite = False Then
                 Exit Sub
             End If
 
-            If TypeOf (Me.ZoneTreeView.SelectedNode.Tag) Is Entity.ZoneComposite = False Then
+            If TypeOf (Me.ZoneTreeView.SelectedNode.Tag) Is Midarel.Entity.ZoneComposite = False Then
                 Exit Sub
             End If
 
-            Dim parent = DirectCast(Me.ZoneTreeView.SelectedNode.Parent.Tag, Entity.ZoneComposite)
-            Dim composite = DirectCast(Me.ZoneTreeView.SelectedNode.Tag, Entity.ZoneComposite)
+            Dim parent = DirectCast(Me.ZoneTreeView.SelectedNode.Parent.Tag, Midarel.Entity.ZoneComposite)
+            Dim composite = DirectCast(Me.ZoneTreeView.SelectedNode.Tag, Midarel.Entity.ZoneComposite)
             ' The zone is removed from the model and the sheets are renumbered before the tree
             ' node is removed. Until then, SelectedNode still refers to the removed zone.
             parent.Remove(composite)
@@ -466,7 +466,7 @@ Partial Public Class SystemConfigurationWindow
         End If
     End Sub
 
-    Private Sub ShowIndoorSetting(composite As Entity.ZoneComposite)
+    Private Sub ShowIndoorSetting(composite As Midarel.Entity.ZoneComposite)
 
         Dim outdoorSheets = New Sheets.OutdoorSheets(Me.shtOutdoor, Me.Settings)
         ' The outdoor running flag is held only while the indoor values are loaded for the
@@ -567,7 +567,7 @@ Partial Public Class SystemConfigurationWindow
     ''' Set zone's focus.
     ''' </summary>
     ''' <param name="indoor"></param>
-    Public Sub SetZoneFocus(indoor As Entity.IndoorSetting)
+    Public Sub SetZoneFocus(indoor As Midarel.Entity.IndoorSetting)
         ' If no zone is found for the unit, the overload below receives Nothing and returns
         ' without change.
         SetZoneFocus(Me.Settings.ZoneSetting.GetZone(indoor))
@@ -577,7 +577,7 @@ Partial Public Class SystemConfigurationWindow
     ''' Zoneにフォーカスを設定する。
     ''' </summary>
     ''' <param name="zone"></param>
-    Public Sub SetZoneFocus(zone As Entity.ZoneComposite)
+    Public Sub SetZoneFocus(zone As Midarel.Entity.ZoneComposite)
 
         ' The search covers only the first root node and its descendants.
         SetZoneFocus(zone, Me.ZoneTreeView.Nodes(0))
@@ -590,7 +590,7 @@ Partial Public Class SystemConfigurationWindow
     ''' <param name="zone"></param>
     ''' <param name="node"></param>
     ''' <remarks></remarks>
-    Public Sub SetZoneFocus(zone As Entity.ZoneComposite, node As TreeNode)
+    Public Sub SetZoneFocus(zone As Midarel.Entity.ZoneComposite, node As TreeNode)
 
         If zone Is Nothing Then
             Exit Sub

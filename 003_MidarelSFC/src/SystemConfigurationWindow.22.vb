@@ -233,7 +233,7 @@ Partial Public Class SystemConfigurationWindow
         shtInterfaceSettingPulse.Reentrant = True
     End Sub
 
-    Private Function GetPowerMeterSerialNo(ByVal setting As Entity.ServerSetting) As Integer
+    Private Function GetPowerMeterSerialNo(ByVal setting As Midarel.Entity.ServerSetting) As Integer
         '' 既に使われている入力番号をリストアップする
         Dim usedPowerMeterSerialNo As New List(Of Integer)
         Dim ri As RelayInterface

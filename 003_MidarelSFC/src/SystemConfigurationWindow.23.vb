@@ -51,7 +51,7 @@ Partial Public Class SystemConfigurationWindow
         ' Indoor rows are refreshed only when a zone composite node is selected. Otherwise the
         ' sheet keeps its current channel items until it is rebuilt.
         If TypeOf Me.ZoneTreeView.SelectedNode.Tag Is ZoneComposite Then
-            Dim zcComposite As ZoneComposite = CType(Me.ZoneTreeView.SelectedNode.Tag, Entity.ZoneComposite)
+            Dim zcComposite As ZoneComposite = CType(Me.ZoneTreeView.SelectedNode.Tag, Midarel.Entity.ZoneComposite)
             Dim indoorSheets As New SFC.Sheets.IndoorSheets(shtIndoor, Settings, zcComposite)
             For idxRow As Integer = 0 To Me.shtIndoor.MaxRows - 1 Step 1
                 indoorSheets.ChangeChannelItem(idxRow)

@@ -328,7 +328,7 @@ Partial Public Class SystemConfigurationWindow
             If FixSheetValue() Then Return
             If Not CheckSaveFile() Then Return
 
-            OutputToUsb(UsbOutputTypes.ソフトウェア)
+            OutputToUsb(UsbOutputTypes.Usually)
 
         Catch ex As InadequateInputException
             ' Catch clauses are tried in order, so the general Exception must stay last. Otherwise
@@ -356,7 +356,7 @@ Partial Public Class SystemConfigurationWindow
             If FixSheetValue() Then Return
             If Not CheckSaveFile() Then Return
 
-            OutputToUsb(UsbOutputTypes.全てのファイル)
+            OutputToUsb(UsbOutputTypes.AllFile)
 
         Catch ex As InadequateInputException
             ShowSheetsInadequateInputException(ex)

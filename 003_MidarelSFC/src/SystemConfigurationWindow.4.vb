@@ -494,7 +494,7 @@ Partial Public Class SystemConfigurationWindow
                                 ' 形式チェックＮＧならば複数コピー中断
                                 If indoor.CheckIncrementStringLength(8, unitNo) Then
                                     ' インクリメント
-                                    unitNo = Midarel.Common.Util.StringUtils.IncrementString(unitNo)
+                                    unitNo = PSC.Framework.Util.StringUtils.IncrementString(unitNo)
                                 Else
                                     completeMsg = False
                                     ' NGがでる前までのコピーを行う

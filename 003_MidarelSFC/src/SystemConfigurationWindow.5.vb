@@ -396,7 +396,7 @@ Partial Public Class SystemConfigurationWindow
 
                     For j As Integer = 1 To copyCount
                         If sheet.CheckIncrementStringLength(5, stringU) Then
-                            stringU = Midarel.Common.Util.StringUtils.IncrementString(stringU)
+                            stringU = PSC.Framework.Util.StringUtils.IncrementString(stringU)
                         Else
                             isIncremented = False
                             copyCount = j - 1

@@ -62,8 +62,8 @@ Partial Public Class SystemConfigurationWindow
 
                         ' This needs a zone node to be selected in the tree. The indoor settings
                         ' tied to this channel are removed only from that zone's sheet.
-                        Dim selectZone As Entity.ZoneComposite = _
-                                CType(Me.ZoneTreeView.SelectedNode.Tag, Entity.ZoneComposite)
+                        Dim selectZone As Midarel.Entity.ZoneComposite = _
+                                CType(Me.ZoneTreeView.SelectedNode.Tag, Midarel.Entity.ZoneComposite)
                         Dim indoorSheetManager As Sheets.IndoorSheets = _
                             New Sheets.IndoorSheets(Me.shtIndoor, Me.Settings, selectZone)
                         indoorSheetManager.DeleteDioIndoorSetting(controlChannel)
@@ -479,9 +479,9 @@ Partial Public Class SystemConfigurationWindow
             ' an OutdoorSetting.
             If e.Column <> SystemConst.OutdoorColumns.ModelName Then Exit Sub
 
-            If TypeOf Me.shtOutdoor.Rows(e.Row).Tag Is Entity.OutdoorSetting = False Then Exit Sub
+            If TypeOf Me.shtOutdoor.Rows(e.Row).Tag Is Midarel.Entity.OutdoorSetting = False Then Exit Sub
 
-            Dim outdoor As Entity.OutdoorSetting = DirectCast(Me.shtOutdoor.Rows(e.Row).Tag, Entity.OutdoorSetting)
+            Dim outdoor As Midarel.Entity.OutdoorSetting = DirectCast(Me.shtOutdoor.Rows(e.Row).Tag, Midarel.Entity.OutdoorSetting)
 
             '' 選択ダイアログの表示
             Using dialog As New OutdoorModelSelectDialog
@@ -504,7 +504,7 @@ Partial Public Class SystemConfigurationWindow
             End Using
 
             '' 屋外機情報の再取得
-            Dim outdoorCapacity As Entity.OutdoorCapacity = _
+            Dim outdoorCapacity As Midarel.Entity.OutdoorCapacity = _
                 Me.Parameter.EquipmentEntity.GetOutdoorCapacity(CInt(outdoor.UnitType), outdoor.CapacityNo)
 
             '' タイプ名更新
@@ -527,7 +527,7 @@ Partial Public Class SystemConfigurationWindow
             Case GrapeCity.Win.ElTabelleSheet.CellNotifyEvents.ValueChanged
                 Dim nowSelectionStart As Integer = 0
                 'シート種類チェック
-                If TypeOf Me.shtOutdoor.Rows(e.Position.Row).Tag Is Entity.OutdoorSetting = False Then Exit Sub
+                If TypeOf Me.shtOutdoor.Rows(e.Position.Row).Tag Is Midarel.Entity.OutdoorSetting = False Then Exit Sub
                 Select Case e.Position.Column
                     Case SystemConst.OutdoorColumns.Name
                         Dim count As Integer
@@ -583,8 +583,8 @@ Partial Public Class SystemConfigurationWindow
 
         Try
             ' Rows that do not hold an OutdoorSetting are not validated.
-            If Me.shtOutdoor.Reentrant = False OrElse TypeOf Me.shtOutdoor.Rows(e.Position.Row).Tag Is Entity.OutdoorSetting = False Then Exit Sub
-            Dim outdoor As Entity.OutdoorSetting = DirectCast(Me.shtOutdoor.Rows(e.Position.Row).Tag, Entity.OutdoorSetting)
+            If Me.shtOutdoor.Reentrant = False OrElse TypeOf Me.shtOutdoor.Rows(e.Position.Row).Tag Is Midarel.Entity.OutdoorSetting = False Then Exit Sub
+            Dim outdoor As Midarel.Entity.OutdoorSetting = DirectCast(Me.shtOutdoor.Rows(e.Position.Row).Tag, Midarel.Entity.OutdoorSetting)
 
             Select Case e.Position.Column
                 Case SystemConst.OutdoorColumns.Address

@@ -130,6 +130,67 @@ Public Enum SystemSettingRows
     Contact8
     Contact9
     Contact10
+    ' Rows of other system types (after Contact10 so the rows above keep their numbers)
+    AEMSFLDOption
+    AEMSProjectName
+    AEMSSystemName
+    AEMSSystemNo
+    AdjustDay
+    AdjustTime
+    AllowDualSetPointSchedule
+    AllowMiddleEastESMA
+    AutoFunction
+    AutoMode
+    ChangeExternalZoneContact
+    CountryType
+    DHCP
+    DefaultGatewayAddress
+    DualSetPointConnection
+    EnergyMonitoringDuringWarmUp
+    ExternalInterface
+    ExternalInterfaceConnectedRemote
+    ExternalLegibleMatchingAddressSetting
+    GlobalIP
+    GraphMainTainanceTemperature
+    GraphicDisplay
+    HeatingMode
+    HotelFunction
+    IndoorLEVBackupControl
+    IndoorLEVControl
+    KPICSV
+    LonWorksChangeMonitoringData
+    LonWorksConnectDirectLonw
+    LonWorksDecimalPoint
+    LonWorksInputDataSent
+    MailSenderAddress
+    MaximumGroup
+    MaximumGroupControl
+    MaximumHotelControl
+    MaximumIndoor
+    MaximumOutdoor
+    NMANotificationDetail
+    NMANotificationDetail_BACnetToSc
+    NMAPort
+    NumberOfFCB
+    OperationMode
+    PeakCutCameraRate
+    PeakCutCameraRateRelation
+    ProjectName
+    SNMP
+    ServerCoolingDryModeUse
+    ServerDryMode
+    ServerType
+    SubnetMask
+    SummerTime
+    SummerTimeEnd
+    SummerTimeStart
+    SynchronizeNTPServer
+    SystemModel
+    SystemVoltage
+    TimeZone
+    Unification
+    UseTogether
+    UsingTogetherRemoteMonitoring
 End Enum
 
 ''' <summary>室外設定の列位置を定義します</summary>

@@ -35,4 +35,7 @@ Public Enum GroupTypes
     Individual = 0
     Parent
     Child
+    None = Individual
+    Master = Parent
+    Companion = Child
 End Enum

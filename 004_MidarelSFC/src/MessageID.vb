@@ -540,4 +540,51 @@ Public Enum MessageID
     'Importにより現在表示されていた内容は上書きされます。よろしいですか?
     <Value()> M2102 = 2102
 
+    'Members named by their callers (C/E/I/SFC prefixes keep the number)
+    <Value()> C1805 = 1805
+    <Value()> C1806 = 1806
+    <Value()> C1807 = 1807
+    <Value()> C1808 = 1808
+    <Value()> C1809 = 1809
+    <Value()> C1812 = 1812
+    <Value()> C1813 = 1813
+    <Value()> C1814 = 1814
+    <Value()> C1815 = 1815
+    <Value()> C1816 = 1816
+    <Value()> C1817 = 1817
+    <Value()> C1818 = 1818
+    <Value()> C1819 = 1819
+    <Value()> C1820 = 1820
+    <Value()> C1826 = 1826
+    <Value()> C1829 = 1829
+    <Value()> C1832 = 1832
+    <Value()> C1834 = 1834
+    <Value()> C1835 = 1835
+    <Value()> C1837 = 1837
+    <Value()> C1838 = 1838
+    <Value()> C1839 = 1839
+    <Value()> C235 = 235
+    <Value()> C241 = 241
+    <Value()> C244 = 244
+    <Value()> C246 = 246
+    <Value()> C248 = 248
+    <Value()> C274 = 274
+    <Value()> C275 = 275
+    <Value()> C278 = 278
+    <Value()> E1833 = 1833
+    <Value()> E1842 = 1842
+    <Value()> E214 = 214
+    <Value()> I1902 = 1902
+    <Value()> I214 = 214
+    <Value()> I238 = 238
+    <Value()> SFC201 = 201
+    <Value()> SFC231 = 231
+    <Value()> SFC238 = 238
+    <Value()> SFC277 = 277
+    <Value()> SFC286 = 286
+    <Value()> SFC303 = 303
+    <Value()> InadequateInput = 214
+    <Value()> CannotAddSetting = 288
+    <Value()> SamePatternSetting = 296
+
 End Enum

@@ -177,6 +177,11 @@ Public Enum SystemTypes
     WaterTemperature
     SUTEC7
     None
+    AMTC_ELECTRICAL_DEVICE
+    CHILLER
+    CHILLER_OWS
+    ACT3
+    AM3
 End Enum
 
 Public Enum ServerTypes
@@ -272,6 +277,8 @@ Public Enum ServerTypes
     Compliant_BACnet_USA
     Corresponding_BACnet_GC
     Corresponding_BACnet_SELECT
+    BACnet_OWS
+    Cyber_Router
 End Enum
 
 Public Enum UnitTypes
@@ -442,15 +449,24 @@ Public Enum IndoorCountTypes
     ServerSetValue
 End Enum
 
+''' <summary>
+''' The job a ServerEntity is run for. The value is the script number: CommandManager.Execute runs
+''' the device script whose Operation is this value, and 001 ProgressDialog takes 3 for Upgrade.
+''' </summary>
+''' <summary>
+''' The jobs of MidarelIT. Each value is the index of the job's script and follows 002's
+''' Operation list (Initialize, Setting, Truncate, Update, Backup, Restore, Download,
+''' DownloadSpecificFile); the progress dialog takes 3 as the upgrade.
+''' </summary>
 Public Enum OperationTypes
-    FullBackup
-    SystemInitialize
-    Restore
-    Upgrade
-    Download
-    SettingDelete
-    SearchObjectLogDownload
-    SettingInitialize
+    SystemInitialize = 0
+    SettingInitialize = 1
+    SettingDelete = 2
+    Upgrade = 3
+    FullBackup = 4
+    Restore = 5
+    Download = 6
+    SearchObjectLogDownload = 7
 End Enum
 
 Public Enum SettingModeType

@@ -434,7 +434,7 @@ Namespace Controller
             ' folder.
             If String.Equals(destination, "?AVOIDANCE", StringComparison.InvariantCultureIgnoreCase) Then
                 Dim sb As StringBuilder = New StringBuilder()
-                sb.AppendFormat("{0}\backup\", Midarel.Common.Util.AppUtils.GetAllUsersAppDataPath())
+                sb.AppendFormat("{0}\backup\", PSC.Framework.Util.AppUtils.GetAllUsersAppDataPath())
                 sb.Append(server.Name)
                 sb.Append("\")
                 sb.Append(DateTime.Now.ToString("yyyyMMddHHmmss"))
@@ -545,8 +545,8 @@ Namespace Controller
             Dim ftp As IFtpClient = CType(args(1), IFtpClient)
             ' Enum.GetValues also yields combined members. A member counts only when all of its
             ' bits are set in server.TruncateGroup, and None is never processed.
-            For Each g As TruncateGroup In [Enum].GetValues(GetType(TruncateGroup))
-                If (server.TruncateGroup And g) <> g OrElse g = TruncateGroup.None Then
+            For Each g As Midarel.Entity.TruncateGroup In [Enum].GetValues(GetType(Midarel.Entity.TruncateGroup))
+                If (server.TruncateGroup And g) <> g OrElse g = Midarel.Entity.TruncateGroup.None Then
                     Continue For
                 End If
                 Dim o As Object = ValueAttribute.GetValueAttribute(g)
@@ -563,8 +563,8 @@ Namespace Controller
             Dim ftp As IFtpClient = CType(args(1), IFtpClient)
             Dim device As DeviceEntity = _command.GetDevice(server.SystemType, server.ServerType)
 
-            For Each g As TruncateGroup In [Enum].GetValues(GetType(TruncateGroup))
-                If (server.TruncateGroup And g) <> g OrElse g = TruncateGroup.None Then
+            For Each g As Midarel.Entity.TruncateGroup In [Enum].GetValues(GetType(Midarel.Entity.TruncateGroup))
+                If (server.TruncateGroup And g) <> g OrElse g = Midarel.Entity.TruncateGroup.None Then
                     Continue For
                 End If
                 Dim o As Object = ValueAttribute.GetValueAttribute(g)
@@ -676,7 +676,7 @@ Namespace Controller
             Dim ftp As IFtpClient = CType(args(1), IFtpClient)
             Dim action As ActionEntity = CType(args(2), ActionEntity)
             ' 引数分割
-            Dim tokens() As String = Midarel.Common.Util.StringUtils.SplitData(action.Request) ' (Path, Args, Insert, Sub, FullName, Assemble, Pwd, [ModeSkip])
+            Dim tokens() As String = PSC.Framework.Util.StringUtils.SplitData(action.Request) ' (Path, Args, Insert, Sub, FullName, Assemble, Pwd, [ModeSkip])
 
             ' バックアップファイル作成用引数リスト作成
             Dim backupargs As List(Of Object) = New List(Of Object)()
@@ -871,8 +871,8 @@ Namespace Controller
         Private Sub RestoreSpecificDataFix(ByVal args() As Object)
             Dim server As ServerEntity = CType(args(0), ServerEntity)
             Dim ftp As IFtpClient = CType(args(1), IFtpClient)
-            For Each g As TruncateGroup In [Enum].GetValues(GetType(TruncateGroup))
-                If (server.TruncateGroup And g) <> g OrElse g = TruncateGroup.None Then
+            For Each g As Midarel.Entity.TruncateGroup In [Enum].GetValues(GetType(Midarel.Entity.TruncateGroup))
+                If (server.TruncateGroup And g) <> g OrElse g = Midarel.Entity.TruncateGroup.None Then
                     Continue For
                 End If
                 Dim o As Object = ValueAttribute.GetValueAttribute(g)
@@ -953,8 +953,8 @@ Namespace Controller
             ' Needs Load to have run, because _command comes from the script file.
             Dim device As DeviceEntity = _command.GetDevice(server.SystemType, server.ServerType)
             ' MO_SCRIPT_TRUNCATEタグ内のタグ処理(タグ分繰り返し)
-            For Each g As TruncateGroup In [Enum].GetValues(GetType(TruncateGroup))
-                If (server.TruncateGroup And g) <> g OrElse g = TruncateGroup.None Then
+            For Each g As Midarel.Entity.TruncateGroup In [Enum].GetValues(GetType(Midarel.Entity.TruncateGroup))
+                If (server.TruncateGroup And g) <> g OrElse g = Midarel.Entity.TruncateGroup.None Then
                     Continue For
                 End If
                 Dim o As Object = ValueAttribute.GetValueAttribute(g)
@@ -1252,7 +1252,7 @@ Namespace Controller
             Dim server As ServerEntity = CType(args(0), ServerEntity)
             Dim ftp As IFtpClient = CType(args(1), IFtpClient)
             ' Runs only when the PointLog group is selected.
-            If (server.TruncateGroup And TruncateGroup.PointLog) <> TruncateGroup.PointLog Then
+            If (server.TruncateGroup And Midarel.Entity.TruncateGroup.PointLog) <> Midarel.Entity.TruncateGroup.PointLog Then
                 ' サーバのトレンドデータが選択されていない場合は終了
                 Return
             End If
@@ -1347,8 +1347,8 @@ Namespace Controller
             Dim size As Decimal = 0
             Dim device As DeviceEntity = _command.GetDevice(server.SystemType, server.ServerType)
             Dim ftp_files As List(Of ListEntry) = New List(Of ListEntry)()
-            For Each g As TruncateGroup In [Enum].GetValues(GetType(TruncateGroup))
-                If (server.TruncateGroup And g) <> g OrElse g = TruncateGroup.None Then
+            For Each g As Midarel.Entity.TruncateGroup In [Enum].GetValues(GetType(Midarel.Entity.TruncateGroup))
+                If (server.TruncateGroup And g) <> g OrElse g = Midarel.Entity.TruncateGroup.None Then
                     Continue For
                 End If
                 Dim o As Object = ValueAttribute.GetValueAttribute(g)
@@ -1420,8 +1420,8 @@ Namespace Controller
         Private Sub GetRestoreSpecificSize(ByVal args() As Object)
             Dim server As ServerEntity = CType(args(0), ServerEntity)
             Dim ftp As IFtpClient = CType(args(1), IFtpClient)
-            For Each g As TruncateGroup In [Enum].GetValues(GetType(TruncateGroup))
-                If (server.TruncateGroup And g) <> g OrElse g = TruncateGroup.None Then
+            For Each g As Midarel.Entity.TruncateGroup In [Enum].GetValues(GetType(Midarel.Entity.TruncateGroup))
+                If (server.TruncateGroup And g) <> g OrElse g = Midarel.Entity.TruncateGroup.None Then
                     Continue For
                 End If
                 Dim o As Object = ValueAttribute.GetValueAttribute(g)
@@ -1676,8 +1676,8 @@ Namespace Controller
         Private Sub GetRestoreSpecificSizeFix(ByVal args() As Object)
             Dim server As ServerEntity = CType(args(0), ServerEntity)
             Dim ftp As IFtpClient = CType(args(1), IFtpClient)
-            For Each g As TruncateGroup In [Enum].GetValues(GetType(TruncateGroup))
-                If (server.TruncateGroup And g) <> g OrElse g = TruncateGroup.None Then
+            For Each g As Midarel.Entity.TruncateGroup In [Enum].GetValues(GetType(Midarel.Entity.TruncateGroup))
+                If (server.TruncateGroup And g) <> g OrElse g = Midarel.Entity.TruncateGroup.None Then
                     Continue For
                 End If
                 Dim o As Object = ValueAttribute.GetValueAttribute(g)
@@ -2449,7 +2449,7 @@ Namespace Controller
 
             If String.Equals(fileName, "system", StringComparison.InvariantCultureIgnoreCase) Then
                 ' autoでTCSが選択されていない場合はFALSEを返す
-                If Not (server.TruncateGroup And TruncateGroup.Application) = TruncateGroup.Application Then
+                If Not (server.TruncateGroup And Midarel.Entity.TruncateGroup.Application) = Midarel.Entity.TruncateGroup.Application Then
                     Return False
                 End If
             End If

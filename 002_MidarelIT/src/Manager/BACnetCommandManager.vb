@@ -169,7 +169,7 @@ Public Class BACnetCommandManager
 
                 Select Case action.Service
 
-                    Case Service.Ping
+                    Case Scripts.Service.Ping
 
                         ' An empty Response is written back onto the action object itself as
                         ' "true", so every later use of this action sees "true".
@@ -200,7 +200,7 @@ Public Class BACnetCommandManager
                         ' This is raised once after the loop with no exception, whether or not any
                         ' attempt passed.
                         OnActionExecution(server, action, Nothing)
-                    Case Service.Ftp
+                    Case Scripts.Service.Ftp
                         Dim datas() As String = StringUtils.SplitData(action.Request)
 
                         Do
@@ -344,7 +344,7 @@ Public Class BACnetCommandManager
                         Loop While Not passed AndAlso retry >= 0
 
                         OnActionExecution(server, action, Nothing)
-                    Case Service.Telnet
+                    Case Scripts.Service.Telnet
                         Dim datas() As String = StringUtils.SplitData(action.Request)
                         Dim response As String = String.Empty
 
@@ -424,7 +424,7 @@ Public Class BACnetCommandManager
                         OnActionExecution(server, action, Nothing)
                     ' Handler steps have no retry loop, and their exceptions are reported even
                     ' when IgnoreException is set.
-                    Case Service.Handler
+                    Case Scripts.Service.Handler
                         Dim datas() As String = StringUtils.SplitData(action.Request)
 
                         Try

@@ -233,7 +233,7 @@ Namespace Manager
 					
 					Select Case action.Service
 						' ========== Ping通信 ==========
-					Case Service.Ping
+					Case Scripts.Service.Ping
 						' This writes the default into the script's own action, so a later Save
 						' stores "true".
 						If String.IsNullOrEmpty(action.Response) Then
@@ -264,8 +264,8 @@ Namespace Manager
 						OnActionExecution(server, action, Nothing)
 						
 						' ========== FTP通信 ==========
-					Case Service.FTP
-						Dim values As String() = Common.Util.StringUtils.SplitData(action.Request)
+					Case Scripts.Service.FTP
+						Dim values As String() = PSC.Framework.Util.StringUtils.SplitData(action.Request)
 						
 						Do
 							Try
@@ -419,8 +419,8 @@ Namespace Manager
 						OnActionExecution(server, action, Nothing)
 						
 						' ========== Telnet通信 ==========
-					Case Service.Telnet
-						Dim values As String() = Common.Util.StringUtils.SplitData(action.Request)
+					Case Scripts.Service.Telnet
+						Dim values As String() = PSC.Framework.Util.StringUtils.SplitData(action.Request)
 						
 						Dim response As String = String.Empty
 						Do
@@ -469,7 +469,7 @@ Namespace Manager
 						OnActionExecution(server, action, Nothing)
 						
 						' ========== コマンド実行 ==========
-					Case Service.Comand
+					Case Scripts.Service.Comand
 						' Comand steps get a single attempt, and Retry is not used. Only the
 						' two-argument constructor supplies the process manager they need.
 						Try
@@ -484,8 +484,8 @@ Namespace Manager
 						OnActionExecution(server, action, Nothing)
 						
 						' ========== 内部処理 ==========
-					Case Service.Internal
-						Dim values As String() = Common.Util.StringUtils.SplitData(action.Request)
+					Case Scripts.Service.Internal
+						Dim values As String() = PSC.Framework.Util.StringUtils.SplitData(action.Request)
 						Try
 							
 							' Exit Select skips the generic argument appends below, but the

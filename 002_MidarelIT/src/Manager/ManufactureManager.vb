@@ -166,7 +166,7 @@ Namespace Manager
                         Continue For
                     End If
 
-                    If (mapping.FileOperation And FileOperations.Backup) = FileOperations.Backup Then
+                    If (mapping.FileOperation And FileOperation.Backup) = FileOperation.Backup Then
 
                         'ログへ書き込む
                         Dim log As New LogEntity()
@@ -180,7 +180,7 @@ Namespace Manager
                         ' IsRestore is fixed at backup time. Restore and RestoreWithChildren skip
                         ' entries logged without it, even if the current mapping now allows
                         ' Restore.
-                        If (mapping.FileOperation And FileOperations.Restore) = FileOperations.Restore Then
+                        If (mapping.FileOperation And FileOperation.Restore) = FileOperation.Restore Then
                             log.IsRestore = True
                         End If
                         logCollection.Add(log)
@@ -247,7 +247,7 @@ Namespace Manager
                 If mapping Is Nothing Then
                     Continue For
                 End If
-                If (mapping.FileOperation And FileOperations.Convert) = FileOperations.Convert Then
+                If (mapping.FileOperation And FileOperation.Convert) = FileOperation.Convert Then
                     ' Local entries without a stream are output by name only.
                     If entry.Stream IsNot Nothing Then
                         manager.Output(entry.FullName, mapping.ReportType, entry.Stream)
@@ -304,7 +304,7 @@ Namespace Manager
                 log.Size = entry.Length
                 log.LastWriteDate = entry.LastWriteTime
                 log.IsSuccess = True
-                If (mapping.FileOperation And FileOperations.Restore) = FileOperations.Restore Then
+                If (mapping.FileOperation And FileOperation.Restore) = FileOperation.Restore Then
                     log.IsRestore = True
                 End If
                 logCollection.Add(log)
@@ -355,10 +355,10 @@ Namespace Manager
                 ' goes under mapping.Name. With RelocateDirectory the last segment of mapping.Name
                 ' becomes the file name, so a\b\c.csv gives folder a\b and file c.csv.
                 Dim filePath As String = Path.Combine(_workDirectory, entry.Name)
-                If (mapping.FileOperation And FileOperations.Overwrite) = FileOperations.Overwrite Then
+                If (mapping.FileOperation And FileOperation.Overwrite) = FileOperation.Overwrite Then
                     Dim fileName As String = entry.Name
                     Dim directoryName As String = mapping.Name
-                    If (mapping.FileOperation And FileOperations.RelocateDirectory) = FileOperations.RelocateDirectory Then
+                    If (mapping.FileOperation And FileOperation.RelocateDirectory) = FileOperation.RelocateDirectory Then
                         Dim token() As String = mapping.Name.Split(Path.DirectorySeparatorChar)
                         fileName = token(token.Length - 1)
                         directoryName = String.Join(Path.DirectorySeparatorChar, token, 0, token.Length - 1)
@@ -419,7 +419,7 @@ Namespace Manager
                     ' Log names use "/", while mappings are matched with the platform separator.
                     Dim mapping As FileMappingEntity = _fileMappingCollection.GetFileMapping(logEntry.FileName.Replace("/", Path.DirectorySeparatorChar))
                     If mapping Is Nothing OrElse _
-                        (mapping.FileOperation And FileOperations.Restore) <> FileOperations.Restore Then
+                        (mapping.FileOperation And FileOperation.Restore) <> FileOperation.Restore Then
                         Continue For
                     End If
 
@@ -504,7 +504,7 @@ Namespace Manager
 
                     '対象の設備に設定が存在しないため、コピーも存在しない
                     If collectionMapping Is Nothing OrElse _
-                        (collectionMapping.FileOperation And FileOperations.Restore) <> FileOperations.Restore Then
+                        (collectionMapping.FileOperation And FileOperation.Restore) <> FileOperation.Restore Then
                         Continue For
                     End If
 
@@ -649,7 +649,7 @@ Namespace Manager
 
                     Dim mapping As FileMappingEntity = _fileMappingCollection.GetFileMapping(logEntry.FileName.Replace("/", Path.DirectorySeparatorChar))
                     If mapping Is Nothing OrElse _
-                        (mapping.FileOperation And FileOperations.Restore) <> FileOperations.Restore Then
+                        (mapping.FileOperation And FileOperation.Restore) <> FileOperation.Restore Then
                         Continue For
                     End If
 
@@ -657,9 +657,9 @@ Namespace Manager
                     Dim fileName As String = logEntry.FileName.Substring(logEntry.FileName.LastIndexOf("/"c) + 1)
                     Dim filePath As String = Path.Combine(_workDirectory, fileName)
                     ' Placement follows the same Overwrite and RelocateDirectory rules as Move.
-                    If (mapping.FileOperation And FileOperations.Overwrite) = FileOperations.Overwrite Then
+                    If (mapping.FileOperation And FileOperation.Overwrite) = FileOperation.Overwrite Then
                         Dim directoryName As String = mapping.Name
-                        If (mapping.FileOperation And FileOperations.RelocateDirectory) = FileOperations.RelocateDirectory Then
+                        If (mapping.FileOperation And FileOperation.RelocateDirectory) = FileOperation.RelocateDirectory Then
                             Dim token() As String = mapping.Name.Split(Path.DirectorySeparatorChar)
                             fileName = token(token.Length - 1)
                             directoryName = String.Join(Path.DirectorySeparatorChar, token, 0, token.Length - 1)
@@ -813,8 +813,8 @@ Namespace Manager
                     ' Both Restore and Exists must be set on the mapping. IsRestore from the log
                     ' is not consulted here.
                     If mapping Is Nothing OrElse _
-                        ((mapping.FileOperation And FileOperations.Restore) <> FileOperations.Restore) OrElse _
-                        ((mapping.FileOperation And FileOperations.Exists) <> FileOperations.Exists) Then
+                        ((mapping.FileOperation And FileOperation.Restore) <> FileOperation.Restore) OrElse _
+                        ((mapping.FileOperation And FileOperation.Exists) <> FileOperation.Exists) Then
                         Continue For
                     End If
 

@@ -9,7 +9,7 @@ Public Class AppUtility
     ''' Passes straight through to Midarel.Common.Util.AppUtils and adds no behavior.
     ''' </summary>
     Public Shared Function GetAllUsersAppDataPath() As String
-        Return Midarel.Common.Util.AppUtils.GetAllUsersAppDataPath
+        Return PSC.Framework.Util.AppUtils.GetAllUsersAppDataPath
     End Function
 
 End Class

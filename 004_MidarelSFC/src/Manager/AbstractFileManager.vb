@@ -203,7 +203,7 @@ Namespace Manager
                             ' "init".
                             versionValueList(key) = templateValue.Substring(5)
                         Else
-                            versionValueList(key) = ReflectionUtils.GetPropertyValue(templateValue, _outputVersion).ToString()
+                            versionValueList(key) = PSC.Framework.Util.ReflectionUtils.GetPropertyValue(templateValue, _outputVersion).ToString()
                         End If
                     End If
                     If Not subValue Is Nothing AndAlso subValue.Length > 1 Then
@@ -251,7 +251,7 @@ Namespace Manager
             Select Case True
                 Case settingKey(0).Equals("SYSTEM", System.StringComparison.InvariantCultureIgnoreCase)
                     Dim parameterName As String = settingKey(1)
-                    keyValue = ReflectionUtils.GetPropertyValue(parameterName, Settings.SystemSetting).ToString()
+                    keyValue = PSC.Framework.Util.ReflectionUtils.GetPropertyValue(parameterName, Settings.SystemSetting).ToString()
             End Select
 
             Dim template_c As FormatEntity = template.GetTemplate(FormatAreas.VersionFormat, keyValue)

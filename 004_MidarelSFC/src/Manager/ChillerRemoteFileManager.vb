@@ -131,7 +131,7 @@ Namespace Manager
                         Continue For
                     End If
                     param = formatEntity.Value
-                    target(i) = ReflectionUtils.GetPropertyValue(param, Settings.SystemSetting).ToString
+                    target(i) = PSC.Framework.Util.ReflectionUtils.GetPropertyValue(param, Settings.SystemSetting).ToString
                 Next
                 param = String.Format(template.GetTemplateValue(FormatAreas.DirFile, "-1"), target)
 

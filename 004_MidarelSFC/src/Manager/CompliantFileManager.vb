@@ -214,12 +214,12 @@ Namespace Manager
 
 						If serverNo > Settings.SystemSetting.GatewayCount Then
 							If serverNo = 1 AndAlso templateSource.StartsWith("ipaddress", StringComparison.InvariantCultureIgnoreCase) Then
-								lines(i) = Common.Util.ReflectionUtils.GetPropertyValue(templateSource, Settings.ControllerSetting).ToString()
+								lines(i) = PSC.Framework.Util.ReflectionUtils.GetPropertyValue(templateSource, Settings.ControllerSetting).ToString()
 							Else
 								lines(i) = String.Empty
 							End If
 						Else
-							lines(i) = Common.Util.ReflectionUtils.GetPropertyValue(templateSource, Settings.CompliantSetting).ToString()
+							lines(i) = PSC.Framework.Util.ReflectionUtils.GetPropertyValue(templateSource, Settings.CompliantSetting).ToString()
 						End If
 					ElseIf templateSource.StartsWith("levelsetting", StringComparison.InvariantCultureIgnoreCase) Then
 						' "levelsetting" must be tested before "level", because every
@@ -227,14 +227,14 @@ Namespace Manager
 						' chains the first matching prefix wins, so longer prefixes must come
 						' first.
 						templateSource = templateSource.Substring(12)
-						lines(i) = Common.Util.ReflectionUtils.GetPropertyValue(templateSource, Settings.LevelSetting).ToString()
+						lines(i) = PSC.Framework.Util.ReflectionUtils.GetPropertyValue(templateSource, Settings.LevelSetting).ToString()
 					ElseIf templateSource.StartsWith("level", StringComparison.InvariantCultureIgnoreCase) Then
 						templateSource = templateSource.Substring(5)
 						' Only one digit follows "level": "level2Name" reads property Name of
 						' Items(2).
 						Dim levelNo As Integer = Integer.Parse(templateSource.Substring(0, 1))
 						templateSource = templateSource.Substring(1)
-						lines(i) = Common.Util.ReflectionUtils.GetPropertyValue(templateSource, Settings.LevelSetting.Items(levelNo)).ToString()
+						lines(i) = PSC.Framework.Util.ReflectionUtils.GetPropertyValue(templateSource, Settings.LevelSetting.Items(levelNo)).ToString()
 					ElseIf templateSource.StartsWith("system", StringComparison.InvariantCultureIgnoreCase) Then
 						templateSource = templateSource.Substring(6)
 						Dim index As Integer = -1
@@ -525,7 +525,7 @@ Namespace Manager
 						ElseIf templateSource.StartsWith("inratedc", StringComparison.InvariantCultureIgnoreCase) Then
 							lines(i) = "0"
 						Else
-							lines(i) = Common.Util.ReflectionUtils.GetPropertyValue(templateSource, indoor).ToString()
+							lines(i) = PSC.Framework.Util.ReflectionUtils.GetPropertyValue(templateSource, indoor).ToString()
 						End If
 
 						If subSourceLines IsNot Nothing AndAlso subSourceLines.Length > 1 Then
@@ -648,7 +648,7 @@ Namespace Manager
 						ElseIf templateSource.StartsWith("outdoorcapacity", StringComparison.InvariantCultureIgnoreCase) Then
 							templateSource = templateSource.Substring(15)
 							Dim capacity As Midarel.Entity.OutdoorCapacity = EquipmentEntity.GetOutdoorCapacity(outdoor.UnitType, outdoor.CapacityNo)
-							lines(i) = Common.Util.ReflectionUtils.GetPropertyValue(templateSource, capacity).ToString()
+							lines(i) = PSC.Framework.Util.ReflectionUtils.GetPropertyValue(templateSource, capacity).ToString()
 						ElseIf templateSource.StartsWith("countup", StringComparison.InvariantCultureIgnoreCase) Then
 							unitNo += 1
 							lines(i) = unitNo.ToString()
@@ -657,7 +657,7 @@ Namespace Manager
 						ElseIf templateSource.StartsWith("customunittype", StringComparison.InvariantCultureIgnoreCase) Then
 							lines(i) = "0"
 						Else
-							lines(i) = Common.Util.ReflectionUtils.GetPropertyValue(templateSource, outdoor).ToString()
+							lines(i) = PSC.Framework.Util.ReflectionUtils.GetPropertyValue(templateSource, outdoor).ToString()
 						End If
 
 						If subSourceLines IsNot Nothing AndAlso subSourceLines.Length > 1 Then
@@ -753,7 +753,7 @@ Namespace Manager
 						ElseIf templateSource.StartsWith("outdoorcapacity", StringComparison.InvariantCultureIgnoreCase) Then
 							templateSource = templateSource.Substring(15)
 							Dim capacity As Midarel.Entity.OutdoorCapacity = EquipmentEntity.GetOutdoorCapacity(outdoor.UnitType, outdoor.CapacityNo)
-							lines(i) = Common.Util.ReflectionUtils.GetPropertyValue(templateSource, capacity).ToString()
+							lines(i) = PSC.Framework.Util.ReflectionUtils.GetPropertyValue(templateSource, capacity).ToString()
 						ElseIf templateSource.StartsWith("countup", StringComparison.InvariantCultureIgnoreCase) Then
 							unitNo += 1
 							lines(i) = unitNo.ToString()
@@ -782,7 +782,7 @@ Namespace Manager
 								End If
 							Next
 						Else
-							lines(i) = Common.Util.ReflectionUtils.GetPropertyValue(templateSource, outdoor).ToString()
+							lines(i) = PSC.Framework.Util.ReflectionUtils.GetPropertyValue(templateSource, outdoor).ToString()
 						End If
 
 						If subSourceLines IsNot Nothing AndAlso subSourceLines.Length > 1 Then
@@ -1035,7 +1035,7 @@ Namespace Manager
 							ElseIf templateSource.StartsWith("unitserialno", StringComparison.InvariantCultureIgnoreCase) Then
 								lines(i) = indoor.ModelID.ToString()
 							Else
-								lines(i) = Common.Util.ReflectionUtils.GetPropertyValue(templateSource, indoor).ToString()
+								lines(i) = PSC.Framework.Util.ReflectionUtils.GetPropertyValue(templateSource, indoor).ToString()
 							End If
 
 							If subSourceLines IsNot Nothing AndAlso subSourceLines.Length > 1 Then
@@ -1069,7 +1069,7 @@ Namespace Manager
 							End If
 							' In the owner branch every source is read as a property name. There
 							' is no "const" or empty handling here.
-							lines(i) = Common.Util.ReflectionUtils.GetPropertyValue(templateSource, owner).ToString()
+							lines(i) = PSC.Framework.Util.ReflectionUtils.GetPropertyValue(templateSource, owner).ToString()
 
 							If subSourceLines IsNot Nothing AndAlso subSourceLines.Length > 1 Then
 								ManufactureParameter(subSourceLines(1), lines(i), templateFormat.SubValue)
@@ -1158,9 +1158,9 @@ Namespace Manager
 					ElseIf templateSource.StartsWith("const", StringComparison.InvariantCultureIgnoreCase) Then
 						lines(i) = templateSource.Substring(5)
 					ElseIf templateSource.StartsWith("no", StringComparison.InvariantCultureIgnoreCase) Then
-						lines(i) = Common.Util.ReflectionUtils.GetPropertyValue(templateSource, model).ToString()
+						lines(i) = PSC.Framework.Util.ReflectionUtils.GetPropertyValue(templateSource, model).ToString()
 					ElseIf templateSource.StartsWith("information", StringComparison.InvariantCultureIgnoreCase) Then
-						lines(i) = Common.Util.ReflectionUtils.GetPropertyValue(templateSource, model).ToString()
+						lines(i) = PSC.Framework.Util.ReflectionUtils.GetPropertyValue(templateSource, model).ToString()
 					End If
 
 					If subSourceLines IsNot Nothing AndAlso subSourceLines.Length > 1 Then
@@ -1222,7 +1222,7 @@ Namespace Manager
 			Select Case sourceName(0).Equals("SYSTEM", StringComparison.InvariantCultureIgnoreCase)
 				Case True
 					Dim propName As String = sourceName(1)
-					propValue = Common.Util.ReflectionUtils.GetPropertyValue(propName, Settings.SystemSetting).ToString()
+					propValue = PSC.Framework.Util.ReflectionUtils.GetPropertyValue(propName, Settings.SystemSetting).ToString()
 			End Select
 
 			' The template encoding is used as given here. Unlike the .def writers, UTF-8 is not

@@ -156,7 +156,7 @@ Public Class MultiRemoteFileManager
                 splitData = format.Value
 
                 ' A Nothing property value throws NullReferenceException at ToString.
-                data(i) = Midarel.Common.Util.ReflectionUtils.GetPropertyValue(splitData, Me.Settings.SystemSetting).ToString()
+                data(i) = PSC.Framework.Util.ReflectionUtils.GetPropertyValue(splitData, Me.Settings.SystemSetting).ToString()
             Next
             Dim result As String
             result = String.Format(template.GetTemplateValue(FormatAreas.OBJECT_AREA, "-1"), data)
@@ -238,7 +238,7 @@ Public Class MultiRemoteFileManager
                     parameter(i) = splitString(index + 1)
                 Case splitString(index).Equals("SYSTEM", StringComparison.InvariantCultureIgnoreCase)
                     Dim systemProperty As String : systemProperty = splitString(index + 1)
-                    parameter(i) = Midarel.Common.Util.ReflectionUtils.GetPropertyValue(systemProperty, Me.Settings.SystemSetting).ToString()
+                    parameter(i) = PSC.Framework.Util.ReflectionUtils.GetPropertyValue(systemProperty, Me.Settings.SystemSetting).ToString()
             End Select
             If format.IsBehave Then
                 Me.ManufactureParameter(format.Behavior, parameter(i), format.SubValue)
@@ -359,7 +359,7 @@ Public Class MultiRemoteFileManager
                 Case Else
                     Dim information As Integer
                     ' CInt throws InvalidCastException if the property value is not numeric.
-                    information = CInt(Midarel.Common.Util.ReflectionUtils.GetPropertyValue(splitData, outdoor))
+                    information = CInt(PSC.Framework.Util.ReflectionUtils.GetPropertyValue(splitData, outdoor))
                     dataObject(index) = String.Format(format.SubValue(0), information)
             End Select
 
@@ -404,7 +404,7 @@ Public Class MultiRemoteFileManager
                     dataObject(index) = Me.GetSelectUnitType(format.SubValue, Nothing, indoor)
                 Case Else
                     Dim information As Integer
-                    information = CInt(Midarel.Common.Util.ReflectionUtils.GetPropertyValue(splitData, indoor))
+                    information = CInt(PSC.Framework.Util.ReflectionUtils.GetPropertyValue(splitData, indoor))
                     dataObject(index) = String.Format(format.SubValue(0), information)
             End Select
 

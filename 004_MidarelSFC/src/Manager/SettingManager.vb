@@ -1,3 +1,4 @@
+Imports Midarel.Entity
 Namespace Manager
     Public Class SettingManager
         ''' <summary>

@@ -366,12 +366,12 @@ Namespace Manager
                         setParameter = setParameter.Substring(1)
                         If serverNo > Me.Settings.SystemSetting.GatewayCount Then
                             If serverNo = 1 AndAlso setParameter.StartsWith("ipaddress", StringComparison.InvariantCultureIgnoreCase) Then
-                                parameters(splitIndex) = CType(ReflectionUtils.GetPropertyValue(setParameter, Me.Settings.ControllerSetting), Object).ToString
+                                parameters(splitIndex) = CType(PSC.Framework.Util.ReflectionUtils.GetPropertyValue(setParameter, Me.Settings.ControllerSetting), Object).ToString
                             Else
                                 parameters(splitIndex) = String.Empty
                             End If
                         Else
-                            parameters(splitIndex) = CType(ReflectionUtils.GetPropertyValue(setParameter, Me.Settings.IntelligentServerSettings(serverNo - 1)), Object).ToString
+                            parameters(splitIndex) = CType(PSC.Framework.Util.ReflectionUtils.GetPropertyValue(setParameter, Me.Settings.IntelligentServerSettings(serverNo - 1)), Object).ToString
                         End If
 
 
@@ -380,7 +380,7 @@ Namespace Manager
                         ' "levelsettingX" reads property X of LevelSetting. Example:
                         ' "levelsettingmaxnumber" reads "maxnumber".
                         setParameter = setParameter.Substring(12)
-                        parameters(splitIndex) = CType(ReflectionUtils.GetPropertyValue(setParameter, Me.Settings.LevelSetting), Object).ToString
+                        parameters(splitIndex) = CType(PSC.Framework.Util.ReflectionUtils.GetPropertyValue(setParameter, Me.Settings.LevelSetting), Object).ToString
 
                     ElseIf setParameter.StartsWith("levelname", StringComparison.InvariantCultureIgnoreCase) Then
 
@@ -403,7 +403,7 @@ Namespace Manager
                         setParameter = setParameter.Substring(5)
                         Dim levelNo As Integer = Integer.Parse(setParameter.Substring(0, 1))
                         setParameter = setParameter.Substring(1)
-                        parameters(splitIndex) = CType(ReflectionUtils.GetPropertyValue(setParameter, Me.Settings.LevelSetting.Items(levelNo)), Object).ToString
+                        parameters(splitIndex) = CType(PSC.Framework.Util.ReflectionUtils.GetPropertyValue(setParameter, Me.Settings.LevelSetting.Items(levelNo)), Object).ToString
 
                     ElseIf setParameter.StartsWith("system", StringComparison.InvariantCultureIgnoreCase) Then  'systemsetting
 
@@ -626,7 +626,7 @@ Namespace Manager
                                 ' or unreadable value writes 0.
                                 parameters(splitIndex) = "0"
                                 Dim parentID As Integer
-                                If Integer.TryParse(CType(ReflectionUtils.GetPropertyValue(setParameter, indoor), Object).ToString, parentID) Then
+                                If Integer.TryParse(CType(PSC.Framework.Util.ReflectionUtils.GetPropertyValue(setParameter, indoor), Object).ToString, parentID) Then
                                     If parentID = 0 Then parameters(splitIndex) = "1"
                                 End If
                             ElseIf setParameter.StartsWith("indoormodel", StringComparison.InvariantCultureIgnoreCase) Then
@@ -808,7 +808,7 @@ Namespace Manager
                                 parameters(splitIndex) = 0.ToString
 
                             Else
-                                parameters(splitIndex) = CType(ReflectionUtils.GetPropertyValue(setParameter, indoor), Object).ToString
+                                parameters(splitIndex) = CType(PSC.Framework.Util.ReflectionUtils.GetPropertyValue(setParameter, indoor), Object).ToString
                             End If
 
                             If Not manufactureParameters Is Nothing AndAlso manufactureParameters.Length > 1 Then
@@ -952,7 +952,7 @@ Namespace Manager
                             ElseIf setParameter.StartsWith("serverno", StringComparison.InvariantCultureIgnoreCase) Then
                                 parameters(splitIndex) = 1.ToString
                             Else
-                                parameters(splitIndex) = CType(ReflectionUtils.GetPropertyValue(setParameter, outdoor), Object).ToString
+                                parameters(splitIndex) = CType(PSC.Framework.Util.ReflectionUtils.GetPropertyValue(setParameter, outdoor), Object).ToString
                             End If
                             If Not manufactureParameters Is Nothing AndAlso manufactureParameters.Length > 1 Then
                                 Me.ManufactureParameter(manufactureParameters(1), parameters(splitIndex), formatEntity.SubValue)
@@ -1080,7 +1080,7 @@ Namespace Manager
                                     End If
                                 Next
                             Else
-                                parameters(splitIndex) = CType(ReflectionUtils.GetPropertyValue(setParameter, outdoor), Object).ToString
+                                parameters(splitIndex) = CType(PSC.Framework.Util.ReflectionUtils.GetPropertyValue(setParameter, outdoor), Object).ToString
                             End If
                             If Not manufactureParameters Is Nothing AndAlso manufactureParameters.Length > 1 Then
                                 Me.ManufactureParameter(manufactureParameters(1), parameters(splitIndex), formatEntity.SubValue)
@@ -1395,7 +1395,7 @@ Namespace Manager
                                     ' unitserialno writes ModelID.
                                     parameters(splitIndex) = indoor.ModelID.ToString
                                 Else
-                                    parameters(splitIndex) = CType(ReflectionUtils.GetPropertyValue(setParameter, indoor), Object).ToString
+                                    parameters(splitIndex) = CType(PSC.Framework.Util.ReflectionUtils.GetPropertyValue(setParameter, indoor), Object).ToString
                                 End If
 
                                 If Not manufactureParameters Is Nothing AndAlso manufactureParameters.Length > 1 Then
@@ -1432,7 +1432,7 @@ Namespace Manager
 
                             ' Demand bodies have no const or empty handling; every Line value must
                             ' be a DemandEntity property name.
-                            parameters(splitIndex) = CType(ReflectionUtils.GetPropertyValue(setParameter, demand), Object).ToString
+                            parameters(splitIndex) = CType(PSC.Framework.Util.ReflectionUtils.GetPropertyValue(setParameter, demand), Object).ToString
                             If Not manufactureParameters Is Nothing AndAlso manufactureParameters.Length > 1 Then
                                 Me.ManufactureParameter(manufactureParameters(1), parameters(splitIndex), formatEntity.SubValue)
                                 If String.Equals(manufactureParameters(1).ToLowerInvariant(), "format") Then
@@ -1503,9 +1503,9 @@ Namespace Manager
                     ElseIf setParameter.StartsWith("const", StringComparison.InvariantCultureIgnoreCase) Then
                         parameters(splitIndex) = setParameter.Substring(5)
                     ElseIf setParameter.StartsWith("no", StringComparison.InvariantCultureIgnoreCase) Then
-                        parameters(splitIndex) = CType(ReflectionUtils.GetPropertyValue(setParameter, defNo), Object).ToString
+                        parameters(splitIndex) = CType(PSC.Framework.Util.ReflectionUtils.GetPropertyValue(setParameter, defNo), Object).ToString
                     ElseIf setParameter.StartsWith("information", StringComparison.InvariantCultureIgnoreCase) Then
-                        parameters(splitIndex) = CType(ReflectionUtils.GetPropertyValue(setParameter, defNo), Object).ToString
+                        parameters(splitIndex) = CType(PSC.Framework.Util.ReflectionUtils.GetPropertyValue(setParameter, defNo), Object).ToString
 
                     End If
                     If Not manufactureParameters Is Nothing AndAlso manufactureParameters.Length > 1 Then
@@ -1981,7 +1981,7 @@ Namespace Manager
             If Not conditions Is Nothing Then
                 If conditions(0).Equals("SYSTEM", StringComparison.InvariantCultureIgnoreCase) Then
                     Dim controllerProperty As String = conditions(1)
-                    controlPropertyValue = CType(ReflectionUtils.GetPropertyValue(controllerProperty, Me.Settings.SystemSetting), Object).ToString()
+                    controlPropertyValue = CType(PSC.Framework.Util.ReflectionUtils.GetPropertyValue(controllerProperty, Me.Settings.SystemSetting), Object).ToString()
                 End If
 
             End If

@@ -695,7 +695,7 @@ Namespace Manager
         ''' <param name="entity">値を取得するエンティティ</param>
         ''' <returns></returns>
         Private Function GetPropertyValueWithFormat(ByVal name As String, ByVal entity As Object, ByVal subValue As List(Of String)) As String
-            Dim value As Object = Common.Util.ReflectionUtils.GetPropertyValue(name, entity)
+            Dim value As Object = PSC.Framework.Util.ReflectionUtils.GetPropertyValue(name, entity)
 
             Dim format = "{0}"
             ' A sub-value is used as the format only if it contains "{0". For example, "{0:D3}"

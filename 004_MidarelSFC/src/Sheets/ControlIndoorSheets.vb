@@ -35,8 +35,8 @@ Namespace Sheets
         ''' <summary>
         ''' IndoorSettingにアクセスする際のプロパティです。
         ''' </summary>
-        Private Property InputCollection(ByVal indoor As Entity.IndoorSetting) As Entity.ControlInputCollection
-            Set(ByVal value As Entity.ControlInputCollection)
+        Private Property InputCollection(ByVal indoor As Midarel.Entity.IndoorSetting) As Midarel.Entity.ControlInputCollection
+            Set(ByVal value As Midarel.Entity.ControlInputCollection)
                 Select Case _sheetType
                     Case ControlSheetTypes.Demand
                         indoor.ControlLink.Demand = value
@@ -86,7 +86,7 @@ Namespace Sheets
 
             For Row As Integer = 0 To Settings.ZoneSetting.GetIndoorList().Count - 1
 
-                Dim indoor As Entity.IndoorSetting = Settings.ZoneSetting.GetIndoorList()(Row)
+                Dim indoor As Midarel.Entity.IndoorSetting = Settings.ZoneSetting.GetIndoorList()(Row)
                 ' Only units with ParentID 0 get a row. Others are not shown.
                 If indoor.ParentID = 0 Then
 
@@ -106,7 +106,7 @@ Namespace Sheets
                         .SetValue(4, r.Index, indoor.UnitName)
 
                         'ソート用(そのまま代入するとEntityが参照を参照してしまう)
-                        Dim targetInputCollection As New Entity.ControlInputCollection
+                        Dim targetInputCollection As New Midarel.Entity.ControlInputCollection
                         ' Each cell's Tag is set to the exact entity placed in
                         ' targetInputCollection, and that collection then becomes the unit's
                         ' stored collection. ChangeControlSetting depends on this, because it
@@ -114,21 +114,21 @@ Namespace Sheets
                         ' matching column are left out and dropped.
                         For Column As Integer = 5 To .MaxColumns - 1
 
-                            Dim columnEntity As Entity.ControlInputEntity = CType(Sheets.Columns(Column).Tag, Entity.ControlInputEntity)
+                            Dim columnEntity As Midarel.Entity.ControlInputEntity = CType(Sheets.Columns(Column).Tag, Midarel.Entity.ControlInputEntity)
                             If columnEntity Is Nothing Then
 
                                 .SetValue(Column, r.Index, ControlInputSettingTypes.None)
                                 Continue For
                             End If
 
-                            Dim input As Entity.ControlInputEntity = Me.InputCollection(indoor).GetEntity(columnEntity)
+                            Dim input As Midarel.Entity.ControlInputEntity = Me.InputCollection(indoor).GetEntity(columnEntity)
 
                             If input Is Nothing Then
 
                                 ' If the unit has no entry for this signal, it gets a clone of the
                                 ' column template at level None. Cloning keeps every row from
                                 ' sharing the column's Tag instance.
-                                Dim l As Entity.ControlInputEntity = columnEntity.Clone()
+                                Dim l As Midarel.Entity.ControlInputEntity = columnEntity.Clone()
                                 .SetValue(Column, r.Index, ControlInputSettingTypes.None)
                                 Sheets(Column, r.Index).Tag = l
                                 targetInputCollection.Add(l)
@@ -163,7 +163,7 @@ Namespace Sheets
             '各列に対しての補正処理
             For Column As Integer = 0 To Sheets.MaxColumns - 1
                 '出力番号があるか
-                If Not TypeOf Sheets.Columns(Column).Tag Is Entity.ControlInputEntity Then
+                If Not TypeOf Sheets.Columns(Column).Tag Is Midarel.Entity.ControlInputEntity Then
 
                     Continue For
                 End If
@@ -218,7 +218,7 @@ Namespace Sheets
             Sheets.MaxColumns = 6
             Dim targetColumn As Integer = 5
 
-            Dim server As Entity.ServerSetting = Nothing
+            Dim server As Midarel.Entity.ServerSetting = Nothing
             Select Case Settings.SystemType
                 ' This system type takes its IO from the second server entry. All other types use
                 ' the first.
@@ -230,12 +230,12 @@ Namespace Sheets
 
             For i As Integer = 0 To server.DigitalIOCount - 1 Step 1
 
-                Dim io As Entity.RelayInterface = server.DigitalIOInterface(i)
+                Dim io As Midarel.Entity.RelayInterface = server.DigitalIOInterface(i)
                 ' The channel number is counted from 1 within each interface and counts every
                 ' channel, not only matching ones. For example, if the 3rd and 5th channels match,
                 ' their ChannelNo values are 3 and 5.
                 Dim digitalNo As Integer = 0
-                For Each channel As Entity.Channel In io.Channels
+                For Each channel As Midarel.Entity.Channel In io.Channels
 
                     digitalNo += 1
 
@@ -246,7 +246,7 @@ Namespace Sheets
                         Sheets.ColumnHeaders(targetColumn, 1).Caption = channel.Name
                         Dim c As Column = Sheets.Columns(targetColumn)
 
-                        Dim inputEntity As New Entity.ControlInputEntity
+                        Dim inputEntity As New Midarel.Entity.ControlInputEntity
                         inputEntity.InputType = ControlInputTypes.Digital
                         inputEntity.ServerNo = server.No
                         inputEntity.InterfaceIndexNo = i
@@ -260,7 +260,7 @@ Namespace Sheets
 
             ' Link signals are added after all digital columns, so they appear to the right of
             ' them.
-            For Each item As Entity.ControlLinkEntity In Settings.ControlCommunicationSetting.Links
+            For Each item As Midarel.Entity.ControlLinkEntity In Settings.ControlCommunicationSetting.Links
 
                 If item.IOFunction = sheetType Then
 
@@ -268,7 +268,7 @@ Namespace Sheets
                     Sheets.ColumnHeaders(targetColumn, 1).Caption = item.SignalName
                     Dim c As Column = Sheets.Columns(targetColumn)
 
-                    Dim inputEntity As New Entity.ControlInputEntity
+                    Dim inputEntity As New Midarel.Entity.ControlInputEntity
                     inputEntity.InputType = ControlInputTypes.Link
                     inputEntity.LinkNo = item.No
                     c.Tag = inputEntity
@@ -327,12 +327,12 @@ Namespace Sheets
 
                             ' Placeholder cells carry no entity and are skipped, so no level is
                             ' written to them.
-                            If Not TypeOf Sheets(Column, Row).Tag Is Entity.ControlInputEntity Then
+                            If Not TypeOf Sheets(Column, Row).Tag Is Midarel.Entity.ControlInputEntity Then
 
                                 Continue For
                             End If
 
-                            Dim backInputEntity As Entity.ControlInputEntity = CType(Sheets(Column, Row).Tag, Entity.ControlInputEntity)
+                            Dim backInputEntity As Midarel.Entity.ControlInputEntity = CType(Sheets(Column, Row).Tag, Midarel.Entity.ControlInputEntity)
                             Sheets.SetValue(Column, Row, setValue)
                             ' Updating the Tag entity changes the unit's stored collection
                             ' directly, as well as the cell.

@@ -3,7 +3,7 @@ Namespace Sheets
     Public Class ControlModeSheets
         Inherits AbstractSheets
 
-        Public Sub New(ByVal sheets As UI.Forms.Control.SettingSheet, ByVal settings As Entity.Settings)
+        Public Sub New(ByVal sheets As UI.Forms.Control.SettingSheet, ByVal settings As Midarel.Entity.Settings)
             MyBase.New(sheets, settings)
         End Sub
 
@@ -16,7 +16,7 @@ Namespace Sheets
 
                 ' set values
                 For i As Integer = 0 To Settings.ZoneSetting.GetIndoorList.Count - 1
-                    Dim indoor As Entity.IndoorSetting = Settings.ZoneSetting.GetIndoorList()(i)
+                    Dim indoor As Midarel.Entity.IndoorSetting = Settings.ZoneSetting.GetIndoorList()(i)
                     ' Only units with ParentID 0 get a row. Child units are never listed and never
                     ' edited here.
                     If indoor.ParentID = 0 Then
@@ -71,7 +71,7 @@ Namespace Sheets
             End Try
         End Sub
 
-        Private Sub SetEnabledCells(ByVal rowIndex As Integer, ByVal indoor As Entity.IndoorSetting)
+        Private Sub SetEnabledCells(ByVal rowIndex As Integer, ByVal indoor As Midarel.Entity.IndoorSetting)
             Dim unableAirCapacityColumnList As New List(Of ControlModeSettingColumns)
             Select Case Me.Settings.ServerType
                 Case ServerTypes.Mini_VRF
@@ -153,7 +153,7 @@ Namespace Sheets
         End Sub
 
         Public Sub GetChangedValue(ByVal position As GrapeCity.Win.ElTabelleSheet.Position)
-            Dim indoor As Entity.IndoorSetting = TryCast(Me.Sheets.Rows(position.Row).Tag, Entity.IndoorSetting)
+            Dim indoor As Midarel.Entity.IndoorSetting = TryCast(Me.Sheets.Rows(position.Row).Tag, Midarel.Entity.IndoorSetting)
             Dim value As Object = Me.Sheets.GetValue(position)
 
             Select Case position.Column
@@ -192,9 +192,9 @@ Namespace Sheets
         ''' </summary>
         Public Sub ChangeInitializeTemperature()
             For i As Integer = 0 To Me.Sheets.MaxRows - 1
-                Dim indoor As Entity.IndoorSetting = TryCast(Me.Sheets.Rows(i).Tag, Entity.IndoorSetting)
+                Dim indoor As Midarel.Entity.IndoorSetting = TryCast(Me.Sheets.Rows(i).Tag, Midarel.Entity.IndoorSetting)
 
-                Dim controlModeSettingEntity As New Entity.ControlModeEntity
+                Dim controlModeSettingEntity As New Midarel.Entity.ControlModeEntity
                 ' For any unit other than Celsius or Fahrenheit, the limits come from a freshly
                 ' constructed ControlModeEntity.
                 Select Case MyBase.Settings.SystemSetting.TemperatureUnit
@@ -231,7 +231,7 @@ Namespace Sheets
                 Me.SetMaxValue(11, maxValue)
 
                 For i As Integer = 0 To Me.Sheets.MaxRows - 1
-                    Dim indoor As Entity.IndoorSetting = TryCast(Me.Sheets.Rows(i).Tag, Entity.IndoorSetting)
+                    Dim indoor As Midarel.Entity.IndoorSetting = TryCast(Me.Sheets.Rows(i).Tag, Midarel.Entity.IndoorSetting)
                     Me.Sheets.SetValue(10, i, indoor.ControlLink.Mode.TemperatureMIN)
                     Me.Sheets.SetValue(11, i, indoor.ControlLink.Mode.TemperatureMAX)
                 Next

@@ -48,15 +48,15 @@ Namespace Sheets
                     .SetValue(4, i, outdoorSetting.UnitName)
 
                     Dim collumn As Integer
-                    Dim demandAlarmColumn As Entity.DemandAlarmEntity
-                    Dim demandAlarmValue As Entity.DemandAlarmEntity
-                    Dim newEntity As Entity.DemandAlarmEntity
+                    Dim demandAlarmColumn As Midarel.Entity.DemandAlarmEntity
+                    Dim demandAlarmValue As Midarel.Entity.DemandAlarmEntity
+                    Dim newEntity As Midarel.Entity.DemandAlarmEntity
 
-                    Dim newDemandAlarmSetting As New Entity.DemandAlarmCollection
+                    Dim newDemandAlarmSetting As New Midarel.Entity.DemandAlarmCollection
 
                     For collumn = 5 To .MaxColumns - 1
 
-                        demandAlarmColumn = CType(Me.Sheets.Columns.Item(collumn).Tag, Entity.DemandAlarmEntity)
+                        demandAlarmColumn = CType(Me.Sheets.Columns.Item(collumn).Tag, Midarel.Entity.DemandAlarmEntity)
 
                         ' An untagged column is the "-" placeholder, so its cells get None and no
                         ' entity tag.
@@ -151,7 +151,7 @@ Namespace Sheets
 
                                     Dim columnHeader As GrapeCity.Win.ElTabelleSheet.Column = Me.Sheets.Columns(column)
 
-                                    Dim demandAlarmEntity As New Entity.DemandAlarmEntity
+                                    Dim demandAlarmEntity As New Midarel.Entity.DemandAlarmEntity
                                     ' ServerNo -1 marks the controller's built-in I/O, whose
                                     ' columns come before the server's.
                                     demandAlarmEntity.ServerNo = -1
@@ -194,7 +194,7 @@ Namespace Sheets
 
                         Dim columnHeader As GrapeCity.Win.ElTabelleSheet.Column = Me.Sheets.Columns(column)
 
-                        Dim demandAlarmEntity As New Entity.DemandAlarmEntity
+                        Dim demandAlarmEntity As New Midarel.Entity.DemandAlarmEntity
                         demandAlarmEntity.ServerNo = serverSetting.No
                         demandAlarmEntity.InterfaceNo = index
                         demandAlarmEntity.ChannelNo = demandAlarmChannelCount
@@ -261,7 +261,7 @@ Namespace Sheets
                 Dim range As GrapeCity.Win.ElTabelleSheet.Range
                 Dim column As Integer
                 Dim row As Integer
-                Dim demandAlarmEntity As Entity.DemandAlarmEntity
+                Dim demandAlarmEntity As Midarel.Entity.DemandAlarmEntity
 
                 For Each range In Me.Sheets.GetSelection
                     For column = range.LeftColumn To range.RightColumn
@@ -274,7 +274,7 @@ Namespace Sheets
                             Else
                                 For row = range.TopRow To range.BottomRow
                                     Me.Sheets.SetValue(column, row, selectValue)
-                                    demandAlarmEntity = CType(Me.Sheets.Item(column, row).Tag, Entity.DemandAlarmEntity)
+                                    demandAlarmEntity = CType(Me.Sheets.Item(column, row).Tag, Midarel.Entity.DemandAlarmEntity)
                                     If demandAlarmEntity Is Nothing Then Continue For
 
                                     demandAlarmEntity.DemandAlarm = selectValue

@@ -253,7 +253,7 @@ Namespace Sheets
 				' I/O套件
 				For i As Integer = 0 To Settings.SystemSetting.IOKitCount - 1
 
-					Dim iok As Entity.IOKitInterface = Settings.IOKitSettings(i)
+					Dim iok As Midarel.Entity.IOKitInterface = Settings.IOKitSettings(i)
 
 					' HAVE_DI kits show 8 input rows (block rows 0–7) and 8 output rows (16–23).
 					' Any other kit type shows block rows 0–15, matching the one-to-one mapping in
@@ -508,7 +508,7 @@ Namespace Sheets
 				' I/O套件
 				For i As Integer = 0 To Settings.SystemSetting.IOKitCount - 1
 
-					Dim iok As Entity.IOKitInterface = Settings.IOKitSettings(i)
+					Dim iok As Midarel.Entity.IOKitInterface = Settings.IOKitSettings(i)
 
 					For c As Integer = 0 To iok.Channels.Length - 1
 						Dim row As Row
@@ -997,7 +997,7 @@ Namespace Sheets
 				' I/O套件
 				For i As Integer = 0 To Settings.SystemSetting.IOKitCount - 1
 
-					Dim iok As Entity.IOKitInterface = Settings.IOKitSettings(i)
+					Dim iok As Midarel.Entity.IOKitInterface = Settings.IOKitSettings(i)
 
 					For c As Integer = 0 To iok.Channels.Length - 1
 						Dim row As Row
@@ -1122,7 +1122,7 @@ Namespace Sheets
 								End If
 							Next
 						Next
-						For Each iok As Entity.IOKitInterface In Settings.IOKitSettings
+						For Each iok As Midarel.Entity.IOKitInterface In Settings.IOKitSettings
 							For Each channel As Channel In iok.Channels
 								If channel.IOFunction = IOFunctions.FaultSignalOutput Then
 									count += 1
@@ -1158,7 +1158,7 @@ Namespace Sheets
 					Next
 
 					' 数字I/O
-					For Each ioKitInterface As Entity.IOKitInterface In Settings.IOKitSettings
+					For Each ioKitInterface As Midarel.Entity.IOKitInterface In Settings.IOKitSettings
 						For Each channel As Channel In ioKitInterface.Channels
 							If channel.IOFunction = IOFunctions.FaultSignalOutput Then
 								count += 1
@@ -1223,7 +1223,7 @@ Namespace Sheets
 			End If
 
 			Dim outChannel As Channel
-			outChannel = CType(Sheets.Rows(rowIndex).Tag, Entity.Channel)
+			outChannel = CType(Sheets.Rows(rowIndex).Tag, Midarel.Entity.Channel)
 
 			Dim outServerSetting As Integer = -1
 			Dim outInterfaceSetting As Integer = -1
@@ -1575,7 +1575,7 @@ Namespace Sheets
 				' Every visible row is cast and read with no null check, so SetValue must have
 				' tagged all visible rows first. The first visible row whose function is already
 				' used by a control link raises InadequateInputException at column 0 of that row.
-				channel = CType(Sheets.Rows(i).Tag, Entity.Channel)
+				channel = CType(Sheets.Rows(i).Tag, Midarel.Entity.Channel)
 
 				If functions.Contains(channel.IOFunction) Then
 					Throw New InadequateInputException(Me.GetMessage(MessageID.M216), Me.Sheets, 0, i)
@@ -1926,7 +1926,7 @@ Namespace Sheets
 					Return
 				End If
 
-				channel = CType(Sheets.Rows(row).Tag, Entity.Channel)
+				channel = CType(Sheets.Rows(row).Tag, Midarel.Entity.Channel)
 
 				Me.Sheets.BeginOperation()
 				Me.Sheets.Reentrant = False

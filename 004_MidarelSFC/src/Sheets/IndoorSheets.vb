@@ -180,7 +180,7 @@ Namespace Sheets
                     'Unit Nameの自動変更
                     If Not String.IsNullOrEmpty(newIndoor.UnitName) AndAlso _
                        NumberUtils.IsNumeric(newIndoor.UnitName.Substring(newIndoor.UnitName.Length - 1, 1)) Then
-                        Me.Sheets.SetValue(ElementIndex.UnitName, addPosition.Row, Midarel.Common.Util.StringUtils.IncrementString(newIndoor.UnitName))
+                        Me.Sheets.SetValue(ElementIndex.UnitName, addPosition.Row, PSC.Framework.Util.StringUtils.IncrementString(newIndoor.UnitName))
                     End If
 
 

@@ -114,7 +114,7 @@ Namespace Sheets
         ''' <remarks>Ver.2.4.0.7 追加 BR-03</remarks>
         Private ReadOnly WifiControlHiddenCols As Integer() = {0, 5, 6, 7, 8}
 
-        Public Sub New(ByVal sheets As UI.Forms.Control.SettingSheet, ByVal settings As Entity.Settings)
+        Public Sub New(ByVal sheets As UI.Forms.Control.SettingSheet, ByVal settings As Midarel.Entity.Settings)
             MyBase.New(sheets, settings)
         End Sub
 
@@ -197,7 +197,7 @@ Namespace Sheets
 
                     Dim i As Integer
                     For i = 0 To Me.Settings.IntelligentServerSettings.Length - 1
-                        Dim server As Entity.ServerSetting = Me.Settings.IntelligentServerSettings(i)
+                        Dim server As Midarel.Entity.ServerSetting = Me.Settings.IntelligentServerSettings(i)
                         ' Server i takes the caption of row 10 + i, so i = 0 reads row 10
                         ' (LocalServerDisplayStartRow). The Local Server rows 10 to 13 line up
                         ' with at most four entries.
@@ -217,7 +217,7 @@ Namespace Sheets
                 Case SystemTypes.IntegrationServer
                     Dim i As Integer
                     For i = 0 To Me.Settings.ServerSettings.Count - 1
-                        Dim server As Entity.ServerSetting = Me.Settings.ServerSettings(i)
+                        Dim server As Midarel.Entity.ServerSetting = Me.Settings.ServerSettings(i)
                         server.MasterName = Me.sheets.RowHeaders(ServerDisplayRow, i).Caption
                     Next
 
@@ -225,27 +225,27 @@ Namespace Sheets
                 Case SystemTypes.BACnet
                     Dim i As Integer
                     For i = 0 To Me.Settings.ServerSettings.Count - 1
-                        Dim server As Entity.ServerSetting = Me.Settings.ServerSettings(i)
+                        Dim server As Midarel.Entity.ServerSetting = Me.Settings.ServerSettings(i)
                         server.MasterName = Me.sheets.RowHeaders(ServerDisplayRow, i).Caption
                     Next
                     'ChillerRemote
                 Case SystemTypes.ChillerRemote
                     Dim i As Integer
                     For i = 0 To Me.Settings.ServerSettings.Count - 1
-                        Dim server As Entity.ServerSetting = Me.Settings.ServerSettings(i)
+                        Dim server As Midarel.Entity.ServerSetting = Me.Settings.ServerSettings(i)
                         server.MasterName = Me.sheets.RowHeaders(ServerDisplayRow, i).Caption
                     Next
                     'MultiRemote
                 Case SystemTypes.MultiRemote
                     Dim i As Integer
                     For i = 0 To Me.Settings.ServerSettings.Count - 1
-                        Dim server As Entity.ServerSetting = Me.Settings.ServerSettings(i)
+                        Dim server As Midarel.Entity.ServerSetting = Me.Settings.ServerSettings(i)
                         server.MasterName = Me.sheets.RowHeaders(ServerDisplayRow, i).Caption
                     Next
                 Case Else
                     Dim i As Integer
                     For i = 0 To Me.Settings.ServerSettings.Count - 1
-                        Dim server As Entity.ServerSetting = Me.Settings.ServerSettings(i)
+                        Dim server As Midarel.Entity.ServerSetting = Me.Settings.ServerSettings(i)
                         server.MasterName = Me.sheets.RowHeaders(ServerDisplayRow, i).Caption
                     Next
             End Select
@@ -298,7 +298,7 @@ Namespace Sheets
 
                     row = Me.sheets.Rows(count)
 
-                    Dim server As Entity.ServerSetting = Me.Settings.ServerSettings(count - Me.GetStartRowPosition())
+                    Dim server As Midarel.Entity.ServerSetting = Me.Settings.ServerSettings(count - Me.GetStartRowPosition())
                     ' The entity is kept on the row it was written to.
                     row.Tag = server
 

@@ -905,9 +905,9 @@ Public Class ZoneNameSheets
 
         ' Increments repeatedly until the name matches none of the same kind. Names of the other
         ' kinds are not checked.
-        Dim newZoneName As String = StringUtils.IncrementString(name)
+        Dim newZoneName As String = PSC.Framework.Util.StringUtils.IncrementString(name)
         Do While nowList.Contains(newZoneName)
-            newZoneName = StringUtils.IncrementString(newZoneName)
+            newZoneName = PSC.Framework.Util.StringUtils.IncrementString(newZoneName)
         Loop
         Return newZoneName
     End Function

@@ -7,7 +7,7 @@ Public Class AppUtility
     ''' Returns whatever Common.Util.AppUtils reports, with no caching or change.
     ''' </summary>
     Public Shared Function GetAllUsersAppDataPath() As String
-        Return Common.Util.AppUtils.GetAllUsersAppDataPath()
+        Return PSC.Framework.Util.AppUtils.GetAllUsersAppDataPath()
 
     End Function
 End Class

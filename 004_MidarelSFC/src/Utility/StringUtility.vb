@@ -44,7 +44,7 @@ Namespace Utility
 
                 '共通ライブラリのロジックレベル
                 '上記のシステムは文字列中に改行コードはない
-                If Not (Midarel.Common.Util.StringUtils.HasExclusionCharacter(exclusionString, value) _
+                If Not (PSC.Framework.Util.StringUtils.HasExclusionCharacter(exclusionString, value) _
                        OrElse value.Contains(CheckNewLineString)) Then
                     Return False
                 End If
@@ -55,7 +55,7 @@ Namespace Utility
                      OrElse system = SystemTypes.WaterTemperature Then
 
                 '共通ライブラリのロジックレベル
-                If Midarel.Common.Util.StringUtils.HasExclusionCharacter(exclusionString, value) Then
+                If PSC.Framework.Util.StringUtils.HasExclusionCharacter(exclusionString, value) Then
                     Return True
                 End If
 
@@ -71,7 +71,7 @@ Namespace Utility
 
                 Return False
             Else
-                Return Midarel.Common.Util.StringUtils.HasExclusionCharacter(exclusionString, value)
+                Return PSC.Framework.Util.StringUtils.HasExclusionCharacter(exclusionString, value)
             End If
         End Function
 

@@ -1,0 +1,94 @@
+Imports System.IO
+Imports Xunit
+Imports PSC.Framework.Serialization
+Imports Midarel.Entity
+Imports Midarel.Manager
+
+''' <summary>
+''' The settings model behind MidarelSFC's new / open / save jobs, and the template files its
+''' file managers write from.
+''' </summary>
+Public Class SettingsModelTests
+
+    ' New path of the main window (New Settings(type), then server, model, frequency, customer),
+    ' edited with a zone, two indoor units and their outdoor unit, saved and read back with the
+    ' serializer SettingManager uses.
+    <Fact>
+    Public Sub NewSettingsSurviveSaveAndOpenWithZonesAndUnits()
+        Dim settings As New Settings(SystemTypes.TypeANU)
+        settings.ServerType = ServerTypes.Compliant_WEB
+        settings.SystemModelNo = 3
+        settings.Frequency = 60
+        settings.Customer = "Normal"
+
+        Dim floor As New ZoneComposite("1F")
+        settings.ZoneSetting.Add(floor)
+        floor.Add(New IndoorSetting With {.ModelID = 1, .UnitName = "Room A", .IsMulti = True, .IsParent = True, .Server = 1, .InterfaceNo = 2, .LineAddress = 5})
+        floor.Add(New IndoorSetting With {.ModelID = 2, .ParentID = 1, .UnitName = "Room B", .IsMulti = True, .Server = 1, .InterfaceNo = 2, .LineAddress = 5})
+        settings.OutdoorSettings.Add(New OutdoorSetting With {.No = 1, .UnitName = "OU1", .Server = 1, .InterfaceNo = 2, .LineAddress = 5})
+        settings.ServerSettings.Add(New ServerSetting(0, settings.SystemType))
+
+        Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "settings-" & Guid.NewGuid().ToString("N") & ".xml")
+        Try
+            Dim serializer As New XmlFileSerializer(Of Settings)
+            serializer.Serialize(path, settings)
+            Dim read As Settings = serializer.Deserialize(path)
+
+            Assert.Equal(SystemTypes.TypeANU, read.SystemType)
+            Assert.Equal(ServerTypes.Compliant_WEB, read.ServerType)
+            Assert.Equal(60, read.Frequency)
+            Assert.Equal(5, read.LevelSetting.Levels.Length)
+            Assert.Single(read.ServerSettings)
+            Assert.Equal(ServerSetting.TcsNetInterfaceCount, read.ServerSettings(0).TcsNetInterface.Length)
+
+            Dim zones As List(Of ZoneComposite) = read.ZoneSetting.GetZoneList()
+            Assert.Equal(2, zones.Count)
+            Assert.Equal("1F", zones(1).Name)
+            Dim indoors As List(Of IndoorSetting) = read.ZoneSetting.GetIndoorList()
+            Assert.Equal({"Room A", "Room B"}, indoors.ConvertAll(Function(x) x.UnitName).ToArray())
+            Assert.Same(zones(1), read.ZoneSetting.GetZone(indoors(1)))
+            Assert.Equal(2, read.ZoneSetting.GetFamilyGroupAll(indoors(1)).Count)
+
+            Dim outdoor As OutdoorSetting = read.OutdoorSettings.GetOutdoorSetting(1)
+            Assert.Equal("OU1", outdoor.UnitName)
+            Assert.Equal(2, read.ZoneSetting.GetConnectedIndoorList(outdoor, False).Count)
+            Assert.Same(outdoor, read.OutdoorSettings.GetConnectedOutdoorSetting(indoors(0)))
+            Assert.Equal(2, read.OutdoorSettings.GetNewUnitNo())
+        Finally
+            File.Delete(path)
+        End Try
+    End Sub
+
+    ' A model's template file as TemplateManager.Load reads it; the file managers look templates up
+    ' by name and their format items by area and column.
+    <Fact>
+    Public Sub TemplateFileGivesTemplatesByNameAndItemsByAreaAndColumn()
+        Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "template-" & Guid.NewGuid().ToString("N") & ".xml")
+        File.WriteAllText(path,
+            "<TemplateCollection>" &
+            "<TemplateEntity Name=""DefNo""><FileName>DEFNO.TXT</FileName><EncodingName>shift_jis</EncodingName><Separator>;</Separator>" &
+            "<Directory><string>def</string></Directory>" &
+            "<Items><FormatEntity Area=""Column"" Column=""1"" Type=""String""><Value>Information</Value></FormatEntity>" &
+            "<FormatEntity Area=""Column"" Column=""0"" Type=""Integer""><Value>No</Value></FormatEntity>" &
+            "<FormatEntity Area=""Header"" Column=""-1""><Value>#DEFNO</Value></FormatEntity></Items>" &
+            "</TemplateEntity></TemplateCollection>")
+        Try
+            Dim templates As TemplateCollection = New TemplateManager().Load(path)
+            Dim template As TemplateEntity = templates.GetTemplate("defno")
+
+            Assert.Equal("DEFNO.TXT", template.FileName)
+            Assert.Equal("def", template.Directory(0))
+            Assert.Equal(";", template.Separator)
+            Assert.Equal("shift_jis", template.Encoding.WebName)
+            Assert.Equal("#DEFNO", template.GetTemplateValue(FormatAreas.Header, "-1"))
+            Assert.Equal("Integer", template.Items.GetFormat(FormatAreas.Column, "0").Type)
+            Assert.Equal(String.Empty, template.GetTemplateValue(FormatAreas.Footer))
+            template.Items.Sort()
+            Assert.Equal("No", template.Items.FindAll(Function(x) x.Area = FormatAreas.Column)(0).Value)
+            Assert.Null(templates.GetTemplate("UsbUpload"))
+        Finally
+            File.Delete(path)
+        End Try
+    End Sub
+
+End Class
