@@ -844,6 +844,11 @@ Public Class MainWindow
 
         Dim systemModelManager As New Manager.CorrespondenceModelManager()
         Me._systemModelList = systemModelManager.Read()
+        ' The systems of the model file, in file order; the value is the Integer of the SystemTypes.
+        Me.TargetSystemComboBox.DisplayMember = "Value"
+        Me.TargetSystemComboBox.ValueMember = "Key"
+        Me.TargetSystemComboBox.DataSource = Me._systemModelList.CorrespondenceModels.Select(Function(model) model.SystemType).Distinct() _
+            .Select(Function(system) New KeyValuePair(Of Integer, String)(CInt(system), system.ToString())).ToList()
 
         Me.SettingRadioButton.Checked = True
         ' All boxes in the delete panel start checked. TrendCheckBox sits outside the panel, so it
@@ -1034,10 +1039,13 @@ Public Class MainWindow
         End If
         System.IO.Directory.CreateDirectory(workDirectory)
 
-        ' The scripts name their progress texts by message number.
+        ' The scripts name their progress texts by message number or by the message's Value name
+        ' ("Connect", ...); CommandManager reports the end of a run only when "Complete" is there.
         Dim messages As New Dictionary(Of String, String)
         For Each id As MessageID In [Enum].GetValues(GetType(MessageID))
             messages(CInt(id).ToString()) = Me.MessageManager.GetMessage(CInt(id))
+            Dim name As Object = PSC.Framework.Attribute.ValueAttribute.GetValueAttribute(id)
+            If name IsNot Nothing Then messages(name.ToString()) = messages(CInt(id).ToString())
         Next
 
         Using progress As New ProgressDialog()

@@ -211,6 +211,5 @@ Partial Public Class MainWindow
 
 #Region "属性"
 
-    Public Property IsSecretMode As Boolean
 #End Region
 End Class

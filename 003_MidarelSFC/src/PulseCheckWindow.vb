@@ -353,7 +353,7 @@ Public Class PulseCheckWindow
     Private Sub IpAddressNetworkBox_Validated(ByVal sender As Object, ByVal e As EventArgs) Handles IpAddressNetworkBox.Validated
         Try
             Try
-                Me.PingButton.Enabled = Net.IPAddress.TryParse(Me.IpAddressNetworkBox.Text, Nothing)
+                Me.PingButton.Enabled = System.Net.IPAddress.TryParse(Me.IpAddressNetworkBox.Text, Nothing)
             Catch ex As Exception
                 Me.ShowException(ex)
             End Try
@@ -410,12 +410,12 @@ Public Class PulseCheckWindow
         Dim successCount As Integer = 0
 
         For i = 1 To tryCount
-            Dim p As New Net.NetworkInformation.Ping()
+            Dim p As New System.Net.NetworkInformation.Ping()
             ' An exception thrown here ends the whole run. It reaches RunWorkerCompleted as
             ' e.Error, and no summary is shown.
-            Dim result As Net.NetworkInformation.PingReply = p.Send(address)
+            Dim result As System.Net.NetworkInformation.PingReply = p.Send(address)
 
-            If result.Status = Net.NetworkInformation.IPStatus.Success Then
+            If result.Status = System.Net.NetworkInformation.IPStatus.Success Then
                 builder.AppendLine(String.Format(Me.MessageManager.GetMessage(1402), result.Address, result.RoundtripTime, result.Options.Ttl))
                 successCount += 1
                 ' The pause follows only a successful reply. A failed attempt goes straight on to
@@ -424,7 +424,7 @@ Public Class PulseCheckWindow
             Else
                 ' Status values that are not defined in IPStatus are reported as Unknown instead
                 ' of as a bare number.
-                Dim errorMessage As String = If([Enum].IsDefined(GetType(Net.NetworkInformation.IPStatus), result.Status), result.Status.ToString(), Net.NetworkInformation.IPStatus.Unknown.ToString())
+                Dim errorMessage As String = If([Enum].IsDefined(GetType(System.Net.NetworkInformation.IPStatus), result.Status), result.Status.ToString(), System.Net.NetworkInformation.IPStatus.Unknown.ToString())
                 If String.IsNullOrEmpty(errorMessage) = False Then
                     ' Turns the status name into words by putting a space before each inner
                     ' capital, so "TimedOut" becomes "Timed Out.". The search starts at index 1,

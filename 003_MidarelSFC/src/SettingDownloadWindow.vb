@@ -154,7 +154,7 @@ Public Class SettingDownloadWindow
         Try
             Try
                 '有効アドレスの確認を行う
-                PingButton.Enabled = Net.IPAddress.TryParse(Me.IpAddressNetworkBox.Text, Nothing)
+                PingButton.Enabled = System.Net.IPAddress.TryParse(Me.IpAddressNetworkBox.Text, Nothing)
             Catch ex As Exception
                 ShowException(ex)
             End Try
@@ -192,7 +192,7 @@ Public Class SettingDownloadWindow
         For index As Integer = 1 To sendCount
             Dim sendPing As New System.Net.NetworkInformation.Ping()
             Dim reply As System.Net.NetworkInformation.PingReply = sendPing.Send(ipAddress)
-            If reply.Status = Net.NetworkInformation.IPStatus.Success Then
+            If reply.Status = System.Net.NetworkInformation.IPStatus.Success Then
                 result.AppendLine( _
                     String.Format(Me.MessageManager.GetMessage(1402), _
                         reply.Address.ToString(), reply.RoundtripTime, _
@@ -207,7 +207,7 @@ Public Class SettingDownloadWindow
                 ' IIf evaluates both branches. A status value outside the IPStatus enum is
                 ' reported as Unknown.
                 Dim failedMessage As String = _
-                    CType(IIf(System.Enum.IsDefined(GetType(Net.NetworkInformation.IPStatus), reply.Status), _
+                    CType(IIf(System.Enum.IsDefined(GetType(System.Net.NetworkInformation.IPStatus), reply.Status), _
                         reply.Status.ToString(), System.Net.NetworkInformation.IPStatus.Unknown.ToString()), String)
 
                 'Pingの応答ステータスが失敗のとき
@@ -489,7 +489,7 @@ Public Class SettingDownloadWindow
         ' DgbInner and basic-server models aimed at TZ4CAM or TZ3CAM are left out.
         Dim systemType1 As SystemTypes = CType(TargetSystemComboBox.SelectedValue, SystemTypes)
         Dim nameList As Entity.CorrespondenceModelCollection = _
-            Midarel.SFC.Parameter.SystemModelNameEntity.GetCorrespondenceModelCollection(systemType1)
+            Parameter.SystemModelNameEntity.GetCorrespondenceModelCollection(systemType1)
         Dim removeList As New Entity.CorrespondenceModelCollection()
         For Each model As Entity.CorrespondenceModel In nameList
             Select Case model.SystemType

@@ -22,9 +22,6 @@ Partial Public Class SystemConfigurationWindow
 #End Region
 
 #Region " Properties "
-    Public Property SystemDefault As Midarel.SFC.Entity.SystemModelDefault
-    Public Property Settings As Midarel.Entity.Settings
-    Public Property IsEdited As Boolean
 #End Region
 
 #Region " Methods "

@@ -18,7 +18,7 @@ Imports PSC.Framework.Common
 Imports System.Text
 
 Partial Public Class SystemConfigurationWindow
-    Inherits [Shared].UI.Forms.BaseWindow
+    Inherits BaseWindow
 
 #Region "室内制御関連機器設定関連"
 

@@ -13,14 +13,6 @@ Partial Public Class SystemConfigurationWindow
 
 #Region " Feilds "
 
-  ''' <summary>
-  ''' ファイルパス.
-  ''' </summary>
-  Public Property FilePath As String = String.Empty
-  ''' <summary>
-  ''' シークレットモード（漢字モード）かを示す値.
-  ''' </summary>
-  Public Property IsSecretMode As Boolean = False
 #End Region
 
 

@@ -169,7 +169,7 @@ Partial Public Class SystemConfigurationWindow
 
     ''' <summary>システム情報を設定する</summary>
     Private Sub SetSystemInformation()
-        Dim Model As CorrespondenceModel = Midarel.SFC.Parameter.SystemModelNameEntity.GetCorrespondenceModel(Me.Settings.SystemType, Me.Settings.SystemModelNo)
+        Dim Model As CorrespondenceModel = Parameter.SystemModelNameEntity.GetCorrespondenceModel(Me.Settings.SystemType, Me.Settings.SystemModelNo)
         Dim typeName As String = SettingUtility.GetSystemName(Me.Settings.SystemType, Me.MessageManager)
         ' Message 18 takes the system type name and the model name.
         Me.SystemModelLabel.Text = Me.MessageManager.GetMessage(18, typeName, Model.ModelName)

@@ -6,7 +6,7 @@ Imports Midarel.Components.Entity
 Imports Midarel.SFC.Utility
 
 Partial Public Class SystemConfigurationWindow
-    Inherits Midarel.SFC.UI.Forms.BaseWindow
+    Inherits BaseWindow
 
 #Region " 定数 "
 

@@ -360,7 +360,7 @@ Partial Public Class SystemConfigurationWindow
             Dim preInterFaceNo As Integer
             interfaceAddress = DirectCast(shtInterfaceAddress.Rows(e.Position.Row).Tag, RelayInterface)
             Select Case e.Position.Column
-                Case InterfaceAddressColumn.InterfaceNo
+                Case InterfaceAddressColumns.InterfaceNo
                     ' The old number is captured before it is overwritten, because
                     ' ChangeInterfaceValue below needs both the old and the new value.
                     preInterFaceNo = interfaceAddress.InterfaceNo

@@ -107,21 +107,14 @@ Partial Public Class SystemConfigurationWindow
     ''' pair.
     ''' </summary>
     Private Const InterfaceAddressStartRowBAC As Integer = 16               'インターフェースアドレス設定開始行
-    Private Const InterfaceAddressEndRowCm As Integer = 439              'インターフェースアドレス設定終了行
     Private Const InterfaceAddressEndRowBAC As Integer = 31               'インターフェースアドレス設定終了行
     Private Const WebBasedDisplayStartRow As Integer = 0                '旧コンプラ対応CMの時のみなので不要
-    ''' <summary>
-    ''' RelayInterfaceEndRowTsc (155) is above this start row (144); no check keeps that order if
-    ''' either is edited.
-    ''' </summary>
-    Private Const TouchScreenDisplayStartRow As Integer = 144            'Tsc時タッチパネル設定開始行
     ''' <summary>
     ''' Three more constants have the same value 206: BACnetLocalDisplayStartRow,
     ''' MultiRemoteDisplayStartRow and this one. They are separate declarations, so changing one
     ''' does not move the others.
     ''' </summary>
     Private Const TouchScreenDisplayStartRowLocal As Integer = 206            'Tsc時タッチパネル設定開始行
-    Private Const RelayInterfaceEndRowTsc As Integer = 155
     ''' <summary>
     ''' Equal in value to InterfaceAddressStartRowCm (430) but declared on its own; keep them in
     ''' step by hand if they must match.

@@ -1054,12 +1054,12 @@ Public Class UploadWindow
 
             ' For WifiServer each order name is a search pattern, and every matching file gets its
             ' own row. A missing order tagged EXISTONLY is skipped and leaves _allExists alone.
-            ' Any other missing order adds an Applicable row and clears it.
+            ' Any other missing order adds a No row and clears it.
             If (model.SystemType = SystemTypes.WifiServer) Then
 
                 For Each order As OrderEntity In GetMatchOrders(matchProcess)
 
-                    If order.ObjectType <> ObjectTypes.Files Then
+                    If order.ObjectType <> ObjectTypes.File Then
                         Continue For
                     End If
                     Dim files As New List(Of String)
@@ -1082,10 +1082,10 @@ Public Class UploadWindow
                             ' "C:\out\a.bin".
                             Dim info As New FileInfo(Path.Combine(FileFolderTextBox.Text, foundFile))
 
-                            FileListSheet.SetValue(FileListSheetColumnTypes.FileName, index, IO.Path.GetFileNameWithoutExtension(foundFile))
-                            FileListSheet.SetValue(FileListSheetColumnTypes.FileSize, index, info.Length)
-                            FileListSheet.SetValue(FileListSheetColumnTypes.FileDate, index, info.LastWriteTime.ToString)
-                            FileListSheet.SetValue(FileListSheetColumnTypes.FileExists, index, FileListSheetExistsTypes.Exists)
+                            FileListSheet.SetValue(FileListSheetColumns.FileName, index, IO.Path.GetFileNameWithoutExtension(foundFile))
+                            FileListSheet.SetValue(FileListSheetColumns.Size, index, info.Length)
+                            FileListSheet.SetValue(FileListSheetColumns.Updated, index, info.LastWriteTime.ToString)
+                            FileListSheet.SetValue(FileListSheetColumns.Exists, index, FileListSheetExistsTypes.Yes)
                         Next
 
                         Continue For
@@ -1099,8 +1099,8 @@ Public Class UploadWindow
                     Dim number As Integer = Me.FileListSheet.MaxRows
                     Me.FileListSheet.MaxRows += 1
 
-                    FileListSheet.SetValue(FileListSheetColumnTypes.FileName, number, IO.Path.GetFileNameWithoutExtension(order.Name))
-                    FileListSheet.SetValue(FileListSheetColumnTypes.FileExists, number, FileListSheetExistsTypes.Applicable)
+                    FileListSheet.SetValue(FileListSheetColumns.FileName, number, IO.Path.GetFileNameWithoutExtension(order.Name))
+                    FileListSheet.SetValue(FileListSheetColumns.Exists, number, FileListSheetExistsTypes.No)
                     _allExists = False
                 Next
 
@@ -1112,14 +1112,14 @@ Public Class UploadWindow
                     Dim pathName As String
 
                     'EXISTONLYは無し対応に(Sis限定)
-                    If order.ObjectType <> ObjectTypes.Files Then
+                    If order.ObjectType <> ObjectTypes.File Then
                         Continue For
                     End If
 
                     Dim index As Integer = Me.FileListSheet.MaxRows
                     Me.FileListSheet.MaxRows += 1
 
-                    FileListSheet.SetValue(FileListSheetColumnTypes.FileName, index, IO.Path.GetFileNameWithoutExtension(order.Name))
+                    FileListSheet.SetValue(FileListSheetColumns.FileName, index, IO.Path.GetFileNameWithoutExtension(order.Name))
                     Dim files As New List(Of String)
 
                     If Not (String.IsNullOrEmpty(FileFolderTextBox.Text)) Then
@@ -1131,12 +1131,12 @@ Public Class UploadWindow
                         pathName = Path.Combine(FileFolderTextBox.Text, files(0))
                         Dim info As New FileInfo(pathName)
 
-                        FileListSheet.SetValue(FileListSheetColumnTypes.FileSize, index, info.Length)
-                        FileListSheet.SetValue(FileListSheetColumnTypes.FileDate, index, info.LastWriteTime.ToString)
-                        FileListSheet.SetValue(FileListSheetColumnTypes.FileExists, index, FileListSheetExistsTypes.Exists)
+                        FileListSheet.SetValue(FileListSheetColumns.Size, index, info.Length)
+                        FileListSheet.SetValue(FileListSheetColumns.Updated, index, info.LastWriteTime.ToString)
+                        FileListSheet.SetValue(FileListSheetColumns.Exists, index, FileListSheetExistsTypes.Yes)
 
                     Else
-                        FileListSheet.SetValue(FileListSheetColumnTypes.FileExists, index, FileListSheetExistsTypes.Applicable)
+                        FileListSheet.SetValue(FileListSheetColumns.Exists, index, FileListSheetExistsTypes.No)
                         _allExists = False
                     End If
 
@@ -1149,16 +1149,16 @@ Public Class UploadWindow
             Dim modelDefault As SystemModelDefault = modelManager.GetSystemModelDefault(model.SystemType, model.No, True)
 
             ' Added files are listed again only when the model default accepts them. Their rows
-            ' are yellow, marked Add, and never affect _allExists.
+            ' are yellow, marked NotCover, and never affect _allExists.
             For Each info As FileInfo In _addFileList.FindAll(Function(x) modelDefault.IsAppendableFiles(x.FullName))
                 Dim index As Integer = Me.FileListSheet.MaxRows
                 Me.FileListSheet.MaxRows += 1
                 Me.FileListSheet.Rows(index).BackColor = Me.AddFileColor
 
-                FileListSheet.SetValue(FileListSheetColumnTypes.FileName, index, IO.Path.GetFileNameWithoutExtension(info.FullName))
-                FileListSheet.SetValue(FileListSheetColumnTypes.FileSize, index, info.Length)
-                FileListSheet.SetValue(FileListSheetColumnTypes.FileDate, index, info.LastWriteTime.ToString)
-                FileListSheet.SetValue(FileListSheetColumnTypes.FileExists, index, FileListSheetExistsTypes.Add)
+                FileListSheet.SetValue(FileListSheetColumns.FileName, index, IO.Path.GetFileNameWithoutExtension(info.FullName))
+                FileListSheet.SetValue(FileListSheetColumns.Size, index, info.Length)
+                FileListSheet.SetValue(FileListSheetColumns.Updated, index, info.LastWriteTime.ToString)
+                FileListSheet.SetValue(FileListSheetColumns.Exists, index, FileListSheetExistsTypes.NotCover)
             Next
 
             Me.FileListSheet.AutofitRowHeightFix()
@@ -1195,10 +1195,10 @@ Public Class UploadWindow
                 Me.FileListSheet.MaxRows += 1
                 Me.FileListSheet.Rows(index).BackColor = Me.AddFileColor
 
-                FileListSheet.SetValue(FileListSheetColumnTypes.FileName, index, IO.Path.GetFileNameWithoutExtension(info.Name))
-                FileListSheet.SetValue(FileListSheetColumnTypes.FileSize, index, info.Length)
-                FileListSheet.SetValue(FileListSheetColumnTypes.FileDate, index, info.LastWriteTime.ToString)
-                FileListSheet.SetValue(FileListSheetColumnTypes.FileExists, index, FileListSheetExistsTypes.Add)
+                FileListSheet.SetValue(FileListSheetColumns.FileName, index, IO.Path.GetFileNameWithoutExtension(info.Name))
+                FileListSheet.SetValue(FileListSheetColumns.Size, index, info.Length)
+                FileListSheet.SetValue(FileListSheetColumns.Updated, index, info.LastWriteTime.ToString)
+                FileListSheet.SetValue(FileListSheetColumns.Exists, index, FileListSheetExistsTypes.NotCover)
                 Me.FileListSheet.AutofitRowHeight(index)
             Next
         Finally
@@ -1347,7 +1347,7 @@ Public Class UploadWindow
             Dim alreadyContaintsPattern As Boolean = False
 
             For Each order As OrderEntity In GetMatchOrders(additionalProcess)
-                If order.ObjectType <> ObjectTypes.Files Then
+                If order.ObjectType <> ObjectTypes.File Then
                     Continue For
                 End If
                 Dim pattern As String = order.Name

@@ -257,6 +257,10 @@ Public Enum ZoneNameItems
     MonthlyReportTenant
     Tenant
     Area
+    ' The name lists of the monthly report items follow the four lists of the zone name combo.
+    MonthlyReportSummary
+    MonthlyReportZoneAggregation
+    MonthlyReportDetail
 End Enum
 
 ''' <summary>

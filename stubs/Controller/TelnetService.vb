@@ -57,7 +57,8 @@ Public Class TelnetService
 				running.Start()
 			Loop
 		Catch ex As SocketException
-			' The listener was stopped by a reboot.
+			' The listener was stopped by a reboot (Mono: "Not listening").
+		Catch ex As InvalidOperationException
 		Catch ex As ObjectDisposedException
 		End Try
 	End Sub

@@ -88,7 +88,8 @@ Public Class TelnetSession
 					WriteFile(words(i))
 				Next
 			Case "reboot"
-				Write("The system is going down for reboot now." & NewLine)
+				' No reply: the connection just drops, so that a client that waits for the drop
+				' (telnet noneresponsereboot) sees it at once rather than unread text first.
 				_service.Reboot()
 				Return False
 			Case "exit", "logout"

@@ -1,6 +1,5 @@
 Imports System.IO
 Imports Xunit
-Imports PSC.Framework.Serialization
 Imports Midarel.Entity
 Imports Midarel.Manager
 
@@ -10,9 +9,9 @@ Imports Midarel.Manager
 ''' </summary>
 Public Class SettingsModelTests
 
-    ' New path of the main window (New Settings(type), then server, model, frequency, customer),
-    ' edited with a zone, two indoor units and their outdoor unit, saved and read back with the
-    ' serializer SettingManager uses.
+    ' New path of the main window (New Settings(type), then server, model, frequency, customer and
+    ' country, then SettingUtility.InitializeSystemSetting), edited with a zone, two indoor units
+    ' and their outdoor unit, saved and opened again by the tool's SettingManager.
     <Fact>
     Public Sub NewSettingsSurviveSaveAndOpenWithZonesAndUnits()
         Dim settings As New Settings(SystemTypes.TypeANU)
@@ -20,6 +19,8 @@ Public Class SettingsModelTests
         settings.SystemModelNo = 3
         settings.Frequency = 60
         settings.Customer = "Normal"
+        settings.CountryType = CountryTypes.USA
+        Midarel.SFC.Utility.SettingUtility.InitializeSystemSetting(settings)
 
         Dim floor As New ZoneComposite("1F")
         settings.ZoneSetting.Add(floor)
@@ -30,13 +31,18 @@ Public Class SettingsModelTests
 
         Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "settings-" & Guid.NewGuid().ToString("N") & ".xml")
         Try
-            Dim serializer As New XmlFileSerializer(Of Settings)
-            serializer.Serialize(path, settings)
-            Dim read As Settings = serializer.Deserialize(path)
+            Dim manager As New Midarel.SFC.Manager.SettingManager
+            manager.Write(path, settings)
+            Dim read As Settings = manager.Read(path)
 
+            Assert.NotNull(read)
+            Assert.False(String.IsNullOrEmpty(read.ProductName))
             Assert.Equal(SystemTypes.TypeANU, read.SystemType)
             Assert.Equal(ServerTypes.Compliant_WEB, read.ServerType)
             Assert.Equal(60, read.Frequency)
+            Assert.Equal(TemperatureUnits.Fahrenheit, read.SystemSetting.TemperatureUnit)
+            Assert.Equal("en-US", read.SystemSetting.DisplayLanguage)
+            Assert.NotNull(read.Options.GetKeyValueEntity("MakeVersion"))
             Assert.Equal(5, read.LevelSetting.Levels.Length)
             Assert.Single(read.ServerSettings)
             Assert.Equal(ServerSetting.TcsNetInterfaceCount, read.ServerSettings(0).TcsNetInterface.Length)
@@ -56,6 +62,38 @@ Public Class SettingsModelTests
             Assert.Equal(2, read.OutdoorSettings.GetNewUnitNo())
         Finally
             File.Delete(path)
+        End Try
+    End Sub
+
+    ' The zone name checker of the settings editor stops at a floor name left empty: it selects the
+    ' floor list in the combo box and names the cell and the text of message 214.
+    <Fact>
+    Public Sub ZoneNameCheckerRejectsAnEmptyFloorName()
+        Dim messages As String = IO.Path.Combine(IO.Path.GetTempPath(), "messages-" & Guid.NewGuid().ToString("N") & ".xml")
+        File.WriteAllText(messages, "<Messages><Message id=""214"">{0} of line {1} is not set.</Message></Messages>")
+        Dim settings As New Settings(SystemTypes.WifiControl)
+        settings.ZoneNameSetting.FloorNames.Add(New ZoneNameEntity(1) With {.Name = String.Empty})
+        settings.ZoneNameSetting.FloorNames.Add(New ZoneNameEntity(2) With {.Name = "2F"})
+        Try
+            Using sheet As New Midarel.SFC.UI.Forms.Control.SettingSheet, zoneNames As New System.Windows.Forms.ComboBox
+                sheet.MaxColumns = 4
+                sheet.ColumnHeaders(1).Caption = "Name"
+                sheet.MessageManager.Resource = messages
+                zoneNames.Items.AddRange(New Object() {"Floor", "Monthly report tenant", "Tenant", "Area"})
+                zoneNames.SelectedIndex = 2
+
+                Dim checker As New Midarel.SFC.Checker.ZoneNameChecker(sheet, settings, zoneNames)
+                Dim ex As Midarel.SFC.Sheets.InadequateInputException =
+                    Assert.Throws(Of Midarel.SFC.Sheets.InadequateInputException)(Sub() checker.InputCheck())
+
+                Assert.Equal("Name of line 1 is not set.", ex.Message)
+                Assert.Equal(1, ex.Column)
+                Assert.Equal(0, ex.Row)
+                Assert.Same(sheet, ex.Sheets)
+                Assert.Equal(0, zoneNames.SelectedIndex)
+            End Using
+        Finally
+            File.Delete(messages)
         End Try
     End Sub
 

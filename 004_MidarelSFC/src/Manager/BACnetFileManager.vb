@@ -2183,7 +2183,7 @@ NextData:
             End If
 
             Dim product As Reflection.AssemblyProductAttribute = _
-                CType(Attribute.GetCustomAttribute(assembly, _
+                CType(System.Attribute.GetCustomAttribute(assembly, _
                 GetType(Reflection.AssemblyProductAttribute)), _
                 Reflection.AssemblyProductAttribute)
             ' The assembly must carry an AssemblyProductAttribute.

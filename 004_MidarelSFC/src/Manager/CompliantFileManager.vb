@@ -395,7 +395,7 @@ Namespace Manager
 
 						ElseIf templateSource.StartsWith("doorlockchannel", StringComparison.InvariantCultureIgnoreCase) Then
 							If indoor.IsParent Then
-								lines(i) = Settings.GetChannelSerialNo(indoor.DoorLockChannel, Data.IOFunctions.DoorLock).ToString()
+								lines(i) = Settings.GetChannelSerialNo(indoor.DoorLockChannel, IOFunctions.DoorLock).ToString()
 							Else
 								lines(i) = "0"
 							End If
@@ -406,7 +406,7 @@ Namespace Manager
 							' channels shift up by one. GetIDioChannelLine applies the same shift,
 							' and the two must stay in step.
 							If indoor.IsParent AndAlso indoor.FireAlarmChannel <> 0 Then
-								Dim serialNo As Integer = Settings.GetChannelSerialNo(indoor.FireAlarmChannel, Data.IOFunctions.FireAlarm)
+								Dim serialNo As Integer = Settings.GetChannelSerialNo(indoor.FireAlarmChannel, IOFunctions.FireAlarm)
 								If Settings.SystemSetting.ControllerBuiltInIO = Permissions.Available Then
 									serialNo += 1
 								End If
@@ -439,7 +439,7 @@ Namespace Manager
 								If templateSource.StartsWith("outdoorheater", StringComparison.InvariantCultureIgnoreCase) Then
 									lines(i) = calculater.GetGroupOutdoorHeater(indoor).ToString()
 								ElseIf templateSource.StartsWith("interfacecoefficient", StringComparison.InvariantCultureIgnoreCase) Then
-									If Settings.SystemSetting.EnergyMonitoring = Data.EnergyMonitorings.Unavailable Then
+									If Settings.SystemSetting.EnergyMonitoring = EnergyMonitorings.Unavailable Then
 										lines(i) = "0"
 									Else
 										lines(i) = (indoor.GeneralPurposeInterfaceIndoor + indoor.GeneralPurposeInterfaceOutdoor).ToString()
@@ -448,8 +448,8 @@ Namespace Manager
 									' Packaged air conditioners take power consumption straight
 									' from the capacity table. Every other unit uses the
 									' calculator.
-									If indoor.IsGeneric AndAlso indoor.ModelType = Data.ModelTypes.TYPE_99012001_PACKAGED_AIR_CONDITIONER Then
-										If Settings.SystemSetting.EnergyMonitoring = Data.EnergyMonitorings.Unavailable Then
+									If indoor.IsGeneric AndAlso indoor.ModelType = ModelTypes.TYPE_99012001_PACKAGED_AIR_CONDITIONER Then
+										If Settings.SystemSetting.EnergyMonitoring = EnergyMonitorings.Unavailable Then
 											lines(i) = "0"
 										Else
 											Dim capacity As Midarel.Entity.IndoorCapacity = EquipmentEntity.GetIndoorCapacity(indoor.ModelType, indoor.CapacityNo)
@@ -484,20 +484,20 @@ Namespace Manager
 								lines(i) = "0"
 							ElseIf indoor.IsCustom Then
 								lines(i) = "1"
-							ElseIf indoor.IsGeneric AndAlso indoor.ModelType = Data.ModelTypes.TYPE_99012000_TCC_LINK_GENERIC_INDOOR_MODEL Then
+							ElseIf indoor.IsGeneric AndAlso indoor.ModelType = ModelTypes.TYPE_99012000_TCC_LINK_GENERIC_INDOOR_MODEL Then
 								lines(i) = "2"
-							ElseIf indoor.IsGeneric AndAlso indoor.ModelType = Data.ModelTypes.TYPE_99012001_PACKAGED_AIR_CONDITIONER Then
+							ElseIf indoor.IsGeneric AndAlso indoor.ModelType = ModelTypes.TYPE_99012001_PACKAGED_AIR_CONDITIONER Then
 								lines(i) = "1"
 							End If
 
 						ElseIf templateSource.StartsWith("generalpurposeinterfaceindoor", StringComparison.InvariantCultureIgnoreCase) Then
-							If Settings.SystemSetting.EnergyMonitoring = Data.EnergyMonitorings.Unavailable Then
+							If Settings.SystemSetting.EnergyMonitoring = EnergyMonitorings.Unavailable Then
 								lines(i) = "0"
 							Else
 								lines(i) = indoor.GeneralPurposeInterfaceIndoor.ToString()
 							End If
 						ElseIf templateSource.StartsWith("generalpurposeinterfaceoutdoor", StringComparison.InvariantCultureIgnoreCase) Then
-							If Settings.SystemSetting.EnergyMonitoring = Data.EnergyMonitorings.Unavailable Then
+							If Settings.SystemSetting.EnergyMonitoring = EnergyMonitorings.Unavailable Then
 								lines(i) = "0"
 							Else
 								lines(i) = indoor.GeneralPurposeInterfaceOutdoor.ToString()
@@ -507,7 +507,7 @@ Namespace Manager
 								lines(i) = "13"
 							ElseIf indoor.IsCustom Then
 								lines(i) = "11"
-							ElseIf indoor.IsGeneric AndAlso indoor.ModelType = Data.ModelTypes.TYPE_99012001_PACKAGED_AIR_CONDITIONER Then
+							ElseIf indoor.IsGeneric AndAlso indoor.ModelType = ModelTypes.TYPE_99012001_PACKAGED_AIR_CONDITIONER Then
 								lines(i) = "11"
 							Else
 								lines(i) = "0"
@@ -517,7 +517,7 @@ Namespace Manager
 								lines(i) = "4"
 							ElseIf indoor.IsCustom Then
 								lines(i) = "4"
-							ElseIf indoor.IsGeneric AndAlso indoor.ModelType = Data.ModelTypes.TYPE_99012001_PACKAGED_AIR_CONDITIONER Then
+							ElseIf indoor.IsGeneric AndAlso indoor.ModelType = ModelTypes.TYPE_99012001_PACKAGED_AIR_CONDITIONER Then
 								lines(i) = "4"
 							Else
 								lines(i) = "0"
@@ -543,11 +543,11 @@ Namespace Manager
 							If subSourceLines.Length > 2 Then
 								If String.Equals(subSourceLines(2).ToLowerInvariant(), "sp") Then
 									Select Case indoor.ModelType
-										Case Data.ModelTypes.TYPE_11060018_TCCB
-											If Settings.CountryType = Data.CountryTypes.India OrElse Settings.SystemType <> Data.SystemTypes.CONTEC Then
+										Case ModelTypes.TYPE_11060018_TCCB
+											If Settings.CountryType = CountryTypes.India OrElse Settings.SystemType <> SystemTypes.CONTEC Then
 												lines(i) = String.Format("1{0}", lines(i))
 											End If
-										Case Data.ModelTypes.TYPE_99012001_PACKAGED_AIR_CONDITIONER
+										Case ModelTypes.TYPE_99012001_PACKAGED_AIR_CONDITIONER
 											lines(i) = "5"
 									End Select
 								End If
@@ -628,7 +628,7 @@ Namespace Manager
 							lines(i) = GetPowerMeterNo(outdoor.PowerMeterChannel).ToString()
 						ElseIf templateSource.StartsWith("heater", StringComparison.InvariantCultureIgnoreCase) Then
 							templateSource = templateSource.Substring(6)
-							If Settings.SystemSetting.EnergyMonitoring = Data.EnergyMonitorings.Unavailable Then
+							If Settings.SystemSetting.EnergyMonitoring = EnergyMonitorings.Unavailable Then
 								lines(i) = "0"
 							Else
 								Dim capacity As Midarel.Entity.OutdoorCapacity = EquipmentEntity.GetOutdoorCapacity(outdoor.UnitType, outdoor.CapacityNo)
@@ -730,7 +730,7 @@ Namespace Manager
 							lines(i) = outdoor.ModelNo.ToString()
 						ElseIf templateSource.StartsWith("heater", StringComparison.InvariantCultureIgnoreCase) Then
 							templateSource = templateSource.Substring(6)
-							If Settings.SystemSetting.EnergyMonitoring = Data.EnergyMonitorings.Unavailable Then
+							If Settings.SystemSetting.EnergyMonitoring = EnergyMonitorings.Unavailable Then
 								lines(i) = "0"
 							Else
 								Select Case templateSource
@@ -773,9 +773,9 @@ Namespace Manager
 								If indoor.ModelID = outdoor.IndoorSerialNo Then
 									If indoor.IsCustom Then
 										lines(i) = "1"
-									ElseIf indoor.IsGeneric AndAlso indoor.ModelType = Data.ModelTypes.TYPE_99012000_TCC_LINK_GENERIC_INDOOR_MODEL Then
+									ElseIf indoor.IsGeneric AndAlso indoor.ModelType = ModelTypes.TYPE_99012000_TCC_LINK_GENERIC_INDOOR_MODEL Then
 										lines(i) = "2"
-									ElseIf indoor.IsGeneric AndAlso indoor.ModelType = Data.ModelTypes.TYPE_99012001_PACKAGED_AIR_CONDITIONER Then
+									ElseIf indoor.IsGeneric AndAlso indoor.ModelType = ModelTypes.TYPE_99012001_PACKAGED_AIR_CONDITIONER Then
 										lines(i) = "1"
 									End If
 									Exit For
@@ -1394,7 +1394,7 @@ Namespace Manager
 
 			' ChannelNo is 1-based in the setting, while GetInterfaceUniqueNo takes a 0-based
 			' channel index.
-			Dim serialNo As Integer = Settings.GetInterfaceUniqueNo(demand.ServerNo, demand.InterfaceNo, demand.ChannelNo - 1, Data.IFFunctions.DigitalIO)
+			Dim serialNo As Integer = Settings.GetInterfaceUniqueNo(demand.ServerNo, demand.InterfaceNo, demand.ChannelNo - 1, IFFunctions.DigitalIO)
 			If serialNo >= 0 Then
 				item.DemandNo = Settings.GetChannelSerialNo(serialNo, IOFunctions.DemandControl)
 			Else
@@ -1417,7 +1417,7 @@ Namespace Manager
 				Dim relay As Midarel.Entity.RelayInterface = compliant.PulseInterface(pulseNo)
 				For channelNo As Integer = 0 To relay.Channels.Length - 1
 					Dim channel As Midarel.Entity.Channel = relay.Channels(channelNo)
-					If channel.IOFunction = Data.IOFunctions.PowerMeter Then
+					If channel.IOFunction = IOFunctions.PowerMeter Then
 						Dim serialNo As Integer = Settings.GetInterfaceUniqueNo(0, pulseNo, channelNo, IFFunctions.PulseInterface)
 						If serialNo = powerMeterChannel Then
 							Return channel.SerialNo

@@ -79,7 +79,7 @@ Namespace Manager
         Public Overrides Sub ImportTemplate(ByVal openPath As String)
 
             Try
-                Me.SetProgress(Me.MessageManager(106))
+                Me.SetProgress(Me(106))
                 Dim setting As New Settings
                 setting.SystemType = Me.SystemDefault.SystemType
                 setting.ServerType = Me.SystemDefault.ServerType
@@ -141,7 +141,7 @@ Namespace Manager
             Dim beginRow As Integer = Convert.ToInt32(bodyTemplate.SubValue(0))
             Dim beginCol As Integer = Convert.ToInt32(bodyTemplate.SubValue(1))
 
-            Dim unitNoMsg As String = Me.MessageManager(MessageID.E1833)
+            Dim unitNoMsg As String = Me(MessageID.E1833)
 
             Dim columns As String() = bodyTemplate.Value.Split(",")
 
@@ -153,7 +153,7 @@ Namespace Manager
             ' Exactly MaxRow (128) rows are read from the body start row, whether or not they hold
             ' data.
             For CurrentRowNumber As Integer = beginRow To (beginRow + MaxRow - 1)
-                SetProgress(Me.MessageManager(108, CurrentRowNumber - beginRow + 1), True)
+                SetProgress(Me(108, CurrentRowNumber - beginRow + 1), True)
                 '空行のチェック
                 Dim currentIsEmpty As Boolean = False
                 ' The scan starts one column after the body start. A row with a value only in its
@@ -175,7 +175,7 @@ Namespace Manager
                     End If
                     Continue For
                 ElseIf firstNullRowNo > 0 Then
-                    Throw New System.ApplicationException(Me.MessageManager(MessageID.E1842, firstNullRowNo + 1))
+                    Throw New System.ApplicationException(Me(MessageID.E1842, firstNullRowNo + 1))
                 End If
 
                 Dim currentOutdoorSetting As OutdoorSetting = Nothing
@@ -204,7 +204,7 @@ Namespace Manager
                         '①U室外機番号
                         Case "no"
                             If equpmentValue Is Nothing Then
-                                Throw New System.ApplicationException(Me.MessageManager(MessageID.E214, beginCol + columnIndex + 1, CurrentRowNumber + 1))
+                                Throw New System.ApplicationException(Me(MessageID.E214, beginCol + columnIndex + 1, CurrentRowNumber + 1))
                             End If
                             ' Each row starts new indoor and outdoor objects here. Every column
                             ' handled after this one writes into them, so the "no" column must
@@ -215,7 +215,7 @@ Namespace Manager
                             ' The unit number must be in 1 to 128 and not used by an earlier row.
                             ' Both the range error and the duplicate error use the same message.
                             If currentUnitNo < 1 OrElse currentUnitNo > Me.MaxRow OrElse setting.ZoneSetting.GetIndoorSetting(currentUnitNo) IsNot Nothing Then
-                                Throw New System.ApplicationException(String.Format(unitNoMsg, Me.MessageManager(MessageID.C1805, Me.MessageManager(MessageID.C1806)), CurrentRowNumber + 1))
+                                Throw New System.ApplicationException(String.Format(unitNoMsg, Me(MessageID.C1805, Me(MessageID.C1806)), CurrentRowNumber + 1))
                             End If
                             ' ModelNo and ModelID both start as the unit number. ModelNo may be
                             ' overwritten by the "modelno" column, but ModelID keeps the unit
@@ -239,7 +239,7 @@ Namespace Manager
                             '②U系統名
                         Case "unitname"
                             If equpmentValue Is Nothing Then
-                                Throw New System.ApplicationException(Me.MessageManager(MessageID.E214, beginCol + columnIndex + 1, CurrentRowNumber + 1))
+                                Throw New System.ApplicationException(Me(MessageID.E214, beginCol + columnIndex + 1, CurrentRowNumber + 1))
                             End If
                             Dim unitName As String = equpmentValue.ToString()
                             Dim errorKey As Integer = 0
@@ -257,31 +257,31 @@ Namespace Manager
 
                             Dim lengthChecked As Integer = Me.CheckInputString(unitName, columnFormatEntity)
                             If lengthChecked > 0 Then
-                                Throw New System.ApplicationException(String.Format(unitNoMsg, Me.MessageManager(lengthChecked, Me.MessageManager(errorKey)), CurrentRowNumber + 1))
+                                Throw New System.ApplicationException(String.Format(unitNoMsg, Me(lengthChecked, Me(errorKey)), CurrentRowNumber + 1))
                             End If
                             propretyValue = Nothing
                             '③W組合機種
                         Case "combinationmodel"
                             If equpmentValue Is Nothing Then
-                                Throw New System.ApplicationException(Me.MessageManager(MessageID.E214, beginCol + columnIndex + 1, CurrentRowNumber + 1))
+                                Throw New System.ApplicationException(Me(MessageID.E214, beginCol + columnIndex + 1, CurrentRowNumber + 1))
                             End If
                             currentOutdoorSetting.CombinatedModel = equpmentValue.ToString
                             If Me.SetOutdoorSetting(currentOutdoorSetting) = False Then
-                                Throw New System.ApplicationException(String.Format(unitNoMsg, Me.MessageManager(MessageID.C1808, currentOutdoorSetting.CombinatedModel), CurrentRowNumber + 1))
+                                Throw New System.ApplicationException(String.Format(unitNoMsg, Me(MessageID.C1808, currentOutdoorSetting.CombinatedModel), CurrentRowNumber + 1))
                             End If
 
                             '④X室内機型名
                         Case "modelname"
                             If equpmentValue Is Nothing Then
-                                Throw New System.ApplicationException(Me.MessageManager(MessageID.E214, beginCol + columnIndex + 1, CurrentRowNumber + 1))
+                                Throw New System.ApplicationException(Me(MessageID.E214, beginCol + columnIndex + 1, CurrentRowNumber + 1))
                             End If
                             currentIndoorSetting.ModelName = equpmentValue.ToString
                             Dim capacityNo As Integer = 0
                             If Me.SetIndoorSetting(currentIndoorSetting, capacityNo) = False Then
-                                Throw New System.ApplicationException(String.Format(unitNoMsg, Me.MessageManager(MessageID.C1809, currentIndoorSetting.ModelName), CurrentRowNumber + 1))
+                                Throw New System.ApplicationException(String.Format(unitNoMsg, Me(MessageID.C1809, currentIndoorSetting.ModelName), CurrentRowNumber + 1))
                             End If
-                            If currentIndoorSetting.UnitType = Enums.UnitTypes.None OrElse currentIndoorSetting.ModelType = Enums.ModelTypes.None Then
-                                Throw New System.ApplicationException(String.Format(unitNoMsg, Me.MessageManager(MessageID.C1832, currentIndoorSetting.ModelName), CurrentRowNumber + 1))
+                            If currentIndoorSetting.UnitType = UnitTypes.None OrElse currentIndoorSetting.ModelType = ModelTypes.None Then
+                                Throw New System.ApplicationException(String.Format(unitNoMsg, Me(MessageID.C1832, currentIndoorSetting.ModelName), CurrentRowNumber + 1))
                             End If
 
                             ' Custom and generic indoor units need an outdoor unit of the same
@@ -291,12 +291,12 @@ Namespace Manager
                                 Case currentIndoorSetting.IsCustom
                                     If currentOutdoorSetting.IsCustom AndAlso capacityNo = currentOutdoorSetting.CapacityNo Then
                                     Else
-                                        Throw New System.ApplicationException(String.Format(unitNoMsg, Me.MessageManager(MessageID.C1834, currentIndoorSetting.ModelName), CurrentRowNumber + 1))
+                                        Throw New System.ApplicationException(String.Format(unitNoMsg, Me(MessageID.C1834, currentIndoorSetting.ModelName), CurrentRowNumber + 1))
                                     End If
                                 Case currentIndoorSetting.IsGeneric
                                     If currentOutdoorSetting.IsGeneric AndAlso capacityNo = currentOutdoorSetting.CapacityNo Then
                                     Else
-                                        Throw New System.ApplicationException(String.Format(unitNoMsg, Me.MessageManager(MessageID.C1834, currentIndoorSetting.ModelName), CurrentRowNumber + 1))
+                                        Throw New System.ApplicationException(String.Format(unitNoMsg, Me(MessageID.C1834, currentIndoorSetting.ModelName), CurrentRowNumber + 1))
                                     End If
                                 Case currentIndoorSetting.IsMulti
                                     Dim capacity As IndoorCapacity = Parameter.EquipmentEntity.GetIndoorCapacity(CType(currentIndoorSetting.ModelType, Integer), currentIndoorSetting.CapacityNo)
@@ -310,7 +310,7 @@ Namespace Manager
 
                                         Throw New System.ApplicationException(
                                                                         String.Format(unitNoMsg,
-                                                                        Me.MessageManager(MessageID.C241, If(indoorModel IsNot Nothing, indoorModel.Name, currentOutdoorSetting.UnitType.ToString), currentOutdoorSetting.ModelName, If(outdoorModel IsNot Nothing, outdoorModel.Name, currentIndoorSetting.ModelType.ToString), currentIndoorSetting.ModelName),
+                                                                        Me(MessageID.C241, If(indoorModel IsNot Nothing, indoorModel.Name, currentOutdoorSetting.UnitType.ToString), currentOutdoorSetting.ModelName, If(outdoorModel IsNot Nothing, outdoorModel.Name, currentIndoorSetting.ModelType.ToString), currentIndoorSetting.ModelName),
                                                                         CurrentRowNumber + 1))
 
                                     End If
@@ -324,7 +324,7 @@ Namespace Manager
                             '⑧G系統No
                         Case "interfaceno"
                             If equpmentValue Is Nothing Then
-                                Throw New System.ApplicationException(Me.MessageManager(MessageID.E214, beginCol + columnIndex + 1, CurrentRowNumber + 1))
+                                Throw New System.ApplicationException(Me(MessageID.E214, beginCol + columnIndex + 1, CurrentRowNumber + 1))
                             End If
                             ' A value that is not a number becomes -1, so it fails the range check
                             ' below with the normal message.
@@ -335,7 +335,7 @@ Namespace Manager
 
                             ' Interface numbers run from 1 to the number of interface slots.
                             If currentIndoorSetting.InterfaceNo < 1 OrElse currentIndoorSetting.InterfaceNo > setting.BACnetServerSetting.TcsNetInterface.Length Then
-                                Throw New System.ApplicationException(String.Format(unitNoMsg, Me.MessageManager(MessageID.C1805, Me.MessageManager(273)), CurrentRowNumber + 1))
+                                Throw New System.ApplicationException(String.Format(unitNoMsg, Me(MessageID.C1805, Me(273)), CurrentRowNumber + 1))
                             End If
                             ' A slot already holding this interface number is reused. Otherwise
                             ' the first slot still at 0 is claimed and the interface count goes up
@@ -354,7 +354,7 @@ Namespace Manager
                             ' This count already includes the current unit, so the 65th indoor
                             ' unit on one server and interface fails.
                             If setting.ZoneSetting.GetindoorListToInterface(currentIndoorSetting.Server, currentIndoorSetting.InterfaceNo).Count > MaxLineIndoorMultiRemote Then
-                                Throw New System.ApplicationException(String.Format(unitNoMsg, Me.MessageManager(MessageID.C275, Me.MessageManager(273), MaxLineIndoorMultiRemote), CurrentRowNumber + 1))
+                                Throw New System.ApplicationException(String.Format(unitNoMsg, Me(MessageID.C275, Me(273), MaxLineIndoorMultiRemote), CurrentRowNumber + 1))
                             End If
 
                         Case "centraladdress"
@@ -362,7 +362,7 @@ Namespace Manager
                                 Continue For
                             End If
                             If equpmentValue Is Nothing Then
-                                Throw New System.ApplicationException(Me.MessageManager(MessageID.E214, beginCol + columnIndex + 1, CurrentRowNumber + 1))
+                                Throw New System.ApplicationException(Me(MessageID.E214, beginCol + columnIndex + 1, CurrentRowNumber + 1))
                             End If
                             If Integer.TryParse(equpmentValue.ToString, currentIndoorSetting.CentralAddress) = False Then
                                 currentIndoorSetting.CentralAddress = -1
@@ -372,7 +372,7 @@ Namespace Manager
                             ' A central address may be 0 to 64. A value of 0 leaves the option
                             ' flag below unset.
                             If currentIndoorSetting.CentralAddress < LineAddressMinimum OrElse currentIndoorSetting.CentralAddress > MaxLineIndoorMultiRemote Then
-                                Throw New System.ApplicationException(String.Format(unitNoMsg, Me.MessageManager(MessageID.C1805, Me.MessageManager(1830)), CurrentRowNumber + 1))
+                                Throw New System.ApplicationException(String.Format(unitNoMsg, Me(MessageID.C1805, Me(1830)), CurrentRowNumber + 1))
                             End If
 
                             If currentIndoorSetting.CentralAddress > 0 Then
@@ -381,7 +381,7 @@ Namespace Manager
 
                         Case "lineaddress"
                             If equpmentValue Is Nothing Then
-                                Throw New System.ApplicationException(Me.MessageManager(MessageID.E214, beginCol + columnIndex + 1, CurrentRowNumber + 1))
+                                Throw New System.ApplicationException(Me(MessageID.E214, beginCol + columnIndex + 1, CurrentRowNumber + 1))
                             End If
                             If Integer.TryParse(equpmentValue.ToString, currentIndoorSetting.LineAddress) = False Then
                                 currentIndoorSetting.LineAddress = -1
@@ -405,7 +405,7 @@ Namespace Manager
                                 lineAddressMaximumNumber = LineAddressMaximum
                             End If
                             If currentIndoorSetting.LineAddress < lineAddressMinimumNumber OrElse currentIndoorSetting.LineAddress > lineAddressMaximumNumber Then
-                                Throw New System.ApplicationException(String.Format(unitNoMsg, Me.MessageManager(MessageID.C1805, Me.MessageManager(1811)), CurrentRowNumber + 1))
+                                Throw New System.ApplicationException(String.Format(unitNoMsg, Me(MessageID.C1805, Me(1811)), CurrentRowNumber + 1))
                             End If
 
                             ' Custom and generic units stop here. Their outdoor setting is never
@@ -423,10 +423,10 @@ Namespace Manager
 
                                 If outdoor.LineAddress = currentOutdoorSetting.LineAddress Then
                                     If outdoor.UnitName <> currentOutdoorSetting.UnitName Then
-                                        Throw New System.ApplicationException(String.Format(unitNoMsg, Me.MessageManager(MessageID.C1812, Me.MessageManager(MessageID.C1807)), CurrentRowNumber + 1))
+                                        Throw New System.ApplicationException(String.Format(unitNoMsg, Me(MessageID.C1812, Me(MessageID.C1807)), CurrentRowNumber + 1))
                                     End If
                                     If outdoor.CombinatedModel <> currentOutdoorSetting.CombinatedModel Then
-                                        Throw New System.ApplicationException(String.Format(unitNoMsg, Me.MessageManager(MessageID.C1812, Me.MessageManager(MessageID.C1813)), CurrentRowNumber + 1))
+                                        Throw New System.ApplicationException(String.Format(unitNoMsg, Me(MessageID.C1812, Me(MessageID.C1813)), CurrentRowNumber + 1))
                                     End If
 
                                 End If
@@ -460,12 +460,12 @@ Namespace Manager
                                 ' The limit is checked after adding, so the 25th outdoor unit on
                                 ' one server and interface fails.
                                 If setting.OutdoorSettings.GetOutdoorListToInterface(currentOutdoorSetting.Server, currentOutdoorSetting.InterfaceNo).Count > MaxLineOutdoorMultiRemote Then
-                                    Throw New System.ApplicationException(String.Format(unitNoMsg, Me.MessageManager(MessageID.C274, Me.MessageManager(272), MaxLineOutdoorMultiRemote), CurrentRowNumber + 1))
+                                    Throw New System.ApplicationException(String.Format(unitNoMsg, Me(MessageID.C274, Me(272), MaxLineOutdoorMultiRemote), CurrentRowNumber + 1))
                                 End If
                             End If
                         Case "modelno"
                             If equpmentValue Is Nothing Then
-                                Throw New System.ApplicationException(Me.MessageManager(MessageID.E214, beginCol + columnIndex + 1, CurrentRowNumber + 1))
+                                Throw New System.ApplicationException(Me(MessageID.E214, beginCol + columnIndex + 1, CurrentRowNumber + 1))
                             End If
                             ' A value that is not a number becomes -1 and fails the 1–64 range
                             ' check.
@@ -474,7 +474,7 @@ Namespace Manager
                             End If
 
                             If currentIndoorSetting.ModelNo < 1 OrElse currentIndoorSetting.ModelNo > MaxLineIndoorMultiRemote Then
-                                Throw New System.ApplicationException(String.Format(unitNoMsg, Me.MessageManager(MessageID.C1805, Me.MessageManager(1831)), CurrentRowNumber + 1))
+                                Throw New System.ApplicationException(String.Format(unitNoMsg, Me(MessageID.C1805, Me(1831)), CurrentRowNumber + 1))
                             End If
 
                             For Each otherIndoor As IndoorSetting In setting.ZoneSetting.GetindoorListToInterface(currentIndoorSetting.Server, currentIndoorSetting.InterfaceNo)
@@ -482,24 +482,24 @@ Namespace Manager
                                 ' Two units on the same server, interface and line address may not
                                 ' share a model number.
                                 If otherIndoor.Equals(currentIndoorSetting) = False AndAlso otherIndoor.LineAddress = currentIndoorSetting.LineAddress AndAlso otherIndoor.ModelNo = currentIndoorSetting.ModelNo Then
-                                    Throw New System.ApplicationException(String.Format(unitNoMsg, Me.MessageManager(MessageID.C235), CurrentRowNumber + 1))
+                                    Throw New System.ApplicationException(String.Format(unitNoMsg, Me(MessageID.C235), CurrentRowNumber + 1))
                                 End If
                             Next
 
                         Case "parentid"
                             If equpmentValue Is Nothing Then
-                                Throw New System.ApplicationException(Me.MessageManager(MessageID.E214, beginCol + columnIndex + 1, CurrentRowNumber + 1))
+                                Throw New System.ApplicationException(Me(MessageID.E214, beginCol + columnIndex + 1, CurrentRowNumber + 1))
                             End If
 
                             ' Unlike the other numeric columns, a parent ID that is not a number
                             ' fails at once.
                             If Integer.TryParse(equpmentValue.ToString, currentIndoorSetting.ParentID) = False Then
-                                Throw New System.ApplicationException(String.Format(unitNoMsg, Me.MessageManager(MessageID.C1805, Me.MessageManager(1824)), CurrentRowNumber + 1))
+                                Throw New System.ApplicationException(String.Format(unitNoMsg, Me(MessageID.C1805, Me(1824)), CurrentRowNumber + 1))
                             End If
 
                         Case Else
                             If equpmentValue Is Nothing Then
-                                Throw New System.ApplicationException(Me.MessageManager(MessageID.E214, beginCol + columnIndex + 1, CurrentRowNumber + 1))
+                                Throw New System.ApplicationException(Me(MessageID.E214, beginCol + columnIndex + 1, CurrentRowNumber + 1))
                             End If
 
                             ' Any other column type is taken as the name of an indoor setting
@@ -513,13 +513,13 @@ Namespace Manager
                 ' unit.
                 If currentIndoorSetting.IsMulti = False Then
                     If currentIndoorSetting.PowerMeterChannel <> currentOutdoorSetting.PowerMeterChannel Then
-                        Throw New System.ApplicationException(String.Format(unitNoMsg, Me.MessageManager(MessageID.C1837), CurrentRowNumber + 1))
+                        Throw New System.ApplicationException(String.Format(unitNoMsg, Me(MessageID.C1837), CurrentRowNumber + 1))
                     End If
                 End If
 
             Next
 
-            SetProgress(Me.MessageManager(109), True)
+            SetProgress(Me(109), True)
 
             Dim indoorSettings As List(Of IndoorSetting) = setting.ZoneSetting.GetIndoorList
             ' The grouping checks run only after every row is read, because parent links can point
@@ -537,7 +537,7 @@ Namespace Manager
                 End If
                 ' ParentID must be 0 to MaxRow (128).
                 If indoor.ParentID < 0 OrElse indoor.ParentID > MaxRow Then
-                    Throw New System.ApplicationException(String.Format(unitNoMsg, Me.MessageManager(MessageID.C1805, Me.MessageManager(1824)), beginRow + indoor.No))
+                    Throw New System.ApplicationException(String.Format(unitNoMsg, Me(MessageID.C1805, Me(1824)), beginRow + indoor.No))
                 End If
 
                 For Each parentIndoor As IndoorSetting In indoorSettings
@@ -548,7 +548,7 @@ Namespace Manager
                     ' address.
                     If indoor.Server = parentIndoor.Server AndAlso indoor.InterfaceNo = parentIndoor.InterfaceNo AndAlso indoor.IsParent AndAlso parentIndoor.IsParent Then
                         If indoor.CentralAddress > 0 AndAlso parentIndoor.CentralAddress > 0 AndAlso indoor.CentralAddress = parentIndoor.CentralAddress Then
-                            Throw New System.ApplicationException(String.Format(unitNoMsg, Me.MessageManager(MessageID.C278), beginRow + parentIndoor.No))
+                            Throw New System.ApplicationException(String.Format(unitNoMsg, Me(MessageID.C278), beginRow + parentIndoor.No))
                         End If
                     End If
                     ' Here the other unit names this one as its parent. Both must be multi units
@@ -556,14 +556,14 @@ Namespace Manager
                     ' alarm and power meter channels.
                     If indoor.IsParent AndAlso indoor.ModelID = parentIndoor.ParentID Then
                         If indoor.IsMulti = False Then
-                            Throw New System.ApplicationException(String.Format(unitNoMsg, Me.MessageManager(MessageID.C1838), beginRow + parentIndoor.No))
+                            Throw New System.ApplicationException(String.Format(unitNoMsg, Me(MessageID.C1838), beginRow + parentIndoor.No))
                         End If
                         If parentIndoor.IsMulti = False Then
-                            Throw New System.ApplicationException(String.Format(unitNoMsg, Me.MessageManager(MessageID.C1839), beginRow + parentIndoor.No))
+                            Throw New System.ApplicationException(String.Format(unitNoMsg, Me(MessageID.C1839), beginRow + parentIndoor.No))
                         End If
                         parID += 1
                         If indoor.CentralAddress <> parentIndoor.CentralAddress Then
-                            Throw New System.ApplicationException(String.Format(unitNoMsg, Me.MessageManager(1825, Me.MessageManager(1830)), beginRow + parentIndoor.No))
+                            Throw New System.ApplicationException(String.Format(unitNoMsg, Me(1825, Me(1830)), beginRow + parentIndoor.No))
                         End If
 
                         Dim outputKey As Integer = 0
@@ -586,21 +586,21 @@ Namespace Manager
                                 outputKey = 0
                         End Select
                         If outputKey > 0 Then
-                            Throw New System.ApplicationException(String.Format(unitNoMsg, Me.MessageManager(1825, Me.MessageManager(outputKey)), beginRow + parentIndoor.No))
+                            Throw New System.ApplicationException(String.Format(unitNoMsg, Me(1825, Me(outputKey)), beginRow + parentIndoor.No))
                         End If
 
                     End If
 
                     ' A non-parent cannot be named as a parent by another unit.
                     If indoor.IsParent = False AndAlso indoor.ModelID = parentIndoor.ParentID Then
-                        Throw New System.ApplicationException(String.Format(unitNoMsg, Me.MessageManager(MessageID.C1835), beginRow + parentIndoor.No))
+                        Throw New System.ApplicationException(String.Format(unitNoMsg, Me(MessageID.C1835), beginRow + parentIndoor.No))
                     End If
                     If indoor.IsParent = False AndAlso indoor.ParentID = parentIndoor.ModelID Then
                         hasParent = True
                     End If
                 Next
                 If hasParent = False Then
-                    Throw New System.ApplicationException(String.Format(unitNoMsg, Me.MessageManager(MessageID.C1829, indoor.ParentID), beginRow + indoor.No))
+                    Throw New System.ApplicationException(String.Format(unitNoMsg, Me(MessageID.C1829, indoor.ParentID), beginRow + indoor.No))
 
                 End If
 
@@ -610,18 +610,18 @@ Namespace Manager
                 Select Case indoor.GroupType
                     Case GroupTypes.None
                         If parID <> 0 Then
-                            Throw New System.ApplicationException(String.Format(unitNoMsg, Me.MessageManager(MessageID.C1826), beginRow + indoor.No))
+                            Throw New System.ApplicationException(String.Format(unitNoMsg, Me(MessageID.C1826), beginRow + indoor.No))
                         End If
                     Case GroupTypes.Master
                         If parID < 1 Then
-                            Throw New System.ApplicationException(String.Format(unitNoMsg, Me.MessageManager(MessageID.C1826), beginRow + indoor.No))
+                            Throw New System.ApplicationException(String.Format(unitNoMsg, Me(MessageID.C1826), beginRow + indoor.No))
                         End If
                         If parID + 1 > ConstUtility.GetMaxFamily() Then
-                            Throw New System.ApplicationException(String.Format(unitNoMsg, Me.MessageManager(MessageID.C246), beginRow + indoor.No))
+                            Throw New System.ApplicationException(String.Format(unitNoMsg, Me(MessageID.C246), beginRow + indoor.No))
                         End If
                     Case GroupTypes.Companion
                         If parID > -1 Then
-                            Throw New System.ApplicationException(String.Format(unitNoMsg, Me.MessageManager(MessageID.C1826), beginRow + indoor.No))
+                            Throw New System.ApplicationException(String.Format(unitNoMsg, Me(MessageID.C1826), beginRow + indoor.No))
                         End If
                 End Select
 
@@ -639,12 +639,12 @@ Namespace Manager
                     End If
                 Next
                 If parentNG Then
-                    Throw New System.ApplicationException(String.Format(unitNoMsg, Me.MessageManager(MessageID.C244), beginRow + indoorList(0).No))
+                    Throw New System.ApplicationException(String.Format(unitNoMsg, Me(MessageID.C244), beginRow + indoorList(0).No))
                 End If
             Next
             ' The total of 60 outdoor units is checked only after all rows are read.
             If setting.OutdoorSettings.Count > MaxOutdoorUnits Then
-                Throw New System.ApplicationException(Me.MessageManager(MessageID.C248, MaxOutdoorUnits))
+                Throw New System.ApplicationException(Me(MessageID.C248, MaxOutdoorUnits))
             End If
         End Sub
         Public Overrides Function GetMaxProcess() As Integer

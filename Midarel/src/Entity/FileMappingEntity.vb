@@ -51,10 +51,13 @@ Namespace Entity
             End Try
         End Function
 
-        ''' <summary>"/" separators, no separator at either end.</summary>
+        ''' <summary>
+        ''' "/" separators, one between two names (the steps join a listed folder "/a/" and a name
+        ''' as "/a//name"), no separator at either end.
+        ''' </summary>
         Friend Shared Function NormalizePath(ByVal value As String) As String
             If value Is Nothing Then Return String.Empty
-            Return value.Replace("\"c, "/"c).Trim("/"c)
+            Return Regex.Replace(value.Replace("\"c, "/"c), "/{2,}", "/").Trim("/"c)
         End Function
 
     End Class

@@ -36,7 +36,7 @@ Namespace Entity
         Public Property UserID As String = String.Empty
         Public Property Password As String = String.Empty
         Public Property Authentication As PopAuthenticationMethod = PopAuthenticationMethod.Pop
-        Public Property UseConnectionSecurity As Boolean
+        Public Property UseConnectionSecurity As MailServerConnectionSecurity = MailServerConnectionSecurity.None
     End Class
 
     ''' <summary>

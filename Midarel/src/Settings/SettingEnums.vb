@@ -30,3 +30,18 @@ End Enum
 Public Enum EventType
     None
 End Enum
+
+''' <summary>Number of the controller in a multi-controller system (1 to 5).</summary>
+Public Enum ControllerNoTypes
+    No1 = 1
+    No2 = 2
+    No3 = 3
+    No4 = 4
+    No5 = 5
+End Enum
+
+''' <summary>Connection security of a mail server (written to the controller as 0 or 1).</summary>
+Public Enum MailServerConnectionSecurity
+    None = 0
+    Ssl = 1
+End Enum

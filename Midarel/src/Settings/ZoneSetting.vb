@@ -106,6 +106,13 @@ Namespace Entity
         End Function
 
         ''' <summary>
+        ''' The indoor unit at the given position of GetIndoorList() (tree order).
+        ''' </summary>
+        Public Function GetIndoorList(ByVal index As Integer) As IndoorSetting
+            Return Me.GetIndoorList()(index)
+        End Function
+
+        ''' <summary>
         ''' The zone that directly holds the component, or Nothing when it is not below this zone.
         ''' </summary>
         Public Function GetZone(ByVal component As ZoneComponent) As ZoneComposite

@@ -444,6 +444,7 @@ Namespace Net.Ftp
 
         ''' <summary>Creates the folders above remoteFileName that do not exist yet.</summary>
         Private Sub MakeParentDirectories(remoteFileName As String)
+            EnsureConnected()
             Dim parts As String() = remoteFileName.Split({"/"c}, StringSplitOptions.RemoveEmptyEntries)
             Dim path As String = If(remoteFileName.StartsWith("/"), String.Empty, ".")
             For i As Integer = 0 To parts.Length - 2

@@ -24,7 +24,7 @@ Public Class PopBeforeSmtpOnlyControl
         If PopPortNumberNumericUpDown.Enabled = False Then
             ' When the port is not customized, it is pinned to the default POP3 port, and that
             ' value is what Execute saves.
-            PopPortNumberNumericUpDown.Value = Entity.SystemDefault.DefaultPop3Port
+            PopPortNumberNumericUpDown.Value = SystemDefault.DefaultPop3Port
         End If
         OnEdited(EventArgs.Empty)
     End Sub
@@ -67,7 +67,7 @@ Public Class PopBeforeSmtpOnlyControl
         PopServerGroupBox.Enabled = PopBeforeSmtpCheckBox.Checked
         PopPortNumberNumericUpDown.Enabled = PopPortNumberCheckBox.Checked
         If PopPortNumberCheckBox.Checked = False Then
-            PopPortNumberNumericUpDown.Value = Entity.SystemDefault.DefaultPop3Port
+            PopPortNumberNumericUpDown.Value = SystemDefault.DefaultPop3Port
         End If
     End Sub
 

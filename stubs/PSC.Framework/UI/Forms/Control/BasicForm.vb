@@ -97,12 +97,17 @@ Namespace UI.Forms.Control
             Me.Activate()
         End Sub
 
-        ''' <summary>Applies the style of the window: the sizing grips of its status bars.</summary>
+        ''' <summary>
+        ''' Applies the style of the window: the sizing grips of its status bars. Under Mono a tool strip
+        ''' panel sizes itself to its rows only when it is not auto-sized (else it shows one row).
+        ''' </summary>
         Protected Sub LoadStyle()
             Dim sizable As Boolean = Me.FormBorderStyle = FormBorderStyle.Sizable OrElse Me.FormBorderStyle = FormBorderStyle.SizableToolWindow
+            Dim onMono As Boolean = Type.GetType("Mono.Runtime") IsNot Nothing
             For Each child As System.Windows.Forms.Control In ChildControls
                 Dim bar = TryCast(child, StatusStrip)
                 If bar IsNot Nothing Then bar.SizingGrip = AutoSizingGrip AndAlso sizable
+                If onMono AndAlso TypeOf child Is ToolStripPanel Then child.AutoSize = False
             Next
         End Sub
 
