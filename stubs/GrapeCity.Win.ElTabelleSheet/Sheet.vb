@@ -46,6 +46,9 @@ Public Class Sheet
     Private _syncing As Boolean
     Private _userAction As Boolean
     Private _editingCell As Cell
+    ''' <summary>The drop-down shown over a combo cell while it is edited.</summary>
+    Private WithEvents _combo As ComboBox
+    Private _comboOpen As Boolean
     Private _dragStart As Point = Point.Empty
 
     Public Sub New()
@@ -63,6 +66,10 @@ Public Class Sheet
         _grid.ColumnHeadersHeightSizeMode = DataGridViewColumnHeadersHeightSizeMode.AutoSize
         _grid.RowHeadersWidth = 60
         _grid.BackgroundColor = SystemColors.Window
+        _combo = New ComboBox()
+        _combo.DropDownStyle = ComboBoxStyle.DropDownList
+        _combo.Visible = False
+        _grid.Controls.Add(_combo)
         Controls.Add(_grid)
     End Sub
 
@@ -198,7 +205,7 @@ Public Class Sheet
         If row < 0 OrElse row >= _rows.Count Then Return
         count = Math.Min(count, _rows.Count - row)
         If count <= 0 Then Return
-        If _grid.IsCurrentCellInEditMode Then _grid.CancelEdit() : _grid.EndEdit()
+        EndEditQuietly()
         _rows.List.RemoveRange(row, count)
         Reindex()
         If _active.Row >= _rows.Count Then _active = If(_rows.Count = 0, Position.Empty, New Position(Math.Max(0, _active.Column), _rows.Count - 1))
@@ -613,11 +620,13 @@ Public Class Sheet
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
     Public Property EditState As Boolean
         Get
-            Return _grid.IsCurrentCellInEditMode
+            Return _comboOpen OrElse _grid.IsCurrentCellInEditMode
         End Get
         Set(ByVal value As Boolean)
             If value Then
-                If Not _grid.IsCurrentCellInEditMode Then _grid.BeginEdit(True)
+                If Not EditState Then _grid.BeginEdit(True)
+            ElseIf _comboOpen Then
+                CloseCombo(True)
             ElseIf _grid.IsCurrentCellInEditMode Then
                 _grid.EndEdit()
             End If
@@ -625,25 +634,25 @@ Public Class Sheet
     End Property
 
     Friend Function IsEditing(ByVal cell As Cell) As Boolean
-        Return _editingCell Is cell AndAlso _grid.IsCurrentCellInEditMode
+        Return _editingCell Is cell AndAlso EditState
     End Function
 
     Friend ReadOnly Property EditingControl As Control
         Get
+            If _comboOpen Then Return _combo
             Return _grid.EditingControl
         End Get
     End Property
 
     Friend Property EditingText As String
         Get
+            If _comboOpen Then Return _combo.Text
             If _grid.EditingControl IsNot Nothing Then Return _grid.EditingControl.Text
             Return Convert.ToString(_grid.CurrentCell.EditedFormattedValue)
         End Get
         Set(ByVal value As String)
-            Dim combo As ComboBox = TryCast(_grid.EditingControl, ComboBox)
-            If combo IsNot Nothing Then
-                Dim index As Integer = combo.FindStringExact(value)
-                If index >= 0 Then combo.SelectedIndex = index
+            If _comboOpen Then
+                _combo.SelectedIndex = _combo.FindStringExact(value)
             ElseIf _grid.EditingControl IsNot Nothing Then
                 _grid.EditingControl.Text = value
             End If
@@ -651,10 +660,67 @@ Public Class Sheet
     End Property
 
     Private Sub EndEditQuietly()
+        If _comboOpen Then CloseCombo(False)
         If _grid.IsCurrentCellInEditMode Then
             _grid.CancelEdit()
             _grid.EndEdit()
         End If
+    End Sub
+
+    ''' <summary>Opens the drop-down of a combo cell over the cell, with the editor's items.</summary>
+    Private Sub OpenCombo(ByVal cell As Cell)
+        Dim editor As SuperiorComboEditor = DirectCast(cell.EffectiveEditor, SuperiorComboEditor)
+        _combo.Items.Clear()
+        For Each item As ComboItem In editor.Items
+            _combo.Items.Add(item.ToString())
+        Next
+        _combo.SelectedIndex = editor.IndexOfValue(cell.StoredValue)
+        _combo.Bounds = _grid.GetCellDisplayRectangle(cell.ColumnObject.Index, cell.RowObject.Index, False)
+        _editingCell = cell
+        _comboOpen = True
+        _combo.Visible = True
+        _combo.Focus()
+        RaiseEvent EnterEdit(Me, New EnterEditEventArgs())
+    End Sub
+
+    ''' <summary>Leaves the combo edit: LeaveEdit may keep it open; on commit the chosen item's value is stored as the user's.</summary>
+    Private Sub CloseCombo(ByVal commit As Boolean)
+        If Not _comboOpen Then Return
+        Dim cell As Cell = _editingCell
+        If commit Then
+            Dim leave As New LeaveEditEventArgs()
+            RaiseEvent LeaveEdit(Me, leave)
+            If leave.Cancel Then Return
+        End If
+        Dim text As String = _combo.Text
+        _comboOpen = False
+        _editingCell = Nothing
+        _combo.Visible = False
+        If commit Then
+            Dim value As Object = Nothing
+            If cell.EffectiveEditor.ParseText(text, value) Then
+                _userAction = True
+                Try
+                    StoreValue(cell, value)
+                Finally
+                    _userAction = False
+                End Try
+            End If
+        End If
+        RefreshCell(cell)
+        If Me.ContainsFocus AndAlso Not _grid.Focused Then _grid.Focus()
+    End Sub
+
+    Private Sub Combo_SelectionChangeCommitted(ByVal sender As Object, ByVal e As EventArgs) Handles _combo.SelectionChangeCommitted
+        If _comboOpen AndAlso Not _combo.DroppedDown Then CloseCombo(True)
+    End Sub
+
+    Private Sub Combo_DropDownClosed(ByVal sender As Object, ByVal e As EventArgs) Handles _combo.DropDownClosed
+        If _comboOpen Then CloseCombo(True)
+    End Sub
+
+    Private Sub Combo_Leave(ByVal sender As Object, ByVal e As EventArgs) Handles _combo.Leave
+        If _comboOpen Then CloseCombo(True)
     End Sub
 
 #End Region
@@ -807,7 +873,7 @@ Public Class Sheet
         Dim wasSyncing As Boolean = _syncing
         _syncing = True
         Try
-            If _grid.IsCurrentCellInEditMode Then _grid.CancelEdit() : _grid.EndEdit()
+            EndEditQuietly()
             _grid.Rows.Clear()
             While _grid.ColumnCount > _columns.Count
                 _grid.Columns.RemoveAt(_grid.ColumnCount - 1)
@@ -878,7 +944,7 @@ Public Class Sheet
         Next
     End Sub
 
-    ''' <summary>Shows one cell: a drop-down for an editable combo cell, else text; read-only and grey when it can't be changed.</summary>
+    ''' <summary>Shows one cell's text; read-only, and grey when it is disabled (combo cells open the sheet's drop-down).</summary>
     Private Sub SyncCell(ByVal cell As Cell)
         Dim c As Integer = cell.ColumnObject.Index
         Dim r As Integer = cell.RowObject.Index
@@ -887,21 +953,7 @@ Public Class Sheet
         Dim editor As GridEditor = cell.EffectiveEditor
         Dim editable As Boolean = IsEditable(cell)
         Dim text As String = If(IsMergedAway(c, r), String.Empty, editor.FormatValue(cell.StoredValue))
-        Dim combo As SuperiorComboEditor = TryCast(editor, SuperiorComboEditor)
-        Dim wantCombo As Boolean = combo IsNot Nothing AndAlso editable AndAlso combo.ShowDropDown = Visibility.Visible
         Dim gridCell As DataGridViewCell = _grid.Rows(r).Cells(c)
-        If wantCombo <> (TypeOf gridCell Is DataGridViewComboBoxCell) Then
-            gridCell = If(wantCombo, CType(New DataGridViewComboBoxCell() With {.FlatStyle = FlatStyle.Flat}, DataGridViewCell), New DataGridViewTextBoxCell())
-            _grid.Rows(r).Cells(c) = gridCell
-        End If
-        If wantCombo Then
-            Dim comboCell As DataGridViewComboBoxCell = DirectCast(gridCell, DataGridViewComboBoxCell)
-            comboCell.Items.Clear()
-            For Each item As ComboItem In combo.Items
-                comboCell.Items.Add(item.ToString())
-            Next
-            If text <> String.Empty AndAlso Not comboCell.Items.Contains(text) Then comboCell.Items.Add(text)
-        End If
         gridCell.Value = text
         gridCell.ReadOnly = Not editable
         Dim shownEnabled As Boolean = cell.Enabled AndAlso cell.RowObject.Enabled AndAlso cell.ColumnObject.Enabled
@@ -924,6 +976,11 @@ Public Class Sheet
             e.Cancel = True
             Return
         End If
+        If TypeOf cell.EffectiveEditor Is SuperiorComboEditor Then
+            e.Cancel = True
+            OpenCombo(cell)
+            Return
+        End If
         _editingCell = cell
         RaiseEvent EnterEdit(Me, New EnterEditEventArgs())
     End Sub
@@ -936,8 +993,6 @@ Public Class Sheet
             box.MaxLength = If(textEditor IsNot Nothing AndAlso textEditor.MaxLength > 0 AndAlso Not textEditor.LengthAsByte, textEditor.MaxLength, 32767)
             If Not HighlightEditText Then box.SelectionStart = box.TextLength
         End If
-        Dim combo As ComboBox = TryCast(e.Control, ComboBox)
-        If combo IsNot Nothing Then combo.DropDownStyle = ComboBoxStyle.DropDownList
     End Sub
 
     ''' <summary>Leaving an edit: LeaveEdit may keep it open; invalid text raises CellNotify(EditValueInvalid); a valid value is stored as the user's.</summary>
@@ -1030,6 +1085,7 @@ Public Class Sheet
     End Sub
 
     Private Sub Grid_Scroll(ByVal sender As Object, ByVal e As ScrollEventArgs) Handles _grid.Scroll
+        If _comboOpen Then CloseCombo(True)
         OnScroll(Me, e)
     End Sub
 
@@ -1053,7 +1109,7 @@ Public Class Sheet
 
     Private Sub Grid_MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs) Handles _grid.MouseMove
         OnMouseMove(e)
-        If AllowDragDropRange AndAlso e.Button = MouseButtons.Left AndAlso Not _dragStart.IsEmpty AndAlso Not _grid.IsCurrentCellInEditMode Then
+        If AllowDragDropRange AndAlso e.Button = MouseButtons.Left AndAlso Not _dragStart.IsEmpty AndAlso Not EditState Then
             Dim drag As Size = SystemInformation.DragSize
             If Math.Abs(e.X - _dragStart.X) > drag.Width OrElse Math.Abs(e.Y - _dragStart.Y) > drag.Height Then
                 _dragStart = Point.Empty
@@ -1075,11 +1131,22 @@ Public Class Sheet
         For Each shortCut As ShortCut In _shortCuts
             If shortCut.Key = keyData Then
                 shortCut.RaiseNotify(Me, New ShortCutNotifyEventArgs(ActivePosition, shortCut.Actions))
-                ' The grid itself then does what the key does (Escape cancels the edit).
-                Return False
+                ' Then the key does what it does (Escape cancels the edit).
+                Exit For
             End If
         Next
-        If Not AllowClipboard OrElse _grid.IsCurrentCellInEditMode OrElse ActivePosition.IsEmpty Then Return False
+        If _comboOpen Then
+            Select Case keyData
+                Case Keys.Escape
+                    CloseCombo(False)
+                    Return True
+                Case Keys.Enter, Keys.Tab
+                    CloseCombo(True)
+                    Return True
+            End Select
+            Return False
+        End If
+        If Not AllowClipboard OrElse EditState OrElse ActivePosition.IsEmpty Then Return False
         Select Case keyData
             Case Keys.Control Or Keys.C
                 Return Clip(ClippingAction.Copy)

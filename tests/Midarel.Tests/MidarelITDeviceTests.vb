@@ -104,7 +104,7 @@ Public Class MidarelITDeviceTests
     Private Shared Function RunJob(ByVal systemType As SystemTypes, ByVal modelNo As Integer, ByVal operation As OperationTypes, ByVal group As TruncateGroup,
                                    Optional ByVal restoreDirectory As String = Nothing, Optional ByVal workDirectory As String = Nothing,
                                    Optional ByVal parameter As String = Nothing, Optional ByVal sameVersionAnswer As Boolean = True) As String
-        Dim r = WithRunner(Function(runner) runner.Run(systemType, modelNo, operation, group, restoreDirectory, If(workDirectory, NewFolder()), parameter, sameVersionAnswer)) : Console.Error.WriteLine("DBG " & r) : Return r
+        Return WithRunner(Function(runner) runner.Run(systemType, modelNo, operation, group, restoreDirectory, If(workDirectory, NewFolder()), parameter, sameVersionAnswer))
     End Function
 
 #End Region

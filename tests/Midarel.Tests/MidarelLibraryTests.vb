@@ -131,8 +131,8 @@ Public Class MidarelLibraryTests
             System.IO.File.WriteAllText(scriptPath,
                 "<Command>" &
                 "<Device SystemType=""ITZ"">" &
-                "<Script Operation=""FullBackup""><Action><Service>FTP</Service><Request>login user pass</Request></Action>" &
-                "<Action><Service>Internal</Service><Request>ftp backup</Request><Identifier>backup_manufacture</Identifier></Action></Script>" &
+                "<Script Operation=""FullBackup""><Action Service=""FTP"" Request=""login user pass"" />" &
+                "<Action Service=""Internal"" Request=""ftp backup"" Identifier=""backup_manufacture"" /></Script>" &
                 "<Truncate Group=""Schedule"" Name=""/data/schedule;/data/calendar*"" />" &
                 "</Device></Command>")
             Dim command As Command = New XmlFileSerializer(Of Command)().Deserialize(scriptPath)

@@ -54,6 +54,16 @@ Namespace Connects
             End Get
         End Property
 
+
+        ''' <summary>
+        ''' The address the device answered with (this reply carries one), read like DiscoveryResult.PrimaryAddress.
+        ''' </summary>
+        Public ReadOnly Property PrimaryAddress() As IPAddress
+            Get
+                Return _address
+            End Get
+        End Property
+
 #End Region
 
     End Class

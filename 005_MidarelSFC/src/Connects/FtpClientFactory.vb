@@ -1,4 +1,5 @@
 Imports PSC.Framework.Net
+Imports Midarel.IT.Connects
 Imports Midarel.Entity
 Imports Midarel.SFC.Entity
 

@@ -19,7 +19,7 @@ Namespace Connects
   ''' Visits each prefix from the root, e.g. "a//b/" gives "/a" then "/a/b". Empty segments are
   ''' skipped, and the client is always left at "/".
   ''' </summary>
-  Public Sub MakeDirectoryRecursively(ByVal ftp As IFtpClient, ByVal remoteDirectory As String)
+  Public Sub MakeDirectoryRecursively(ByVal ftp As Midarel.IT.Connects.IFtpClient, ByVal remoteDirectory As String)
     ftp.SetDirectory("/")
 
     Dim path As String = ""

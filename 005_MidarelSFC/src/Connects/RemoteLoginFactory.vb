@@ -21,10 +21,10 @@ Namespace Connects
   ''' SSH is chosen only when "SystemDefault" holds a SystemModelDefault with SSL on for Telnet. A
   ''' missing or other-typed value falls back to plain Telnet.
   ''' </summary>
-  Public Function Create(ByVal server As ServerEntity) As IRemoteLoginClient
+  Public Function Create(ByVal server As ServerEntity) As Midarel.IT.Connects.IRemoteLoginClient
     Dim model As SystemModelDefault = TryCast(server.GetParameter("SystemDefault"), SystemModelDefault)
     If model IsNot Nothing AndAlso model.IsConnectionSSL(ConnectionMethodType.Telnet) Then
-      Return New Connects.DartSshClient()
+      Return New Midarel.IT.Connects.DartSshClient()
     Else
       Return New Connects.FrameworkTelnetClient()
     End If

@@ -31,7 +31,7 @@ Namespace Controller
         invoker.SynchronizingObject = SynchronizingObject
         invoker.WorkDirectory = workDirectory
 
-        Dim commandManager As New Global.Midarel.SFC.Manager.CommandManager(invoker)
+        Dim commandManager As New Midarel.IT.Manager.CommandManager(invoker)
         AddHandler commandManager.StatusChanged, _statusChanged
         AddHandler commandManager.ActionExecution, _actionExecution
         AddHandler commandManager.ProcessStateChanged, _processStateChanged
@@ -71,7 +71,7 @@ Namespace Controller
         invoker.SynchronizingObject = SynchronizingObject
         invoker.WorkDirectory = workDirectory
 
-        Dim commandManager As New Global.Midarel.SFC.Manager.BACnetCommandManager(invoker)
+        Dim commandManager As New Midarel.IT.Manager.BACnetCommandManager(invoker)
         AddHandler commandManager.StatusChanged, _statusChanged
         AddHandler commandManager.ActionExecution, _actionExecution
         AddHandler commandManager.ProcessStateChanged, _processStateChanged
@@ -111,9 +111,7 @@ Namespace Controller
         invoker.SynchronizingObject = SynchronizingObject
         invoker.WorkDirectory = workDirectory
 
-        ' Uses the CommandManager from Midarel.Manager, not the Midarel.SFC.Manager one the other
-        ' jobs use.
-        Dim commandManager As New Global.Midarel.Manager.CommandManager(invoker)
+        Dim commandManager As New Midarel.IT.Manager.CommandManager(invoker)
         AddHandler commandManager.StatusChanged, _statusChanged
         AddHandler commandManager.ActionExecution, _actionExecution
         AddHandler commandManager.ProcessStateChanged, _processStateChanged
@@ -151,7 +149,7 @@ Namespace Controller
         ' manager.
         invoker.WorkDirectory = downloadDirectory
 
-        Dim commandManager As New Global.Midarel.SFC.Manager.CommandManager(invoker)
+        Dim commandManager As New Midarel.IT.Manager.CommandManager(invoker)
         AddHandler commandManager.StatusChanged, _statusChanged
         AddHandler commandManager.ActionExecution, _actionExecution
         AddHandler commandManager.ProcessStateChanged, _processStateChanged

@@ -26,6 +26,7 @@ Imports System.Text
 Imports PSC.Framework.UI.Forms
 Imports PSC.Framework.UI.Forms.Control
 Imports Dart.Ssh
+Imports IFtpClient = Midarel.IT.Connects.IFtpClient
 
 Namespace Controller
     ''' <summary>
@@ -413,7 +414,7 @@ Namespace Controller
             Dim server As ServerEntity = DirectCast(args(0), ServerEntity)
             Dim ftp As IFtpClient = DirectCast(args(1), IFtpClient)
             Dim [default] As SystemModelDefault = DirectCast(server.GetParameter("SystemDefault"), SystemModelDefault)
-            UploadVersionValidator.Validate(server, [default].SoftwareVersion, True)
+            Midarel.IT.Manager.UploadVersionValidator.Validate(server, [default].SoftwareVersion, True)
         End Sub
 
         ''' <summary>
@@ -425,7 +426,7 @@ Namespace Controller
             Dim server As ServerEntity = DirectCast(args(0), ServerEntity)
             Dim ftp As IFtpClient = DirectCast(args(1), IFtpClient)
             Dim [default] As SystemModelDefault = DirectCast(server.GetParameter("SystemDefault"), SystemModelDefault)
-            UploadVersionValidator.ValidateRomAndWeb(server, [default].SoftwareVersion, [default].WebVersion)
+            Midarel.IT.Manager.UploadVersionValidator.ValidateRomAndWeb(server, [default].SoftwareVersion, [default].WebVersion)
         End Sub
 
         ''' <summary>
@@ -467,7 +468,7 @@ Namespace Controller
                 Next
                 ' Rewound so that SetWebInformation reads from the first byte.
                 ms.Seek(0, SeekOrigin.Begin)
-                Dim manager As New WebVersionManager
+                Dim manager As New Midarel.IT.Manager.WebVersionManager
                 manager.SetWebInformation(server, ms)
             End Using
 
@@ -557,7 +558,7 @@ Namespace Controller
                     End If
                 End While
             End Using
-            Dim manager As New UpgradeManager
+            Dim manager As New Midarel.IT.Manager.UpgradeManager
             Using ms As New MemoryStream
                 Dim sw As New StreamWriter(ms)
                 For Each meta In list
@@ -652,7 +653,7 @@ Namespace Controller
         <InvokeAttribute("wifi_control_version")> _
         Private Sub AnalyzeWifiControlVersion(ByVal args As Object())
             Dim server As ServerEntity = DirectCast(args(0), ServerEntity)
-            Dim analyzer As New VersionAnalyzeManager
+            Dim analyzer As New Midarel.IT.Manager.VersionAnalyzeManager
             analyzer.AnalyzeForWifiControl(server, args(1).ToString)
         End Sub
         ''' <summary>

@@ -97,17 +97,12 @@ Namespace UI.Forms.Control
             Me.Activate()
         End Sub
 
-        ''' <summary>
-        ''' Applies the style of the window: the sizing grips of its status bars. Under Mono a tool strip
-        ''' panel sizes itself to its rows only when it is not auto-sized (else it shows one row).
-        ''' </summary>
+        ''' <summary>Applies the style of the window: the sizing grips of its status bars.</summary>
         Protected Sub LoadStyle()
             Dim sizable As Boolean = Me.FormBorderStyle = FormBorderStyle.Sizable OrElse Me.FormBorderStyle = FormBorderStyle.SizableToolWindow
-            Dim onMono As Boolean = Type.GetType("Mono.Runtime") IsNot Nothing
             For Each child As System.Windows.Forms.Control In ChildControls
                 Dim bar = TryCast(child, StatusStrip)
                 If bar IsNot Nothing Then bar.SizingGrip = AutoSizingGrip AndAlso sizable
-                If onMono AndAlso TypeOf child Is ToolStripPanel Then child.AutoSize = False
             Next
         End Sub
 
@@ -140,6 +135,16 @@ Namespace UI.Forms.Control
                 System.Diagnostics.Trace.TraceError(ex.ToString())
             End Try
             MyBase.OnLoad(e)
+        End Sub
+
+        ''' <summary>Under Mono an auto-sized tool strip panel keeps the height of one row: once shown, it takes the height of its rows.</summary>
+        Protected Overrides Sub OnShown(e As EventArgs)
+            If Type.GetType("Mono.Runtime") IsNot Nothing Then
+                For Each panel In ChildControls.OfType(Of ToolStripPanel)()
+                    panel.AutoSize = False
+                Next
+            End If
+            MyBase.OnShown(e)
         End Sub
 
         Protected Overrides Sub OnFormClosed(e As FormClosedEventArgs)
