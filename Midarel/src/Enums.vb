@@ -182,6 +182,98 @@ Public Enum SystemTypes
     CHILLER_OWS
     ACT3
     AM3
+    AE50
+    A_controlServerBasic
+    A_controlServerLite
+    AiController
+    Aircon
+    BACnetCompliant
+    BACnetIP
+    BACnetMSTP
+    BMS
+    CITY_MULTI
+    CM
+    CONTEC
+    CenterSystem
+    CentralController
+    CentralControllerLite
+    CentralControllerStandard
+    ComlyController
+    CompliantFirstClass
+    CompliantK1
+    CompliantK2
+    CompliantK3
+    CompliantLarge
+    CompliantMaster
+    CompliantMiddle
+    CompliantProfessionalMultiUnit
+    CompliantProfessionalNB
+    CompliantSmall
+    CompliantStandardType
+    E2
+    EGW
+    ESS
+    EWEB
+    EcoRj
+    EcoSolution
+    Elev
+    FamilyAir
+    FamilyEco
+    FamilyMini
+    FamilyMuls
+    FamilySmulti
+    GroupBasedModels
+    H_LINK
+    HoneyWellController
+    HotWaterSupplyIndoor
+    HotWaterSupplyOutdoor
+    IPDU
+    Intelligent
+    JcmController
+    LargeLocalSystemController
+    LocalSystemControllerClass1
+    LocalSystemControllerClass1_Module
+    Luna
+    [ME]
+    MEBACnet
+    MEBACnet_J
+    ME_J
+    Multi
+    MultiS1000
+    MultiS2
+    RegionalModels
+    SEPARATETYPE
+    SEPARATETYPE_U
+    SERIESTYPE_U
+    SeasideVastConstruction
+    Siemens
+    SimultaneousCoolingAndHeatingModels
+    SmallLocalSystemController
+    SmartMulti
+    System1
+    System1mini
+    System2
+    SystemD
+    SystemDII
+    SystemDIII
+    SystemDIV
+    TCC
+    TCCM
+    TouchScreen_Old
+    TrunkSystemController
+    TrunkSystemController_Moudle
+    VRF_only
+    VrfController
+    Weather
+    WirelessAP
+    XMPTRM
+    ZEM
+    ZMU
+    ZoneController
+    iTC
+    DisplaySystemVer2
+    DisplaySystem
+    InformationSystem
 End Enum
 
 Public Enum ServerTypes
@@ -279,6 +371,21 @@ Public Enum ServerTypes
     Corresponding_BACnet_SELECT
     BACnet_OWS
     Cyber_Router
+    A
+    CM3F
+    CMSA
+    CMTB
+    CMUA
+    G_BACnet
+    L3
+    M_BACnet
+    S_BACnet
+    TypeA
+    WebBased
+    WebBasedForHappyParking
+    WebBased_Option
+    WirelessAP_2
+    ZEB
 End Enum
 
 Public Enum UnitTypes
@@ -304,6 +411,7 @@ Public Enum UnitTypes
     Empty
     D7SeriesOutdoor
     Unknown
+    GR
 End Enum
 
 Public Enum ModelTypes
@@ -327,6 +435,10 @@ Public Enum ModelTypes
     Dio
     FSU_PACKAIR
     Ventilation_Corresponding_BACnet_SELECT_FUSION
+    PACBLC
+    TYPE_11060018_TCCB
+    TYPE_99012000_TCC_LINK_GENERIC_INDOOR_MODEL
+    TYPE_99012001_PACKAGED_AIR_CONDITIONER
 End Enum
 
 Public Enum CountryTypes
@@ -347,6 +459,7 @@ Public Enum CountryTypes
     JPN
     Chinese
     ControllerBuildIn
+    CN
 End Enum
 
 Public Enum ProcessTypes
@@ -361,6 +474,7 @@ Public Enum TemperatureUnits
     CelsiusKansaiElectronic
     ExcludingWbcCelsius
     Celsius
+    Automatic
 End Enum
 
 Public Enum IOFunctions
@@ -408,12 +522,19 @@ Public Enum IOFunctions
     DIO
     [Nothing]
     IndoorPowerMeter
+    FaultInputOutput
+    NewControlSwitch
+    NotUsed
+    NotifyALM
+    RemoteControl
+    Reserve
 End Enum
 
 Public Enum EnergyMonitorings
     Supported
     None
     Yes
+    Unavailable
 End Enum
 
 Public Enum Permissions
@@ -439,6 +560,9 @@ Public Enum Permissions
     Accessible
     Permit
     [Optional]
+    Disabled
+    Invalid
+    Monitoring
 End Enum
 
 Public Enum IndoorCountTypes
@@ -447,6 +571,8 @@ Public Enum IndoorCountTypes
     MultiControl
     Type2
     ServerSetValue
+    Polygonal
+    ZoneCheck
 End Enum
 
 ''' <summary>
@@ -473,6 +599,8 @@ Public Enum SettingModeType
     Maintenance
     Expert
     SELF
+    Auto
+    Manual
 End Enum
 
 Public Enum IFFunctions
@@ -676,6 +804,7 @@ End Enum
 
 Public Enum TemperatureIntervals
     Ten
+    Celsius
 End Enum
 
 Public Enum ObjectTypes
@@ -733,6 +862,7 @@ End Enum
 
 Public Enum DeviceInstanceNumberTypes
     CountryType
+    Editable
 End Enum
 
 Public Enum CovTransmissionMethodTypes

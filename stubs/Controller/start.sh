@@ -31,6 +31,8 @@
 #   /data/searchlog          search-object logs
 #   /wwwroot/version.xml     web version (" * 1.00 (20/04/01)"), /wwwroot/layout/ layout files,
 #   /wwwroot/location.txt    positions
+# upgrade/versionup.zip (not copied to the disk): a sample MidarelIT Tool > Upgrade folder for this
+# disk (ROM and WEB 1.00 -> 1.10; zip password "midarel", as Data/Script.xml gives it).
 set -uo pipefail
 here="$(cd "$(dirname "$0")" && pwd)"
 

@@ -194,6 +194,8 @@ End Class
 ''' <summary>Actions a ShortCut runs. Callers also pass other values cast from Integer.</summary>
 Public Enum KeyAction
     CancelEdit = 8
+    ''' <summary>Commits the open cell edit (the zone sheet runs it as CType(16, KeyAction) when a block is selected).</summary>
+    EndEdit = 16
 End Enum
 
 Public Enum CellNotifyEvents

@@ -34,13 +34,13 @@ Namespace Sheets
                 ' Each enum member name must match a property of BACnetSetting, because the value
                 ' is read by reflection using that name.
                 For Each value As BACnetSettingRows In [Enum].GetValues(GetType(BACnetSettingRows))
-                    Me.Sheets.SetValue(CInt(BACnetSettingColumns.Value), CInt(value), ReflectionUtils.GetPropertyValue(value.ToString, Settings.BACnetSetting))
+                    Me.Sheets.SetValue(CInt(BACnetSettingColumns.Data), CInt(value), ReflectionUtils.GetPropertyValue(value.ToString, Settings.BACnetSetting))
                 Next
 
                 ' These two rows are written again as text after the loop, so the masked address
                 ' cells show the stored string rather than the raw value.
-                Me.Sheets.SetText(CInt(BACnetSettingColumns.Value), CInt(BACnetSettingRows.CovUnicastAddress), Settings.BACnetSetting.CovUnicastAddress)
-                Me.Sheets.SetText(CInt(BACnetSettingColumns.Value), CInt(BACnetSettingRows.DefaultRouter), Settings.BACnetSetting.DefaultRouter)
+                Me.Sheets.SetText(CInt(BACnetSettingColumns.Data), CInt(BACnetSettingRows.CovUnicastAddress), Settings.BACnetSetting.CovUnicastAddress)
+                Me.Sheets.SetText(CInt(BACnetSettingColumns.Data), CInt(BACnetSettingRows.DefaultRouter), Settings.BACnetSetting.DefaultRouter)
 
             Finally
                 EndOperation()
@@ -124,7 +124,7 @@ Namespace Sheets
         End Sub
         Public Sub CheckChangedValue(ByVal e As ValueChangedEventArgs)
 
-            If Not e.Position.Column = CInt(BACnetSettingColumns.Value) Then
+            If Not e.Position.Column = CInt(BACnetSettingColumns.Data) Then
                 Return
             End If
 
@@ -132,11 +132,11 @@ Namespace Sheets
                 Case CInt(BACnetSettingRows.DeviceInstanceNumber)
 
                     ' InstanceNumberSetting is editable only when DeviceInstanceNumber selects it.
-                    sheets(CInt(BACnetSettingColumns.Value), CInt(BACnetSettingRows.InstanceNumberSetting)).Enabled = DirectCast(Me.Sheets.GetValue(e.Position), DeviceInstanceNumberTypes) = DeviceInstanceNumberTypes.InstanceNumberSetting
-                    If Not sheets(CInt(BACnetSettingColumns.Value), CInt(BACnetSettingRows.InstanceNumberSetting)).Enabled Then
+                    sheets(CInt(BACnetSettingColumns.Data), CInt(BACnetSettingRows.InstanceNumberSetting)).Enabled = DirectCast(Me.Sheets.GetValue(e.Position), DeviceInstanceNumberTypes) = DeviceInstanceNumberTypes.Editable
+                    If Not sheets(CInt(BACnetSettingColumns.Data), CInt(BACnetSettingRows.InstanceNumberSetting)).Enabled Then
                         ' When the row becomes disabled it is reset to 0, so no stale instance
                         ' number is saved.
-                        Me.Sheets.SetValue(CInt(BACnetSettingColumns.Value), CInt(BACnetSettingRows.InstanceNumberSetting), 0)
+                        Me.Sheets.SetValue(CInt(BACnetSettingColumns.Data), CInt(BACnetSettingRows.InstanceNumberSetting), 0)
                     End If
             End Select
 
@@ -153,7 +153,7 @@ Namespace Sheets
                     Continue For
                 End If
 
-                value = Me.Sheets.GetValue(CInt(BACnetSettingColumns.Value), CInt(row))
+                value = Me.Sheets.GetValue(CInt(BACnetSettingColumns.Data), CInt(row))
                 If ValueAttribute.GetValueAttribute(row) IsNot Nothing Then
 
                     Dim valueType As String = ValueAttribute.GetValueAttribute(row).ToString
@@ -174,7 +174,7 @@ Namespace Sheets
                     Case BACnetSettingRows.CovUnicastAddress, BACnetSettingRows.DefaultRouter
                         ' The two address rows are stored a second time from the cell text with
                         ' the mask underscores removed, and this replaces the value set above.
-                        ReflectionUtils.SetPropertyValue(row.ToString, Me.Settings.BACnetSetting, Me.Sheets.GetText(CInt(BACnetSettingColumns.Value), CInt(row)).Replace("_", String.Empty))
+                        ReflectionUtils.SetPropertyValue(row.ToString, Me.Settings.BACnetSetting, Me.Sheets.GetText(CInt(BACnetSettingColumns.Data), CInt(row)).Replace("_", String.Empty))
                     Case Else
                         Continue For
                 End Select

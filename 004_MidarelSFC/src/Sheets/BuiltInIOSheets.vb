@@ -48,10 +48,10 @@ Namespace Sheets
                         row.Tag = chan
 
                         '' IO機能（ハードウェアと異なる）
-                        Me.Sheets.SetValue(CInt(BuiltInIOColumns.IOFunction), row.Index, chan.IOFunction)
+                        Me.Sheets.SetValue(CInt(InterfaceBuiltInIOColumns.IOFunction), row.Index, chan.IOFunction)
 
                         '' コンタクト
-                        Me.Sheets.SetValue(CInt(BuiltInIOColumns.SignalLogic), row.Index, chan.SignalLogic)
+                        Me.Sheets.SetValue(CInt(InterfaceBuiltInIOColumns.SignalLogical), row.Index, chan.SignalLogic)
 
                     Next
 

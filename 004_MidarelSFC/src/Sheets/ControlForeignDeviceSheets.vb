@@ -179,8 +179,8 @@ Namespace Sheets
         ''' 追加可能かどうかのチェックを行います。
         ''' </summary>
         Public Sub CheckAdd()
-            Dim manager As New SystemModelDefaultManager
-            Dim defaultValue As SystemModelDefault = manager.GetSystemModelDefault(Settings.SystemType, Settings.SystemModelNo, True)
+            Dim manager As New Manager.SystemModelDefaultManager
+            Dim defaultValue As Entity.SystemModelDefault = manager.GetSystemModelDefault(Settings.SystemType, Settings.SystemModelNo, True)
             Dim item As KeyValueEntity = defaultValue.Options.GetKeyValueEntity(KeyMaxForeignDevice)
             ' If the model has no MaxForeignDevice option, there is no limit on adding rows.
             If item Is Nothing Then

@@ -338,7 +338,7 @@ Namespace Sheets
                         target = indoor.ControlLink.General
                 End Select
 
-                For Each input In target
+                For Each input As ControlInputEntity In target
                     If input.InputType = ControlInputTypes.ControlLink AndAlso
                         input.LinkNo = no AndAlso input.Level > 0 Then
                         Return True

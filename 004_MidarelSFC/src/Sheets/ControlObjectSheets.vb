@@ -99,11 +99,11 @@ Public Class ControlObjectSheets
                             disableEditor(ControlObjectSettingColumns.EventJudgeTime)
                     End Select
                     .Rows(rowIndex).Tag = entity
-                    .SetValue(ControlObjectSettingColumns.ControlObjectId, rowIndex, entity.Objects)
+                    .SetValue(ControlObjectSettingColumns.ObjectName, rowIndex, entity.Objects)
                     .SetValue(ControlObjectSettingColumns.ObjectType, rowIndex, entity.ObjectType)
-                    .SetValue(ControlObjectSettingColumns.Events, rowIndex + 0, entity.Events.NORMAL)
-                    .SetValue(ControlObjectSettingColumns.Events, rowIndex + 1, entity.Events.OFFNORMAL)
-                    .SetValue(ControlObjectSettingColumns.Events, rowIndex + 2, entity.Events.FAULT)
+                    .SetValue(ControlObjectSettingColumns.EventMode, rowIndex + 0, entity.Events.NORMAL)
+                    .SetValue(ControlObjectSettingColumns.EventMode, rowIndex + 1, entity.Events.OFFNORMAL)
+                    .SetValue(ControlObjectSettingColumns.EventMode, rowIndex + 2, entity.Events.FAULT)
                     .SetValue(ControlObjectSettingColumns.EventJudgeTime, rowIndex, entity.EventJudgeTime)
                     .SetValue(ControlObjectSettingColumns.CovOnOff, rowIndex, entity.CovOnOff)
                     .SetValue(ControlObjectSettingColumns.EventState, rowIndex + 0, entity.EventState.NORMAL)
@@ -219,7 +219,7 @@ Public Class ControlObjectSheets
     Public Sub GetChangedValue(ByVal position As Position)
         Dim value = Me.Sheets.GetValue(position)
         Select Case position.Column
-            Case ControlObjectSettingColumns.Events
+            Case ControlObjectSettingColumns.EventMode
                 ' Row Mod 3 gives the flag offset, and the entity lives on the block's first row.
                 ' For example, row 13 has offset 1, so OFFNORMAL of the entity on row 12 is set.
                 Select Case position.Row Mod MultiRowCount
@@ -396,11 +396,11 @@ Public Class ControlObjectSheets
                 Dim rowIndex As Integer = entity.Objects * MultiRowCount
                 With Sheets
                     .Rows(rowIndex).Tag = entity
-                    .SetValue(ControlObjectSettingColumns.ControlObjectId, rowIndex, entity.Objects)
+                    .SetValue(ControlObjectSettingColumns.ObjectName, rowIndex, entity.Objects)
                     .SetValue(ControlObjectSettingColumns.ObjectType, rowIndex, entity.ObjectType)
-                    .SetValue(ControlObjectSettingColumns.Events, rowIndex + 0, entity.Events.NORMAL)
-                    .SetValue(ControlObjectSettingColumns.Events, rowIndex + 1, entity.Events.OFFNORMAL)
-                    .SetValue(ControlObjectSettingColumns.Events, rowIndex + 2, entity.Events.FAULT)
+                    .SetValue(ControlObjectSettingColumns.EventMode, rowIndex + 0, entity.Events.NORMAL)
+                    .SetValue(ControlObjectSettingColumns.EventMode, rowIndex + 1, entity.Events.OFFNORMAL)
+                    .SetValue(ControlObjectSettingColumns.EventMode, rowIndex + 2, entity.Events.FAULT)
                     .SetValue(ControlObjectSettingColumns.EventJudgeTime, rowIndex, entity.EventJudgeTime)
                     .SetValue(ControlObjectSettingColumns.CovOnOff, rowIndex, entity.CovOnOff)
                     .SetValue(ControlObjectSettingColumns.EventState, rowIndex + 0, entity.EventState.NORMAL)

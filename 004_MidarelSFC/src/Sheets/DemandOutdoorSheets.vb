@@ -115,16 +115,16 @@ Namespace Sheets
             Dim serverSetting As ServerSetting = Nothing
 
             Select Case Me.Settings.SystemType
-                Case Entity.SystemTypes.SystemD, _
-                Entity.SystemTypes.SystemDII, _
-                Entity.SystemTypes.SystemDIII, _
-                Entity.SystemTypes.SystemDIV
+                Case Midarel.SystemTypes.SystemD, _
+                Midarel.SystemTypes.SystemDII, _
+                Midarel.SystemTypes.SystemDIII, _
+                Midarel.SystemTypes.SystemDIV
 
                     serverSetting = Me.Settings.CompliantSetting
 
-                Case Entity.SystemTypes.System1, _
-                Entity.SystemTypes.System1mini, _
-                Entity.SystemTypes.System2
+                Case Midarel.SystemTypes.System1, _
+                Midarel.SystemTypes.System1mini, _
+                Midarel.SystemTypes.System2
 
                     serverSetting = Me.Settings.ControllerSetting
                     If Me.Settings.SystemSetting.ControllerBuiltInIO = Permissions.Valid Then

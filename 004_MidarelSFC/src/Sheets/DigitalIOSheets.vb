@@ -99,19 +99,19 @@ Namespace Sheets
 				' 54 up belong to different sources depending on selectedIndex.
 				Select Case Settings.SystemType
 
-					Case Entity.SystemTypes.Professional, Entity.SystemTypes.Standard
+					Case Midarel.SystemTypes.Professional, Midarel.SystemTypes.Standard
 						Me.ChangeInterfaceHiddenTouchScreen(selectedIndex)
 
-					Case Entity.SystemTypes.CompliantFirstClass,
-							 Entity.SystemTypes.CompliantStandardType,
-							 Entity.SystemTypes.CompliantProfessionalNB,
-							 Entity.SystemTypes.CompliantProfessionalMultiUnit
+					Case Midarel.SystemTypes.CompliantFirstClass,
+							 Midarel.SystemTypes.CompliantStandardType,
+							 Midarel.SystemTypes.CompliantProfessionalNB,
+							 Midarel.SystemTypes.CompliantProfessionalMultiUnit
 						Me.ChangeInterfaceHiddenCompliant()
 
-					Case Entity.SystemTypes.WebBased
+					Case Midarel.SystemTypes.WebBased
 						Me.ChangeInterfaceHiddenWebBased(selectedIndex)
 
-					Case Entity.SystemTypes.BacNet
+					Case Midarel.SystemTypes.BacNet
 						Me.ChangeInterfaceHiddenBACnet(selectedIndex)
 
 				End Select
@@ -370,19 +370,19 @@ Namespace Sheets
 
 				Select Case Settings.SystemType
 
-					Case Entity.SystemTypes.Professional, Entity.SystemTypes.Standard
+					Case Midarel.SystemTypes.Professional, Midarel.SystemTypes.Standard
 						Me.SetHeaderTouchScreen(selectedIndex)
 
-					Case Entity.SystemTypes.CompliantFirstClass,
-							 Entity.SystemTypes.CompliantStandardType,
-							 Entity.SystemTypes.CompliantProfessionalNB,
-							 Entity.SystemTypes.CompliantProfessionalMultiUnit
+					Case Midarel.SystemTypes.CompliantFirstClass,
+							 Midarel.SystemTypes.CompliantStandardType,
+							 Midarel.SystemTypes.CompliantProfessionalNB,
+							 Midarel.SystemTypes.CompliantProfessionalMultiUnit
 						Me.SetHeaderCompliant()
 
-					Case Entity.SystemTypes.WebBased
+					Case Midarel.SystemTypes.WebBased
 						Me.SetHeaderWebBased(selectedIndex)
 
-					Case Entity.SystemTypes.BacNet
+					Case Midarel.SystemTypes.BacNet
 						Me.SetHeaderBACnet(selectedIndex)
 
 				End Select
@@ -603,19 +603,19 @@ Namespace Sheets
 			' SetValue must run afterwards for the names to show.
 			Select Case Settings.SystemType
 
-				Case Entity.SystemTypes.Professional, Entity.SystemTypes.Standard
+				Case Midarel.SystemTypes.Professional, Midarel.SystemTypes.Standard
 					Me.SetNameTouchScreen()
 
-				Case Entity.SystemTypes.CompliantFirstClass,
-						 Entity.SystemTypes.CompliantStandardType,
-						 Entity.SystemTypes.CompliantProfessionalNB,
-						 Entity.SystemTypes.CompliantProfessionalMultiUnit
+				Case Midarel.SystemTypes.CompliantFirstClass,
+						 Midarel.SystemTypes.CompliantStandardType,
+						 Midarel.SystemTypes.CompliantProfessionalNB,
+						 Midarel.SystemTypes.CompliantProfessionalMultiUnit
 					Me.SetNameCompliant()
 
-				Case Entity.SystemTypes.WebBased
+				Case Midarel.SystemTypes.WebBased
 					Me.SetNameWebBased()
 
-				Case Entity.SystemTypes.BacNet
+				Case Midarel.SystemTypes.BacNet
 					Me.SetNameBACnet()
 
 			End Select
@@ -835,19 +835,19 @@ Namespace Sheets
 
 				Select Case Settings.SystemType
 
-					Case Entity.SystemTypes.Professional, Entity.SystemTypes.Standard
+					Case Midarel.SystemTypes.Professional, Midarel.SystemTypes.Standard
 						Me.SetValueTouchScreen(selectedIndex)
 
-					Case Entity.SystemTypes.CompliantFirstClass,
-							 Entity.SystemTypes.CompliantStandardType,
-							 Entity.SystemTypes.CompliantProfessionalNB,
-							 Entity.SystemTypes.CompliantProfessionalMultiUnit
+					Case Midarel.SystemTypes.CompliantFirstClass,
+							 Midarel.SystemTypes.CompliantStandardType,
+							 Midarel.SystemTypes.CompliantProfessionalNB,
+							 Midarel.SystemTypes.CompliantProfessionalMultiUnit
 						Me.SetValueCompliant()
 
-					Case Entity.SystemTypes.WebBased
+					Case Midarel.SystemTypes.WebBased
 						Me.SetValueWebBased(selectedIndex)
 
-					Case Entity.SystemTypes.BacNet
+					Case Midarel.SystemTypes.BacNet
 						Me.SetValueBACnet(selectedIndex)
 
 				End Select
@@ -1110,9 +1110,9 @@ Namespace Sheets
 
 			Select Case Settings.SystemType
 
-				Case Entity.SystemTypes.Professional
+				Case Midarel.SystemTypes.Professional
 
-					If Settings.CountryType = Entity.CountryTypes.EU Then
+					If Settings.CountryType = Midarel.CountryTypes.EU Then
 
 						' 一体机
 						For Each relay As RelayInterface In Settings.ControllerBuildInSetting.IOInterface
@@ -1146,7 +1146,7 @@ Namespace Sheets
 
 					End If
 
-				Case Entity.SystemTypes.Standard
+				Case Midarel.SystemTypes.Standard
 
 					' 标准型控制器内置
 					For Each relay As RelayInterface In Settings.ControllerBuildInSetting.IOInterface
@@ -1175,10 +1175,10 @@ Namespace Sheets
 						Next
 					Next
 
-				Case Entity.SystemTypes.CompliantFirstClass,
-						 Entity.SystemTypes.CompliantStandardType,
-						 Entity.SystemTypes.CompliantProfessionalNB,
-						 Entity.SystemTypes.CompliantProfessionalMultiUnit
+				Case Midarel.SystemTypes.CompliantFirstClass,
+						 Midarel.SystemTypes.CompliantStandardType,
+						 Midarel.SystemTypes.CompliantProfessionalNB,
+						 Midarel.SystemTypes.CompliantProfessionalMultiUnit
 
 					' 所有信号箱
 					For zz As Integer = 0 To Settings.CompliantSetting.DigitalIOCount - 1
@@ -1191,9 +1191,9 @@ Namespace Sheets
 
 					Next
 
-				Case Entity.SystemTypes.WebBased
+				Case Midarel.SystemTypes.WebBased
 
-				Case Entity.SystemTypes.BacNet
+				Case Midarel.SystemTypes.BacNet
 
 			End Select
 
@@ -1280,21 +1280,21 @@ Namespace Sheets
 				Dim servers As New List(Of ServerSetting)
 
 				Select Case Settings.SystemType
-					Case Entity.SystemTypes.Professional
+					Case Midarel.SystemTypes.Professional
 						servers.Add(Settings.ControllerSetting)
 						If Settings.CountryType <> CountryTypes.EU Then
 							' Outside EU, Professional models also search the intelligent servers;
 							' in EU only the controller is searched.
 							servers.AddRange(Settings.IntelligentServerSettings)
 						End If
-					Case Entity.SystemTypes.Standard
+					Case Midarel.SystemTypes.Standard
 						servers.Add(Settings.ControllerSetting)
-					Case Entity.SystemTypes.CompliantFirstClass,
-							 Entity.SystemTypes.CompliantStandardType,
-							 Entity.SystemTypes.CompliantProfessionalNB,
-							 Entity.SystemTypes.CompliantProfessionalMultiUnit
+					Case Midarel.SystemTypes.CompliantFirstClass,
+							 Midarel.SystemTypes.CompliantStandardType,
+							 Midarel.SystemTypes.CompliantProfessionalNB,
+							 Midarel.SystemTypes.CompliantProfessionalMultiUnit
 						servers.Add(Settings.CompliantSetting)
-					Case Entity.SystemTypes.WebBased
+					Case Midarel.SystemTypes.WebBased
 						' With the integration server disabled, only the web server is searched;
 						' otherwise only the gateway servers.
 						If Settings.SystemSetting.IntegrationServer = Permissions.Disable Then
@@ -1302,7 +1302,7 @@ Namespace Sheets
 						Else
 							servers.AddRange(Settings.GatawayServerSettings)
 						End If
-					Case Entity.SystemTypes.BacNet
+					Case Midarel.SystemTypes.BacNet
 						servers.AddRange(Settings.GatawayServerSettings)
 				End Select
 
@@ -1329,7 +1329,7 @@ Namespace Sheets
 								outChannelSetting = x + 1
 								Select Case Settings.SystemType
 
-									Case Entity.SystemTypes.WebBased, Entity.SystemTypes.BacNet
+									Case Midarel.SystemTypes.WebBased, Midarel.SystemTypes.BacNet
 
 										' Web and BACnet location numbers are built here instead
 										' of by GetInterfaceUniqueNo. The formula assumes 4 boxes
@@ -1503,7 +1503,7 @@ Namespace Sheets
 			Me.RemoveDioItem()
 
 			' 火灾报警（仅中国多联机）
-			If Settings.CountryType = Entity.CountryTypes.CN Then
+			If Settings.CountryType = Midarel.CountryTypes.CN Then
 				Me.RemoveFireAlarmItem()
 			End If
 
@@ -1511,17 +1511,17 @@ Namespace Sheets
 			' back. Rows hidden at this point keep their full list.
 			Select Case Settings.SystemType
 
-				Case Entity.SystemTypes.Standard
+				Case Midarel.SystemTypes.Standard
 
 					' 需求
-					If Settings.ServerType = Entity.ServerTypes.A AndAlso Settings.CountryType <> CountryTypes.EU Then
+					If Settings.ServerType = Midarel.ServerTypes.A AndAlso Settings.CountryType <> CountryTypes.EU Then
 						Me.RemoveDemandItem()
 					End If
 
 					' 联动
 					Me.RemoveLinkageItem()
 
-				Case Entity.SystemTypes.CompliantFirstClass
+				Case Midarel.SystemTypes.CompliantFirstClass
 
 					' 需求
 					If Settings.CountryType <> CountryTypes.EU Then
@@ -1531,7 +1531,7 @@ Namespace Sheets
 					' 联动
 					Me.RemoveLinkageItem()
 
-				Case Entity.SystemTypes.BacNet
+				Case Midarel.SystemTypes.BacNet
 
 					' 控制链接功能
 					Me.RemoveDoorLockItem()
@@ -1932,7 +1932,7 @@ Namespace Sheets
 				Me.Sheets.Reentrant = False
 
 				' 通用信号
-				If newFunction = Entity.IOFunctions.General Then
+				If newFunction = Midarel.IOFunctions.General Then
 
 					Dim control As GrapeCity.Win.ElTabelleSheet.Editors.SuperiorComboEditor = CType(Me.Sheets(1, row).Editor, GrapeCity.Win.ElTabelleSheet.Editors.SuperiorComboEditor)
 					Dim newList As New List(Of GrapeCity.Win.ElTabelleSheet.Editors.ComboItem)
@@ -1985,7 +1985,7 @@ Namespace Sheets
 				End If
 
 				' 仅通用信号时启用通用信号列
-				Me.Sheets(2, row).Enabled = newFunction = Entity.IOFunctions.General
+				Me.Sheets(2, row).Enabled = newFunction = Midarel.IOFunctions.General
 				' Column 2 is enabled only for General. When it is disabled, the general signal is
 				' reset to contact B in both the channel and the cell, so the two stay equal.
 				If Not Me.Sheets(2, row).Enabled Then
