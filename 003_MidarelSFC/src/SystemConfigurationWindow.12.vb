@@ -392,7 +392,7 @@ Partial Public Class SystemConfigurationWindow
                     Select Case mode
                         Case ZoneNameItems.MonthlyReportSummary, ZoneNameItems.MonthlyReportZoneAggregation, ZoneNameItems.MonthlyReportDetail
                             ChangeZoneNameItem(mode, dic)
-                        Case ZoneNameItems.MonthlyReport ' 月報のテナント名を連動するよう対応
+                        Case ZoneNameItems.MonthlyReportTenant ' 月報のテナント名を連動するよう対応
                             Dim zoneNameSheet As New ZoneNameSheets(shtZoneNameSetting, Settings, mode)
                             zoneNameSheet.ChangeMonthlyReportTenantNo(dic)
                     End Select
@@ -583,10 +583,10 @@ Partial Public Class SystemConfigurationWindow
             End If
 
             ' IPアドレス設定（交換機H/Oの、変更有無のチェックのため）
-            If e.Position.Column = ControlLinkSettingColumns.CentralMonitoringUnitAIpAddress Then
+            If e.Position.Column = ControlLinkSettingColumns.DeviceIpAddress Then
                 ' The current IsEdited value is passed along with the changed IP address of
                 ' central monitoring unit A.
-                sheets.SetChangedIpAddress(e, ValueAttribute.GetValueAttribute(ControlLinkSettingColumns.CentralMonitoringUnitAIpAddress).ToString(), IsEdited)
+                sheets.SetChangedIpAddress(e, ValueAttribute.GetValueAttribute(ControlLinkSettingColumns.DeviceIpAddress).ToString(), IsEdited)
             End If
 
         Catch ex As ApplicationException
@@ -610,7 +610,7 @@ Partial Public Class SystemConfigurationWindow
             Dim col As Integer = e.Position.Column
 
             Select Case col
-                Case ControlLinkSettingColumns.DeviceType, ControlLinkSettingColumns.IOUnitA        ' 機器種類、IOユニットアドレス設定が変更された場合
+                Case ControlLinkSettingColumns.DeviceObjectNo, ControlLinkSettingColumns.DeviceIpAddress        ' 機器種類、IOユニットアドレス設定が変更された場合
                     ' A change to the device type or the IO unit address marks the control-linked
                     ' indoor settings as changed, as a removal does.
                     _isChangeControlIndoor = True

@@ -209,9 +209,9 @@ Partial Public Class SystemConfigurationWindow
             ' matching the sheet's column order.
             Dim column As ControlForeignDeviceSettingColumns = CType(e.Position.Column, ControlForeignDeviceSettingColumns)
             Select Case column
-                ' Only the device ID and IP address columns go through SetChangedIpAddress. Other
+                ' Only the IP address column goes through SetChangedIpAddress. Other
                 ' columns are only checked by CheckChangingValue.
-                Case ControlForeignDeviceSettingColumns.DeviceId, ControlForeignDeviceSettingColumns.IpAddress
+                Case ControlForeignDeviceSettingColumns.IpAddress
                     sheets.SetChangedIpAddress(e, column.ToString, Me.IsEdited)
             End Select
         Catch ex As ApplicationException

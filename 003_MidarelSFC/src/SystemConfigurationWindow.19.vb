@@ -225,10 +225,10 @@ Partial Public Class SystemConfigurationWindow
 
                     'ゾーンをまたいで設定されている場合のメッセージ出力が既に確定していない場合
                     If isHudConfirmed = False Then
-                        ' A family is taken as spanning zones when the zone count from
+                        ' A family is taken as spanning zones when the family count from
                         ' GetFamilyGroup differs from the count from GetFamilyGroupAll.
-                        Dim zoneList As List(Of Midarel.Entity.ZoneComposite) = Me.Settings.ZoneSetting.GetFamilyGroup(checkIndoor)
-                        Dim zonelistAll As List(Of Midarel.Entity.ZoneComposite) = Me.Settings.ZoneSetting.GetFamilyGroupAll(checkIndoor)
+                        Dim zoneList As List(Of Midarel.Entity.IndoorSetting) = Me.Settings.ZoneSetting.GetFamilyGroup(checkIndoor)
+                        Dim zonelistAll As List(Of Midarel.Entity.IndoorSetting) = Me.Settings.ZoneSetting.GetFamilyGroupAll(checkIndoor)
                         'ゾーンをまたいで設定されている場合
                         If zoneList.Count <> zonelistAll.Count Then
                             isHudConfirmed = True

@@ -166,7 +166,7 @@ Partial Public Class SystemConfigurationWindow
 
                 Dim sheets As New ServerSheets(shtServerSetting, Settings)
                 sheets.SetChangedIpAddress(e, CType(e.Position.Column, ServerSettingColumns).ToString, IsEdited) 'インターフェース設定を設定シートへ反映パターン
-            Case ServerSettingColumns.NetCount, ServerSettingColumns.DigitalIOCount, ServerSettingColumns.PulseCount
+            Case ServerSettingColumns.TcsNetCount, ServerSettingColumns.DigitalIOCount, ServerSettingColumns.PulseCount
                 ' Only a decrease asks for confirmation; 4 to 2 prompts, 2 to 4 does not. An empty
                 ' old value converts to 0, so it never prompts.
                 If CType(e.OldValue, Integer) <= CType(e.Value, Integer) Then Exit Sub
@@ -223,7 +223,7 @@ Partial Public Class SystemConfigurationWindow
             Case ServerSettingColumns.DefaultGateway              'デフォルトゲートウェイ
                 serverSetting.DefaultGateway = shtServerSetting.GetText(e.Position).Replace("_", String.Empty)
 
-            Case ServerSettingColumns.NetCount                    'ネット設定数
+            Case ServerSettingColumns.TcsNetCount                    'ネット設定数
                 ' Renumbering runs before the new count is stored on serverSetting; the list
                 ' refreshes run after it.
                 NumberingInterfaceNo()
@@ -275,7 +275,7 @@ Partial Public Class SystemConfigurationWindow
         Dim serverSetting As ServerSetting = DirectCast(shtServerSetting.Rows(e.Position.Row).Tag, ServerSetting)
 
         Select Case e.Position.Column
-            Case IOKitSettingColumns.IOKitChannelCountType
+            Case IOKitSettingColumns.ChannelCount
 
                 ' Any change of channel count type asks for confirmation, not only a decrease.
                 If Not Me._isRun Then         'システム設定ビヘイビア履歴No87対応!!
@@ -305,7 +305,7 @@ Partial Public Class SystemConfigurationWindow
 
         Dim channelCountType As Integer
         Select Case e.Position.Column
-            Case IOKitSettingColumns.IOKitChannelCountType
+            Case IOKitSettingColumns.ChannelCount
                 channelCountType = CInt(shtIOKitSetting.GetValue(e.Position))
                 ioKitInterface.ChannelCountType = CType(channelCountType, IOKitChannelCountTypes)
                 ' For a hidden row the new type is stored, but the dependent lists are not
