@@ -274,6 +274,9 @@ Public Enum SystemTypes
     DisplaySystemVer2
     DisplaySystem
     InformationSystem
+    ' -1: no system type (CType(-1, SystemTypes) in the code; the default of SheetSetting.SystemType and
+    ' CorrespondenceModel.SystemType, which XmlSerializer can only take when a member has that value).
+    Unspecified = -1
 End Enum
 
 Public Enum ServerTypes

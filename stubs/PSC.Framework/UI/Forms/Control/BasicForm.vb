@@ -106,8 +106,9 @@ Namespace UI.Forms.Control
             Next
         End Sub
 
-        ''' <summary>Applies the texts of the window's resources in its culture to its controls.</summary>
+        ''' <summary>Applies the window's lists of the culture file and the texts of its resources in its culture to its controls.</summary>
         Protected Sub LoadResource()
+            LoadLists()
             Dim culture As System.Globalization.CultureInfo
             Try
                 culture = System.Globalization.CultureInfo.GetCultureInfo(CultureEntity.Name)
@@ -127,8 +128,38 @@ Namespace UI.Forms.Control
             Next
         End Sub
 
+        ''' <summary>
+        ''' Fills the list controls of the window with the localized lists of the culture file (the XML
+        ''' file that the app setting Culture names, relative to the program folder):
+        '''   &lt;Culture Name="en"&gt;&lt;Window Name="form name"&gt;&lt;List Control="control name"&gt;
+        '''     &lt;Item Value="130"&gt;text&lt;/Item&gt;...
+        ''' Each list becomes the control's DataSource, a List(Of ResourceItem) with Int32 values shown by
+        ''' their Content (SelectedValue is the Value).
+        ''' </summary>
+        Private Sub LoadLists()
+            Dim setting As String = System.Configuration.ConfigurationManager.AppSettings("Culture")
+            If String.IsNullOrEmpty(setting) Then Return
+            Dim file As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, setting.Replace("\"c, Path.DirectorySeparatorChar))
+            If Not System.IO.File.Exists(file) Then Return
+            Dim window As XElement = XDocument.Load(file).Root.Elements("Window").FirstOrDefault(Function(w) CStr(w.Attribute("Name")) = Me.Name)
+            If window Is Nothing Then Return
+            Dim controls As List(Of System.Windows.Forms.Control) = ChildControls
+            For Each list As XElement In window.Elements("List")
+                Dim box = TryCast(controls.Find(Function(c) c.Name = CStr(list.Attribute("Control"))), ListControl)
+                If box Is Nothing Then Continue For
+                Dim items As New List(Of ResourceItem)
+                For Each item As XElement In list.Elements("Item")
+                    items.Add(New ResourceItem With {.Value = CInt(item.Attribute("Value")), .Content = item.Value})
+                Next
+                box.DisplayMember = "Content"
+                box.ValueMember = "Value"
+                box.DataSource = items
+            Next
+        End Sub
+
         Protected Overrides Sub OnLoad(e As EventArgs)
             Try
+                LoadLists()
                 LoadStyle()
                 If SavePosition Then PositionManager.Load()
             Catch ex As Exception

@@ -1,0 +1,146 @@
+Imports System.IO
+Imports System.Reflection
+Imports GrapeCity.Win.ElTabelleSheet
+Imports Midarel.SFC.Entity
+Imports Midarel.SFC.Manager
+Imports Xunit
+
+''' <summary>
+''' MidarelSFC's start and its settings editor, run in an application domain set up as the
+''' installed program (its folder, MidarelSFC.exe.config and the data files shipped with it).
+''' </summary>
+Public Class MidarelSFCTests
+
+    Private Shared ReadOnly Program As String = FindProgram()
+
+    Private Shared Function FindProgram() As String
+        Dim dir As String = AppDomain.CurrentDomain.BaseDirectory
+        While Not File.Exists(Path.Combine(dir, "Midarel.sln"))
+            dir = Path.GetDirectoryName(dir.TrimEnd(Path.DirectorySeparatorChar))
+        End While
+        Return Path.Combine(dir, "003_MidarelSFC", "src", "bin", "Debug", "net48")
+    End Function
+
+    ''' <summary>Works the program's classes inside the program's domain.</summary>
+    Public Class Driver
+        Inherits MarshalByRefObject
+
+        Private ReadOnly _timer As New Timer With {.Interval = 50}
+        Private _main As Midarel.SFC.MainWindow
+
+        ''' <summary>What Startup reads: "frequency|systems of the models|type of the default sheet setting".</summary>
+        Public Function ReadStart() As String
+            Dim parameter As Parameter = New ParameterManager().Read()
+            parameter.SystemModelNameEntity = New CorrespondenceModelManager().Read()
+            Dim sheetSetting As SheetSetting = New SheetSettingManager().GetSheetSetting()
+            Dim systems = parameter.SystemModelNameEntity.CorrespondenceModels.Cast(Of CorrespondenceModel)().Select(Function(m) m.SystemType.ToString())
+            Return String.Join("|", {parameter.ProjectEntity.Frequency.ToString(), String.Join(",", systems), CInt(sheetSetting.SystemType).ToString()})
+        End Function
+
+        ''' <summary>Starts the main window as Startup does; the system select dialog is answered with OK.</summary>
+        Public Sub Start()
+            Dim parameter As Parameter = New ParameterManager().Read()
+            parameter.SystemModelNameEntity = New CorrespondenceModelManager().Read()
+            _main = New Midarel.SFC.MainWindow With {.Parameter = parameter, .SheetSetting = New SheetSettingManager().GetSheetSetting()}
+            AddHandler _timer.Tick, Sub()
+                                        For Each dialog In Application.OpenForms.OfType(Of Midarel.SFC.SystemSelectDialog)().ToList()
+                                            Part(Of Button)(dialog, "OKActionButton").PerformClick()
+                                        Next
+                                    End Sub
+            _timer.Start()
+            _main.Show()
+            Application.DoEvents()
+        End Sub
+
+        Private Shared Function Part(Of T)(ByVal owner As Object, ByVal name As String) As T
+            Dim flags As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
+            Dim member As PropertyInfo = owner.GetType().GetProperty(name, flags)
+            If member IsNot Nothing Then Return CType(member.GetValue(owner), T)
+            Return CType(owner.GetType().GetField(name, flags).GetValue(owner), T)
+        End Function
+
+        Private Shared Function Editor() As Midarel.SFC.SystemConfigurationWindow
+            Application.DoEvents()
+            Return Application.OpenForms.OfType(Of Midarel.SFC.SystemConfigurationWindow)().Single()
+        End Function
+
+        ''' <summary>File > New: the editor opens for the system chosen in the dialog; returns its tab names.</summary>
+        Public Function CreateNew() As String
+            Part(Of Button)(_main, "CreateButton").PerformClick()
+            Dim tabs As TabControl = Part(Of TabControl)(Editor(), "tabSetting")
+            Return String.Join(",", tabs.TabPages.Cast(Of TabPage)().Select(Function(page) page.Name))
+        End Function
+
+        ''' <summary>Types text into cell (0, row) of the system sheet as a user does; returns the building name of the settings.</summary>
+        Public Function TypeIntoSystemSheet(ByVal row As Integer, ByVal text As String) As String
+            Dim sheet As Sheet = Part(Of Sheet)(Editor(), "shtSystem")
+            sheet.ActivePosition = New Position(0, row)
+            sheet.EditState = True
+            sheet.ActiveCell.Text = text
+            sheet.EditState = False
+            Application.DoEvents()
+            Return Editor().Settings.SystemSetting.BuildingName
+        End Function
+
+        ''' <summary>Saves the editor's settings to the file as its save command does, and closes it.</summary>
+        Public Sub SaveAndClose(ByVal file As String)
+            Dim window = Editor()
+            window.GetType().GetMethod("SaveFile", BindingFlags.Instance Or BindingFlags.NonPublic, Nothing, {GetType(String)}, Nothing).Invoke(window, {file})
+            window.Close()
+            Application.DoEvents()
+        End Sub
+
+        ''' <summary>Opens the file as File > Open does; returns the text of cell (0, row) of the system sheet.</summary>
+        Public Function Reopen(ByVal file As String, ByVal row As Integer) As String
+            Dim settings As Midarel.Entity.Settings = New SettingManager().Read(file)
+            _main.GetType().GetMethod("Execute", BindingFlags.Instance Or BindingFlags.NonPublic, Nothing, {GetType(Midarel.Entity.Settings), GetType(String)}, Nothing).Invoke(_main, {settings, file})
+            Return Part(Of Sheet)(Editor(), "shtSystem")(0, row).Text
+        End Function
+
+        Public Sub Quit()
+            _timer.Stop()
+            For Each form In Application.OpenForms.Cast(Of Form)().ToList()
+                form.Dispose()
+            Next
+        End Sub
+
+    End Class
+
+    Private Shared Sub WithProgram(ByVal use As Action(Of Driver))
+        Dim setup As New AppDomainSetup() With {.ApplicationBase = Program & Path.DirectorySeparatorChar,
+                                                .ConfigurationFile = Path.Combine(Program, "MidarelSFC.exe.config")}
+        Dim domain As AppDomain = AppDomain.CreateDomain("MidarelSFC", Nothing, setup)
+        Try
+            use(CType(domain.CreateInstanceFromAndUnwrap(GetType(Driver).Assembly.Location, GetType(Driver).FullName), Driver))
+        Finally
+            AppDomain.Unload(domain)
+        End Try
+    End Sub
+
+    ' Start: the project, the correspondence models and the default sheet setting (Type -1) of the shipped data files.
+    <Fact>
+    Public Sub StartReadsTheShippedDataFiles()
+        WithProgram(Sub(program) Assert.Equal("50|MultiLocal|-1", program.ReadStart()))
+    End Sub
+
+    ' New -> a value typed into the system sheet reaches the settings -> save -> open shows it again.
+    <Fact>
+    Public Sub NewEditSaveReopenKeepsTheTypedValue()
+        Dim file As String = Path.Combine(Path.GetTempPath(), "MidarelSFCTests.mls")
+        WithProgram(
+            Sub(program)
+                Try
+                    program.Start()
+                    Assert.Contains("SystemTabPage", program.CreateNew())
+                    Assert.Equal("Tower A", program.TypeIntoSystemSheet(0, "Tower A"))
+                    program.SaveAndClose(file)
+                    Assert.Contains("<BuildingName>Tower A</BuildingName>", System.IO.File.ReadAllText(file))
+                    Assert.Equal("Tower A", program.Reopen(file, 0))
+                Finally
+                    program.Quit()
+                End Try
+            End Sub)
+        System.IO.File.Delete(file)
+    End Sub
+
+End Class
