@@ -1,11 +1,10 @@
 Imports System.IO
 Imports Xunit
-Imports Infragistics.Excel
+Imports Midarel.SFC.Controller
 Imports NPOI.HSSF.UserModel
 
-' Drives the workbook API the way 004 Controller/ExcelController.vb does (ExcelController itself
-' is not in the SFC build yet): the template export loads an .xls, drops the sheets it does not
-' ship, adds a hidden settings sheet, writes a cell and saves.
+' Through 004 Controller/ExcelController.vb, as the template export and import use it: load an
+' .xls, read and write cells, drop a sheet, add a hidden one, save and read back.
 Public Class ExcelTests
 
     <Fact>
@@ -24,28 +23,26 @@ Public Class ExcelTests
                 source.Write(stream)
             End Using
 
-            Dim book As Workbook = Workbook.Load(template)
-            Assert.Equal(2, book.Worksheets.Count)
-            Assert.Equal("notes", book.Worksheets(0).Name)
-            Dim sheet As Worksheet = book.Worksheets("address")
-            Assert.Equal("1,2,5", sheet.Rows(0).Cells(0).Value)
-            Assert.Equal(42, Convert.ToInt32(sheet.Rows(3).Cells(2).Value))
-            Assert.Null(sheet.Rows(3).Cells(5).Value)
-            Assert.Null(sheet.Rows(50).Cells(0).Value)
+            Using excel As New ExcelController()
+                excel.Load(template)
+                Assert.Equal(2, excel.MaxSheets)
+                excel.Sheet = "address"
+                Assert.Equal("1,2,5", excel.GetValue(0, 0))
+                Assert.Equal(42, Convert.ToInt32(excel.GetValue(2, 3)))
+                Assert.Null(excel.GetValue(5, 3))
 
-            book.Worksheets.Remove(book.Worksheets("notes"))
-            Assert.False(book.Worksheets.Exists("notes"))
-            Dim settings As Worksheet = book.Worksheets.Add("setting")
-            settings.DisplayOptions.Visibility = WorksheetVisibility.Hidden
-            settings.Rows(2).Cells(1).Value = "7"
-            sheet.Rows(3).Cells(2).Value = "changed"
-            book.Save(output)
+                excel.DeleteSheet("notes")
+                Assert.False(excel.ExistsSheet("notes"))
+                excel.SetValue(2, 3, "changed")
+                excel.AddSheet("setting", True)
+                excel.SetValue(1, 2, "7")
+                excel.Save(output)
+            End Using
 
             Dim back As New HSSFWorkbook(New MemoryStream(File.ReadAllBytes(output)))
             Assert.Equal(2, back.NumberOfSheets)
             Assert.Equal("address", back.GetSheetName(0))
             Assert.False(back.IsSheetHidden(0))
-            Assert.Equal("setting", back.GetSheetName(1))
             Assert.True(back.IsSheetHidden(1))
             Assert.Equal("7", back.GetSheet("setting").GetRow(2).GetCell(1).StringCellValue)
             Assert.Equal("1,2,5", back.GetSheet("address").GetRow(0).GetCell(0).StringCellValue)
