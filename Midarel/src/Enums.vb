@@ -540,32 +540,37 @@ Public Enum EnergyMonitorings
     Unavailable
 End Enum
 
+''' <summary>
+''' Whether a function may be used. The code names "enabled" Enable, Enieble, Available, Granted
+''' and Writeable, and "disabled" Disable and Denied: those names share one value. The other
+''' values stay as they were, since the sheet layouts store them.
+''' </summary>
 Public Enum Permissions
-    OFF
-    Inaccessible
-    Forbidden
-    Enieble
-    Gatway
-    Web
-    Compliant
-    Allow
-    Permitted
-    Available
-    None
-    Use
-    Granted
-    Denied
-    Enable
-    Disable
-    Writeable
-    Free
-    Valid
-    Accessible
-    Permit
-    [Optional]
-    Disabled
-    Invalid
-    Monitoring
+    OFF = 0
+    Inaccessible = 1
+    Forbidden = 2
+    Enieble = Enable
+    Gatway = 4
+    Web = 5
+    Compliant = 6
+    Allow = 7
+    Permitted = 8
+    Available = Enable
+    None = 10
+    Use = 11
+    Granted = Enable
+    Denied = Disable
+    Enable = 14
+    Disable = 15
+    Writeable = Enable
+    Free = 17
+    Valid = 18
+    Accessible = 19
+    Permit = 20
+    [Optional] = 21
+    Disabled = 22
+    Invalid = 23
+    Monitoring = 24
 End Enum
 
 Public Enum IndoorCountTypes

@@ -97,35 +97,45 @@ Public Class SettingsModelTests
         End Try
     End Sub
 
-    ' A model's template file as TemplateManager.Load reads it; the file managers look templates up
-    ' by name and their format items by area and column.
+    ' DEF output of the settings editor for a touch-screen system: the model's template file,
+    ' loaded by TemplateManager inside FileManagerFactory, gives TouchScreenFileManager the
+    ' SETTING.DEF template (shift_jis) whose body lines take the building name, the controller
+    ' number and the floor names from the settings.
     <Fact>
-    Public Sub TemplateFileGivesTemplatesByNameAndItemsByAreaAndColumn()
-        Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "template-" & Guid.NewGuid().ToString("N") & ".xml")
-        File.WriteAllText(path,
+    Public Sub TemplateFileDrivesTheDefFileWrittenFromTheSettings()
+        Dim folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "def-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        Dim templatePath As String = IO.Path.Combine(folder, "template.xml")
+        File.WriteAllText(templatePath,
             "<TemplateCollection>" &
-            "<TemplateEntity Name=""DefNo""><FileName>DEFNO.TXT</FileName><EncodingName>shift_jis</EncodingName><Separator>;</Separator>" &
-            "<Directory><string>def</string></Directory>" &
-            "<Items><FormatEntity Area=""Column"" Column=""1"" Type=""String""><Value>Information</Value></FormatEntity>" &
-            "<FormatEntity Area=""Column"" Column=""0"" Type=""Integer""><Value>No</Value></FormatEntity>" &
-            "<FormatEntity Area=""Header"" Column=""-1""><Value>#DEFNO</Value></FormatEntity></Items>" &
-            "</TemplateEntity></TemplateCollection>")
+            "<TemplateEntity Name=""Setting""><FileName>SETTING.DEF</FileName><SourceType>setting</SourceType><EncodingName>shift_jis</EncodingName>" &
+            "<Items><FormatEntity Area=""Version"" Column=""-1""><Value>;V1&#13;&#10;</Value></FormatEntity>" &
+            "<FormatEntity Area=""Body"" Column=""-1""><Value>[BUILDING]\t{0}\t[CONTROLLER]\t{1}\t[FLOOR]\t{2}</Value></FormatEntity>" &
+            "<FormatEntity Area=""Line"" Column=""2"" Type=""String""><Value>floorname</Value><SubValue><string>1</string></SubValue></FormatEntity>" &
+            "<FormatEntity Area=""Line"" Column=""0"" Type=""String""><Value>systemBuildingName</Value></FormatEntity>" &
+            "<FormatEntity Area=""Line"" Column=""1"" Type=""Integer""><Value>controllerno</Value></FormatEntity>" &
+            "<FormatEntity Area=""BottomLine"" Column=""-1""><Value>[END]</Value></FormatEntity></Items>" &
+            "</TemplateEntity>" &
+            "</TemplateCollection>")
         Try
-            Dim templates As TemplateCollection = New TemplateManager().Load(path)
-            Dim template As TemplateEntity = templates.GetTemplate("defno")
+            Dim settings As New Settings(SystemTypes.MultiLocal)
+            settings.SystemSetting.BuildingName = "Tower"
+            settings.SystemSetting.ControllerNo = 3
+            settings.ZoneNameSetting.FloorNames.Add(New ZoneNameEntity(1) With {.Name = "1F"})
+            settings.ZoneNameSetting.FloorNames.Add(New ZoneNameEntity(2) With {.Name = "屋上"})
+            Dim model As New Midarel.SFC.Entity.CorrespondenceModel With {.SystemType = SystemTypes.MultiLocal}
+            model.DefaultSetting.TemplateFilePath = templatePath
+            Dim systemDefault As New Midarel.SFC.Entity.SystemModelDefault(model, New BmsEntity())
 
-            Assert.Equal("DEFNO.TXT", template.FileName)
-            Assert.Equal("def", template.Directory(0))
-            Assert.Equal(";", template.Separator)
-            Assert.Equal("shift_jis", template.Encoding.WebName)
-            Assert.Equal("#DEFNO", template.GetTemplateValue(FormatAreas.Header, "-1"))
-            Assert.Equal("Integer", template.Items.GetFormat(FormatAreas.Column, "0").Type)
-            Assert.Equal(String.Empty, template.GetTemplateValue(FormatAreas.Footer))
-            template.Items.Sort()
-            Assert.Equal("No", template.Items.FindAll(Function(x) x.Area = FormatAreas.Column)(0).Value)
-            Assert.Null(templates.GetTemplate("UsbUpload"))
+            Dim manager As Midarel.SFC.Manager.AbstractFileManager =
+                New Midarel.SFC.Manager.FileManagerFactory().GetFileManager(systemDefault, settings, New EquipmentEntity())
+            manager.OutputFiles(folder)
+
+            Dim written As String = File.ReadAllText(IO.Path.Combine(folder, "SETTING.DEF"), System.Text.Encoding.GetEncoding("shift_jis"))
+            Assert.Equal(";V1" & vbCrLf & "[BUILDING]" & vbCrLf & "Tower" & vbCrLf & "[CONTROLLER]" & vbCrLf & "3" & vbCrLf &
+                         "[FLOOR]" & vbCrLf & "1,1F,1" & vbCrLf & "2,屋上,1" & vbCrLf & "[END]", written)
         Finally
-            File.Delete(path)
+            Directory.Delete(folder, True)
         End Try
     End Sub
 

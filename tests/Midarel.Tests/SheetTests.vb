@@ -1,117 +1,130 @@
-' Grid-level behaviour the 004 sheet wrappers rely on (stubs/GrapeCity.Win.ElTabelleSheet): typed input
-' reaching the value a wrapper reads, combo items, locked cells, row sorts and the layout text of a .resx.
+' The settings editor's control link sheet (SystemConfigurationWindow > controller communication >
+' link): 004 Sheets/ControlLinkSheets on a SettingSheet with the layout the window's designer reads
+' from its .resx, its changes handed to the wrapper as the window's handlers do (SCW.12.vb).
 Imports System.ComponentModel
 Imports GrapeCity.Win.ElTabelleSheet
-Imports GrapeCity.Win.ElTabelleSheet.Editors
+Imports Midarel.Entity
+Imports Midarel.SFC.Sheets
+Imports Midarel.SFC.UI.Forms.Control
 Imports Xunit
 
 Public Class SheetTests
 
-    Private Const Layout As String =
-        "sheet: rows=3; columns=3" & vbLf &
-        "column 0: caption=Name; editor=text; maxlength=10" & vbLf &
-        "column 1: caption=Mode; editor=combo; items=0=Off|1=On" & vbLf &
-        "column 2: caption=Port; editor=number; min=0; max=65535"
+    ''' <summary>Links in the settings, the sheet filled by the wrapper on a shown form, and the window's handlers.</summary>
+    Private Shared Sub WithLinkSheet(ByVal ports As Integer(), ByVal check As Action(Of SettingSheet, Settings))
+        Dim settings As New Settings(SystemTypes.RemoteControllerCascadeMaster) With {.ServerType = ServerTypes.Modbus}
+        For i As Integer = 0 To ports.Length - 1
+            settings.ControlCommunicationSetting.Links.Add(New ControlLinkEntity With {
+                .No = i + 1, .ServerNo = i + 1, .SignalNo = i + 1, .IPAddress = "192.168.0.10", .PortNo = ports(i)})
+        Next
 
-    ''' <summary>Shows a sheet with the layout on a form, as a window would, and runs the check on it.</summary>
-    Private Shared Sub WithSheet(ByVal check As Action(Of Sheet))
         Using form As New Form()
-            Dim sheet As New Sheet()
-            sheet.Dock = DockStyle.Fill
+            Dim resources As New ComponentResourceManager(GetType(Midarel.SFC.SystemConfigurationWindow))
+            Dim sheet As New SettingSheet()
             CType(sheet, ISupportInitialize).BeginInit()
-            sheet.Data = CType(TypeDescriptor.GetConverter(GetType(SheetData)).ConvertFromInvariantString(Layout), SheetData)
+            sheet.Data = CType(resources.GetObject("ControlLinkSheet.Data"), SheetData)
+            sheet.Dock = DockStyle.Fill
+            sheet.Reentrant = True
+            sheet.SortKey = -1
             CType(sheet, ISupportInitialize).EndInit()
             form.Controls.Add(sheet)
             form.Show()
+
+            AddHandler sheet.ValueChanging, Sub(s, e)
+                                                If sheet.Reentrant Then Call New ControlLinkSheets(sheet, settings).CheckChangingValue(e)
+                                            End Sub
+            AddHandler sheet.ValueChanged, Sub(s, e)
+                                               If sheet.Reentrant Then Call New ControlLinkSheets(sheet, settings).GetChangedValue(e.Position)
+                                           End Sub
+            Call New ControlLinkSheets(sheet, settings).SetValue()
             Application.DoEvents()
-            check(sheet)
+            check(sheet, settings)
         End Using
     End Sub
 
-    ''' <summary>Types text into the cell the way a user does: open the editor, type, leave.</summary>
-    Private Shared Sub Type(ByVal sheet As Sheet, ByVal column As Integer, ByVal row As Integer, ByVal text As String)
+    ''' <summary>Opens the cell's editor as a user does; False when the cell refuses it.</summary>
+    Private Shared Function Edit(ByVal sheet As SettingSheet, ByVal column As Integer, ByVal row As Integer) As Boolean
         sheet.ActivePosition = New Position(column, row)
         sheet.EditState = True
+        Return sheet.EditState
+    End Function
+
+    ''' <summary>Types (or picks, in a combo) the text and leaves the cell.</summary>
+    Private Shared Sub Type(ByVal sheet As SettingSheet, ByVal column As Integer, ByVal row As Integer, ByVal text As String)
+        Assert.True(Edit(sheet, column, row))
         sheet.ActiveCell.Text = text
         sheet.EditState = False
         Application.DoEvents()
     End Sub
 
+    ''' <summary>The items of the drop-down the open combo cell shows.</summary>
+    Private Shared Function Offered(ByVal sheet As SettingSheet, ByVal column As Integer, ByVal row As Integer) As String()
+        Assert.True(Edit(sheet, column, row))
+        Dim box As ComboBox = sheet.Controls(0).Controls.OfType(Of ComboBox)().Single(Function(c) c.Visible)
+        Dim items As String() = box.Items.Cast(Of Object)().Select(Function(i) i.ToString()).ToArray()
+        sheet.EditState = False
+        Return items
+    End Function
+
+    Private Shared Function Link(ByVal settings As Settings, ByVal no As Integer) As ControlLinkEntity
+        Return settings.ControlCommunicationSetting.Links.Single(Function(x) x.No = no)
+    End Function
+
+    ' The port is taken while the value changes (CheckChangingValue), the signal name after it
+    ' changed (GetChangedValue).
     <Fact>
-    Public Sub LayoutTextGivesColumnsHeadersAndEditors()
-        WithSheet(Sub(sheet)
-                      Assert.Equal(3, sheet.MaxColumns)
-                      Assert.Equal(3, sheet.MaxRows)
-                      Assert.Equal("Port", sheet.ColumnHeaders(2).Caption)
-                      Assert.IsType(Of SuperiorComboEditor)(sheet.Columns(1).Editor)
-                      Assert.Equal(65535D, CType(sheet.Columns(2).Editor, NumberEditor).MaxValue)
-                  End Sub)
+    Public Sub TypedPortAndSignalNameReachTheLink()
+        WithLinkSheet({502, 502},
+            Sub(sheet, settings)
+                Type(sheet, 5, 0, "47808")
+                Type(sheet, 6, 1, "Fire pump")
+
+                Assert.Equal(47808, Link(settings, 1).PortNo)
+                Assert.Equal("Fire pump", Link(settings, 2).SignalName)
+                Assert.Equal(502, Link(settings, 2).PortNo)
+            End Sub)
     End Sub
 
+    ' The function chosen in its combo decides the object types offered and which cells stay
+    ' open: Demand locks object type (reset to cooling/heating) and general signal; General
+    ' opens both and drops Multi-state from the object types.
     <Fact>
-    Public Sub TypedNumberReachesTheValueAndRaisesValueChanged()
-        WithSheet(Sub(sheet)
-                      Dim changed As New List(Of Position)
-                      AddHandler sheet.ValueChanged, Sub(s, e) changed.Add(e.Position)
-                      Type(sheet, 2, 1, "47808")
-                      Assert.Equal(47808D, sheet(2, 1).Value)
-                      Assert.Equal(New Position(2, 1), Assert.Single(changed))
-                  End Sub)
+    Public Sub FunctionChoiceNarrowsObjectTypesAndLocksCells()
+        WithLinkSheet({502, 502},
+            Sub(sheet, settings)
+                Assert.Equal({"Fault signal output", "Digital input", "Demand", "Fire alarm", "None", "Private power generation",
+                              "Power outage", "Security", "General", "Electric lock"}, Offered(sheet, 7, 0))
+
+                Type(sheet, 7, 0, "Demand")
+                Assert.Equal(IOFunctions.Demand, Link(settings, 1).IOFunction)
+                Assert.Equal("Cooling/heating", sheet(8, 0).Text)
+                Assert.False(Edit(sheet, 8, 0))
+                Assert.False(Edit(sheet, 11, 0))
+
+                Type(sheet, 7, 1, "General")
+                Assert.Equal({"AI", "AO", "Cooling/heating", "Binary input", "Binary value"}, Offered(sheet, 8, 1))
+                Type(sheet, 8, 1, "AO")
+                Type(sheet, 11, 1, "Contact A (NO)")
+                Assert.Equal(ControlObjectTypes.AO, Link(settings, 2).ObjectType)
+                Assert.Equal(SignalLogics.ContactA, Link(settings, 2).GeneralSignal)
+            End Sub)
     End Sub
 
+    ' A click on the port header sorts by the port as a number (80 before 443), again by the
+    ' same header descending; equal ports keep the order of their No in the same direction.
     <Fact>
-    Public Sub NumberOutOfRangeIsReportedAndNotStored()
-        WithSheet(Sub(sheet)
-                      sheet(2, 0).Value = 10
-                      Dim invalid As New List(Of CellNotifyEventArgs)
-                      AddHandler sheet.CellNotify, Sub(s, e) If e.Name = CellNotifyEvents.EditValueInvalid Then invalid.Add(e)
-                      Type(sheet, 2, 0, "70000")
-                      Assert.IsType(Of InvalidEventArgs)(Assert.Single(invalid).CellEvent)
-                      Assert.Equal(10D, sheet(2, 0).Value)
-                  End Sub)
-    End Sub
+    Public Sub PortHeaderSortsLinksByPortNumber()
+        WithLinkSheet({8080, 443, 80, 443},
+            Sub(sheet, settings)
+                Dim order As Func(Of Integer()) = Function() Enumerable.Range(0, sheet.MaxRows).Select(Function(r) CType(sheet.Rows(r).Tag, ControlLinkEntity).No).ToArray()
 
-    <Fact>
-    Public Sub ComboColumnOffersItsItemsAndStoresTheItemValue()
-        WithSheet(Sub(sheet)
-                      sheet.ActivePosition = New Position(1, 0)
-                      sheet.EditState = True
-                      Dim box As ComboBox = CType(sheet.Controls(0), DataGridView).Controls.OfType(Of ComboBox)().Single(Function(c) c.Visible)
-                      Assert.Equal({"Off", "On"}, box.Items.Cast(Of Object)().Select(Function(i) i.ToString()).ToArray())
-                      sheet.ActiveCell.Text = "On"
-                      sheet.EditState = False
-                      Assert.Equal(1, sheet(1, 0).Value)
-                      Assert.Equal("On", sheet(1, 0).Text)
-                  End Sub)
-    End Sub
+                Call New ControlLinkSheets(sheet, settings).Sort(5)
+                Assert.Equal({3, 2, 4, 1}, order())
+                Assert.Equal({"80", "443", "443", "8080"}, Enumerable.Range(0, 4).Select(Function(r) sheet(5, r).Text).ToArray())
 
-    <Fact>
-    Public Sub LockedOrDisabledCellRefusesInput()
-        WithSheet(Sub(sheet)
-                      sheet.Columns(0).Lock = True
-                      sheet(2, 2).Enabled = False
-                      For Each p As Position In {New Position(0, 1), New Position(2, 2)}
-                          sheet.ActivePosition = p
-                          sheet.EditState = True
-                          Assert.False(sheet.EditState)
-                      Next
-                  End Sub)
-    End Sub
-
-    <Fact>
-    Public Sub SortOrdersRowsWithTheirTags()
-        WithSheet(Sub(sheet)
-                      Dim ports As Integer() = {300, 100, 200}
-                      For row As Integer = 0 To 2
-                          sheet(2, row).Value = ports(row)
-                          sheet.Rows(row).Tag = "unit" & ports(row)
-                      Next
-                      sheet.Sort({New SortItem(2, SortOrder.Ascending, Nothing)})
-                      Assert.Equal({100D, 200D, 300D}, Enumerable.Range(0, 3).Select(Function(r) CDec(sheet(2, r).Value)).ToArray())
-                      Assert.Equal("unit100", sheet.Rows(0).Tag)
-                      sheet.Sort({New SortItem(2, SortOrder.Descending, Nothing)})
-                      Assert.Equal("unit300", sheet.Rows(0).Tag)
-                  End Sub)
+                Call New ControlLinkSheets(sheet, settings).Sort(5)
+                Assert.Equal({1, 4, 2, 3}, order())
+            End Sub)
     End Sub
 
 End Class
