@@ -821,7 +821,11 @@ Public Class Sheet
     End Sub
 
     Friend Sub RefreshCell(ByVal cell As Cell)
-        If Not CanShow() Then Return
+        If Not CanShow() Then
+            ' Shown again as a whole once redraw or updating is back on.
+            _dirty = True
+            Return
+        End If
         Dim wasSyncing As Boolean = _syncing
         _syncing = True
         Try
@@ -832,7 +836,11 @@ Public Class Sheet
     End Sub
 
     Friend Sub RefreshRow(ByVal row As Row)
-        If Not CanShow() Then Return
+        If Not CanShow() Then
+            ' Shown again as a whole once redraw or updating is back on.
+            _dirty = True
+            Return
+        End If
         Dim wasSyncing As Boolean = _syncing
         _syncing = True
         Try
@@ -843,7 +851,11 @@ Public Class Sheet
     End Sub
 
     Friend Sub RefreshColumn(ByVal column As Column)
-        If Not CanShow() Then Return
+        If Not CanShow() Then
+            ' Shown again as a whole once redraw or updating is back on.
+            _dirty = True
+            Return
+        End If
         Dim wasSyncing As Boolean = _syncing
         _syncing = True
         Try
@@ -857,7 +869,11 @@ Public Class Sheet
     End Sub
 
     Friend Sub RefreshHeaders()
-        If Not CanShow() Then Return
+        If Not CanShow() Then
+            ' Shown again as a whole once redraw or updating is back on.
+            _dirty = True
+            Return
+        End If
         Dim wasSyncing As Boolean = _syncing
         _syncing = True
         Try

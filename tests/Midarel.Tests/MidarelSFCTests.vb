@@ -71,7 +71,7 @@ Public Class MidarelSFCTests
             Return String.Join(",", tabs.TabPages.Cast(Of TabPage)().Select(Function(page) page.Name))
         End Function
 
-        ''' <summary>Types text into cell (0, row) of the system sheet as a user does; returns the building name of the settings.</summary>
+        ''' <summary>Types text into cell (0, row) of the system sheet as a user does; returns the local ID of the settings.</summary>
         Public Function TypeIntoSystemSheet(ByVal row As Integer, ByVal text As String) As String
             Dim sheet As Sheet = Part(Of Sheet)(Editor(), "shtSystem")
             sheet.ActivePosition = New Position(0, row)
@@ -79,16 +79,17 @@ Public Class MidarelSFCTests
             sheet.ActiveCell.Text = text
             sheet.EditState = False
             Application.DoEvents()
-            Return Editor().Settings.SystemSetting.BuildingName
+            Return Editor().Settings.SystemSetting.LocalID
         End Function
 
-        ''' <summary>Saves the editor's settings to the file as its save command does, and closes it.</summary>
-        Public Sub SaveAndClose(ByVal file As String)
+        ''' <summary>Saves the editor's settings to the file as its save command does and closes it; returns the newest history entry's file.</summary>
+        Public Function SaveAndClose(ByVal file As String) As String
             Dim window = Editor()
             window.GetType().GetMethod("SaveFile", BindingFlags.Instance Or BindingFlags.NonPublic, Nothing, {GetType(String)}, Nothing).Invoke(window, {file})
             window.Close()
             Application.DoEvents()
-        End Sub
+            Return _main.Parameter.ProjectEntity.HistoryCollection(0).FilePath
+        End Function
 
         ''' <summary>Opens the file as File > Open does; returns the text of cell (0, row) of the system sheet.</summary>
         Public Function Reopen(ByVal file As String, ByVal row As Integer) As String
@@ -120,22 +121,24 @@ Public Class MidarelSFCTests
     ' Start: the project, the correspondence models and the default sheet setting (Type -1) of the shipped data files.
     <Fact>
     Public Sub StartReadsTheShippedDataFiles()
-        WithProgram(Sub(program) Assert.Equal("50|MultiLocal|-1", program.ReadStart()))
+        WithProgram(Sub(program) Assert.Equal("50|MultiRemote|-1", program.ReadStart()))
     End Sub
+
+    Private Const LocalIdRow As Integer = Midarel.SFC.SystemSettingRows.LocalID
 
     ' New -> a value typed into the system sheet reaches the settings -> save -> open shows it again.
     <Fact>
     Public Sub NewEditSaveReopenKeepsTheTypedValue()
-        Dim file As String = Path.Combine(Path.GetTempPath(), "MidarelSFCTests.mls")
+        Dim file As String = Path.Combine(Path.GetTempPath(), "MidarelSFCTests.mrs")
         WithProgram(
             Sub(program)
                 Try
                     program.Start()
                     Assert.Contains("SystemTabPage", program.CreateNew())
-                    Assert.Equal("Tower A", program.TypeIntoSystemSheet(0, "Tower A"))
-                    program.SaveAndClose(file)
-                    Assert.Contains("<BuildingName>Tower A</BuildingName>", System.IO.File.ReadAllText(file))
-                    Assert.Equal("Tower A", program.Reopen(file, 0))
+                    Assert.Equal("4711", program.TypeIntoSystemSheet(LocalIdRow, "4711"))
+                    Assert.Equal(file, program.SaveAndClose(file))
+                    Assert.Contains("<LocalID>4711</LocalID>", System.IO.File.ReadAllText(file))
+                    Assert.Equal("4711", program.Reopen(file, LocalIdRow))
                 Finally
                     program.Quit()
                 End Try

@@ -120,6 +120,12 @@ Namespace UI.Forms.Control
             If Me.Modal AndAlso e.KeyCode = Keys.Escape Then Me.DialogResult = DialogResult.Cancel
         End Sub
 
+        ''' <summary>The About box disposes its RollDialog with itself (the callers hand it a new dialog and keep no reference).</summary>
+        Protected Overrides Sub Dispose(disposing As Boolean)
+            If disposing AndAlso RollDialog IsNot Nothing Then RollDialog.Dispose()
+            MyBase.Dispose(disposing)
+        End Sub
+
         ''' <summary>A click closes the About box; it is OK only when the click opened RollDialog and that returned OK.</summary>
         Private Sub ClickAt(point As Point)
             If Not Me.Modal Then Return
