@@ -175,19 +175,7 @@ Public Class Row
 End Class
 
 Public Class Rows
-    Friend ReadOnly List As New List(Of Row)
-
-    Default Public ReadOnly Property Item(ByVal index As Integer) As Row
-        Get
-            Return List(index)
-        End Get
-    End Property
-
-    Public ReadOnly Property Count As Integer
-        Get
-            Return List.Count
-        End Get
-    End Property
+    Inherits SheetList(Of Row)
 End Class
 
 ''' <summary>One column: the default editor of its cells, header captions, width and looks.</summary>
@@ -283,19 +271,7 @@ Public Class Column
 End Class
 
 Public Class Columns
-    Friend ReadOnly List As New List(Of Column)
-
-    Default Public ReadOnly Property Item(ByVal index As Integer) As Column
-        Get
-            Return List(index)
-        End Get
-    End Property
-
-    Public ReadOnly Property Count As Integer
-        Get
-            Return List.Count
-        End Get
-    End Property
+    Inherits SheetList(Of Column)
 End Class
 
 Friend Enum HeaderKind
@@ -417,4 +393,21 @@ Public Class Headers
     Friend Function CornerText() As String
         Return Joined(_corner, " ")
     End Function
+End Class
+
+''' <summary>The rows or columns of a sheet, by index.</summary>
+Public Class SheetList(Of T)
+    Friend ReadOnly List As New List(Of T)
+
+    Default Public ReadOnly Property Item(ByVal index As Integer) As T
+        Get
+            Return List(index)
+        End Get
+    End Property
+
+    Public ReadOnly Property Count As Integer
+        Get
+            Return List.Count
+        End Get
+    End Property
 End Class
