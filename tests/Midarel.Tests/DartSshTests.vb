@@ -58,8 +58,10 @@ Public Class DartSshTests
             Dim files As FtpFile() = ftp.Get("sub/", "b", False)
             Assert.Equal("12345", Text.Encoding.ASCII.GetString(DirectCast(files.Single().LocalStream, MemoryStream).ToArray()))
 
-            ' A missing remote file comes back as the SftpException that 005 ProxyInvoker tolerates.
-            Dim missing = Assert.Throws(Of Dart.Ssh.SftpException)(Function() ftp.Get("missing.txt", back))
+            ' A missing remote file comes back as the SftpException that 005 ProxyInvoker tolerates. Compared by name:
+            ' once another test's AppDomain has loaded the program's copy of Dart.Ssh, Mono may hand this domain a second one.
+            Dim missing = Assert.ThrowsAny(Of Exception)(Function() ftp.Get("missing.txt", back))
+            Assert.Equal(GetType(Dart.Ssh.SftpException).FullName, missing.GetType().FullName)
             Assert.StartsWith("No such file (", missing.Message)
 
             ' Deletes as the scripts do: a file by folder and name, a folder's content, then the folder.
