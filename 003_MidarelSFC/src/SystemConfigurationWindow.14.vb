@@ -150,6 +150,8 @@ Partial Public Class SystemConfigurationWindow
 
         'サーバー設定
         Dim server = New ServerSheets(Me.shtServerSetting, Me.Settings)
+        ' The rows and columns of the system type are shown before the values go in, as a system edit does.
+        server.ChangeSettingHidden()
         server.SetValue()
 
         'インターフェースアドレス設定

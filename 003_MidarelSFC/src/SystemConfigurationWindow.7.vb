@@ -445,6 +445,9 @@ Partial Public Class SystemConfigurationWindow
                 ' Contacts(2).
                 Dim row As Integer = e.Position.Row - 73
                 Settings.SystemSetting.Contacts(row) = shtSystem.GetText(e.Position)
+            Case Is > SystemSettingRows.Contact10
+                ' The rows after the contacts are stored by SystemSettingRows name, like the rows above.
+                ReflectionUtils.SetPropertyValue(CType(e.Position.Row, SystemSettingRows).ToString(), Settings.SystemSetting, shtSystem.GetValue(e.Position))
         End Select
 
         ' Cleared after every stored change, so the next edit starts from the text recorded by

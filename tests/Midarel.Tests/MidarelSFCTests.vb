@@ -71,7 +71,7 @@ Public Class MidarelSFCTests
             Return String.Join(",", tabs.TabPages.Cast(Of TabPage)().Select(Function(page) page.Name))
         End Function
 
-        ''' <summary>Types text into cell (0, row) of the system sheet as a user does; returns the local ID of the settings.</summary>
+        ''' <summary>Types text into cell (0, row) of the system sheet as a user does; returns the setting of that row.</summary>
         Public Function TypeIntoSystemSheet(ByVal row As Integer, ByVal text As String) As String
             Dim sheet As Sheet = Part(Of Sheet)(Editor(), "shtSystem")
             sheet.ActivePosition = New Position(0, row)
@@ -79,7 +79,13 @@ Public Class MidarelSFCTests
             sheet.ActiveCell.Text = text
             sheet.EditState = False
             Application.DoEvents()
-            Return Editor().Settings.SystemSetting.LocalID
+            Return CStr(PSC.Framework.Util.ReflectionUtils.GetPropertyValue(CType(row, Midarel.SFC.SystemSettingRows).ToString(), Editor().Settings.SystemSetting))
+        End Function
+
+        ''' <summary>The headers of the rows the server sheet shows.</summary>
+        Public Function ShownServerRows() As String
+            Dim sheet As Sheet = Part(Of Sheet)(Editor(), "shtServerSetting")
+            Return String.Join(",", Enumerable.Range(0, sheet.MaxRows).Where(Function(row) Not sheet.Rows(row).Hidden).Select(Function(row) sheet.RowHeaders(0, row).Caption))
         End Function
 
         ''' <summary>Saves the editor's settings to the file as its save command does and closes it; returns the newest history entry's file.</summary>
@@ -136,6 +142,9 @@ Public Class MidarelSFCTests
                     program.Start()
                     Assert.Contains("SystemTabPage", program.CreateNew())
                     Assert.Equal("4711", program.TypeIntoSystemSheet(LocalIdRow, "4711"))
+                    ' The rows after the contacts reach the settings too, and the server sheet shows the system's rows only.
+                    Assert.Equal("Tower", program.TypeIntoSystemSheet(Midarel.SFC.SystemSettingRows.ProjectName, "Tower"))
+                    Assert.Equal("Gateway 1", program.ShownServerRows())
                     Assert.Equal(file, program.SaveAndClose(file))
                     Assert.Contains("<LocalID>4711</LocalID>", System.IO.File.ReadAllText(file))
                     Assert.Equal("4711", program.Reopen(file, LocalIdRow))
