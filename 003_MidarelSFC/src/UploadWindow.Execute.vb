@@ -46,6 +46,8 @@ Partial Class UploadWindow
         Using dialog As New UploadProgressDialog()
             Dim controller As New OperationController()
             controller.SynchronizingObject = Me
+            ' The command manager reports the end of the run (the dialog's 1505) only with a "Complete" text.
+            controller.Messages("Complete") = Me.MessageManager.GetMessage(1505)
             AddHandler controller.StatusChanged, AddressOf StatusChanged
             AddHandler controller.ProcessStateChanged, AddressOf dialog.ProcessStateChanged
             AddHandler controller.ProgressChanged, AddressOf dialog.ProgressChanged

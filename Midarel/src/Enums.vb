@@ -816,7 +816,6 @@ Public Enum TemperatureIntervals
 End Enum
 
 Public Enum ObjectTypes
-    Files
     File
 End Enum
 

@@ -126,7 +126,7 @@ Public Class MidarelITDeviceTests
     End Sub
 
     ''' <summary>The names in a device folder (files and folders).</summary>
-    Private Shared Function Names(ByVal folder As String) As String()
+    Friend Shared Function Names(ByVal folder As String) As String()
         Dim ftp As FtpClient = Connect()
         Try
             Return ftp.List(String.Empty, folder, True).Select(Function(entry) entry.Name).Where(Function(name) name <> "." AndAlso name <> "..").OrderBy(Function(name) name).ToArray()
@@ -147,7 +147,7 @@ Public Class MidarelITDeviceTests
         End Try
     End Function
 
-    Private Shared Sub DeleteOnDevice(ByVal file As String)
+    Friend Shared Sub DeleteOnDevice(ByVal file As String)
         Dim ftp As FtpClient = Connect()
         Try
             ftp.Delete("/", file)

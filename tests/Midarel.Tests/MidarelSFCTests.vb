@@ -9,6 +9,7 @@ Imports Xunit
 ''' MidarelSFC's start and its settings editor, run in an application domain set up as the
 ''' installed program (its folder, MidarelSFC.exe.config and the data files shipped with it).
 ''' </summary>
+<Collection("controller stand-in")>
 Public Class MidarelSFCTests
 
     Private Shared ReadOnly Program As String = FindProgram()
@@ -104,6 +105,28 @@ Public Class MidarelSFCTests
             Return Part(Of Sheet)(Editor(), "shtSystem")(0, row).Text
         End Function
 
+        ''' <summary>
+        ''' Uploads the files of folder to the controller stand-in on 127.0.0.1 as the upload window's Execute
+        ''' does (OperationController, script 0); returns its start and end codes (18, then 19 or 20).
+        ''' </summary>
+        Public Function Upload(ByVal folder As String) As String
+            Dim model As CorrespondenceModel = New CorrespondenceModelManager().Read().GetCorrespondenceModelCollection(Midarel.SystemTypes.MultiRemote)(0)
+            Dim server As New Midarel.Entity.ServerEntity(model.ModelName) With {.Address = "127.0.0.1", .SystemType = model.SystemType, .ServerType = model.TargetServerType}
+            server.SetParameter("SystemDefault", New SystemModelDefaultManager().GetSystemModelDefault(model.SystemType, model.No, True))
+            Dim codes As New List(Of Integer)
+            Dim finished As New Threading.ManualResetEvent(False)
+            Dim controller As New Midarel.SFC.Controller.OperationController()
+            controller.Messages("Complete") = "1505"
+            AddHandler controller.StatusChanged, Sub(sender, e)
+                                                     If e.EventType < 18 OrElse e.EventType > 20 Then Return
+                                                     codes.Add(e.EventType)
+                                                     If e.EventType <> 18 Then finished.Set()
+                                                 End Sub
+            controller.BeginUpload(folder, server)
+            finished.WaitOne(60000)
+            Return String.Join(",", codes)
+        End Function
+
         Public Sub Quit()
             _timer.Stop()
             For Each form In Application.OpenForms.Cast(Of Form)().ToList()
@@ -153,6 +176,22 @@ Public Class MidarelSFCTests
                 End Try
             End Sub)
         System.IO.File.Delete(file)
+    End Sub
+
+    ' Upload: the folder's .network file goes to /data/setting on the controller stand-in (Data/Script.xml
+    ' script 0, mapping "upload"); a file the mapping does not name stays behind.
+    <Fact>
+    Public Sub UploadSendsTheMappedFilesOfTheFolderToTheController()
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "midarel-sfc-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        File.WriteAllText(Path.Combine(folder, "controller.network"), "[Network]")
+        File.WriteAllText(Path.Combine(folder, "notes.txt"), "kept")
+        WithProgram(Sub(program) Assert.Equal("18,19", program.Upload(folder)))
+        Dim names As String() = MidarelITDeviceTests.Names("/data/setting")
+        MidarelITDeviceTests.DeleteOnDevice("/data/setting/controller.network")
+        Assert.Contains("controller.network", names)
+        Assert.DoesNotContain("notes.txt", names)
+        Directory.Delete(folder, True)
     End Sub
 
 End Class
