@@ -116,7 +116,7 @@ Public Class MidarelITDeviceTests
     End Function
 
     ''' <summary>Puts the sample disk (stubs/Controller/disk) back on the device.</summary>
-    Private Shared Sub ResetDisk()
+    Friend Shared Sub ResetDisk()
         Dim ftp As FtpClient = Connect()
         Try
             ftp.Put(Path.Combine(Root, "stubs", "Controller", "disk"), "*", "/", True, False)
@@ -165,28 +165,34 @@ Public Class MidarelITDeviceTests
 #End Region
 
     ' Tool > Full Backup, then Tool > Restore from that folder: backup.zip holds backup.txt,
-    ' version.txt and the device's files; a setting file deleted in between comes back.
+    ' version.txt and the device's files, those of the trend and history sub-folders too; a
+    ' setting file and a trend sub-folder file deleted in between come back.
     <Fact>
     Public Sub FullBackupThenRestoreBringsTheFilesBack()
         ResetDisk()
         Dim work As String = NewFolder()
         Assert.Equal("Complete", RunJob(SystemTypes.Unicenter, 1, OperationTypes.FullBackup, TruncateGroup.None, workDirectory:=work))
         Using zip As New ZipStream(Path.Combine(work, "backup.zip"), "midarel")
-            For Each entry As String In {"backup.txt", "version.txt", "data/setting/system.def", "data/schedule/schedule.dat", "wwwroot/location.txt", "wwwroot/layout/floor1.xml"}
+            For Each entry As String In {"backup.txt", "version.txt", "data/setting/system.def", "data/schedule/schedule.dat", "wwwroot/location.txt", "wwwroot/layout/floor1.xml",
+                                    "data/trend/202401/trend_01.csv", "data/history/20240102/history.log"}
                 Assert.True(zip.Exists(entry), entry)
             Next
             zip.Read("version.txt")
             Assert.Contains("Version=1.00", New StreamReader(zip.BaseStream).ReadToEnd())
         End Using
+        Assert.Contains("/data/history/20240101/history.log" & vbTab, IO.File.ReadAllText(Path.Combine(work, "backup.txt")))
         Assert.Equal("", WithRunner(Function(runner) runner.CheckRestoreFolder(work)))
         Dim empty As String = NewFolder()
         Dim refused As String() = WithRunner(Function(runner) runner.CheckRestoreFolder(empty)).Split("|"c)
         Assert.Equal(refused(1), refused(0))
 
         Dim original As String = ReadDevice("/data/setting/system.def")
+        Dim trend As String = ReadDevice("/data/trend/202401/trend_01.csv")
         DeleteOnDevice("/data/setting/system.def")
+        DeleteOnDevice("/data/trend/202401/trend_01.csv")
         Assert.Equal("Complete", RunJob(SystemTypes.Unicenter, 1, OperationTypes.Restore, TruncateGroup.Restore, restoreDirectory:=work))
         Assert.Equal(original, ReadDevice("/data/setting/system.def"))
+        Assert.Equal(trend, ReadDevice("/data/trend/202401/trend_01.csv"))
     End Sub
 
     ' Operation > Execute, "Delete only Setting Files" (with the model's layout default).

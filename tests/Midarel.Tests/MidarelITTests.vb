@@ -127,8 +127,9 @@ Public Class MidarelITTests
             End Try
         End Sub
 
-        Public Sub TickFolderName()
+        Public Sub TickFolderName(Optional ByVal folder As String = "")
             Part(Of CheckBox)("BackupFolderCheckBox").Checked = True
+            Part(Of TextBox)("BackupFolderTextBox").Text = folder
         End Sub
 
         Public Sub DeleteSpecificData()
@@ -139,7 +140,7 @@ Public Class MidarelITTests
             Return Not _window.IsDisposed AndAlso _window.Visible
         End Function
 
-        ''' <summary>Answers the dialogs that are open: message boxes, the About box (a click in its hot area), the password dialog.</summary>
+        ''' <summary>Answers the dialogs that are open: message boxes, the About box (a click in its hot area), the password dialog, the warning (ticked, OK).</summary>
         Private Sub AnswerOpenDialogs(ByVal sender As Object, ByVal e As EventArgs)
             For Each dialog As Form In Application.OpenForms.Cast(Of Form)().ToArray()
                 If Not dialog.Visible OrElse Not _handled.Add(dialog) Then Continue For
@@ -153,6 +154,9 @@ Public Class MidarelITTests
                 ElseIf TypeOf dialog Is Midarel.IT.PasswordDialog Then
                     Part(Of TextBox)(dialog, "PasswordTextBox").Text = _password
                     Nested(Sub() Part(Of Button)(dialog, "OkActionButton").PerformClick())
+                ElseIf TypeOf dialog Is Midarel.IT.WarningDialog Then
+                    Part(Of CheckBox)(dialog, "MessageCheckBox").Checked = True
+                    Part(Of Button)(dialog, "WarningOkButton").PerformClick()
                 End If
             Next
         End Sub
@@ -182,7 +186,7 @@ Public Class MidarelITTests
 
     End Class
 
-    Private Shared Sub WithWindow(ByVal use As Action(Of WindowDriver))
+    Friend Shared Sub WithWindow(ByVal use As Action(Of WindowDriver))
         Dim setup As New AppDomainSetup() With {.ApplicationBase = Program & Path.DirectorySeparatorChar,
                                                 .ConfigurationFile = Path.Combine(Program, "MidarelIT.exe.config")}
         Dim domain As AppDomain = AppDomain.CreateDomain("MidarelIT window", Nothing, setup)
