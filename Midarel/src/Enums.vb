@@ -392,7 +392,7 @@ Public Enum ServerTypes
 End Enum
 
 Public Enum UnitTypes
-    CtGb
+    CtGb = &H10000
     none
     SMMS_i
     MINI_SMMS
@@ -401,20 +401,22 @@ Public Enum UnitTypes
     IDUMCRC1
     PACK
     DI
-    Unit02_SMMS
-    Unit04_SHRM
-    Unit01_MiniSMMS
-    Unit16_SMMS_i
-    UNIT512_SHRM_i
-    Unit128
-    UNIT1024_SMMS_e
-    UNIT2048_SHRM_e
-    None_UNIT0
     NullType
     Empty
     D7SeriesOutdoor
     Unknown
     GR
+    ' The outdoor unit kinds are bit flags worth what their names say: the outdoor model dialog and
+    ' the equipment lookups combine and test them bitwise (None_UNIT0 is none of them).
+    None_UNIT0 = 0
+    Unit01_MiniSMMS = 1
+    Unit02_SMMS = 2
+    Unit04_SHRM = 4
+    Unit16_SMMS_i = 16
+    Unit128 = 128
+    UNIT512_SHRM_i = 512
+    UNIT1024_SMMS_e = 1024
+    UNIT2048_SHRM_e = 2048
 End Enum
 
 Public Enum ModelTypes

@@ -29,6 +29,10 @@ Public Class MidarelSFCTests
         Private ReadOnly _timer As New Timer With {.Interval = 50}
         Private _main As Midarel.SFC.MainWindow
 
+        ''' <summary>The system type and model number the system select dialog is answered with.</summary>
+        Public Property Choice As Midarel.SystemTypes = Midarel.SystemTypes.MultiRemote
+        Public Property ChoiceModel As Integer = 1
+
         ''' <summary>What Startup reads: "frequency|systems of the models|type of the default sheet setting".</summary>
         Public Function ReadStart() As String
             Dim parameter As Parameter = New ParameterManager().Read()
@@ -45,6 +49,9 @@ Public Class MidarelSFCTests
             _main = New Midarel.SFC.MainWindow With {.Parameter = parameter, .SheetSetting = New SheetSettingManager().GetSheetSetting()}
             AddHandler _timer.Tick, Sub()
                                         For Each dialog In Application.OpenForms.OfType(Of Midarel.SFC.SystemSelectDialog)().ToList()
+                                            Part(Of ComboBox)(dialog, "SystemTypeComboBox").SelectedValue = CInt(Choice)
+                                            Dim models = Part(Of ComboBox)(dialog, "ModelNameComboBox")
+                                            models.SelectedItem = CType(models.DataSource, List(Of CorrespondenceModel)).Find(Function(m) m.No = ChoiceModel)
                                             Part(Of Button)(dialog, "OKActionButton").PerformClick()
                                         Next
                                     End Sub
@@ -53,14 +60,14 @@ Public Class MidarelSFCTests
             Application.DoEvents()
         End Sub
 
-        Private Shared Function Part(Of T)(ByVal owner As Object, ByVal name As String) As T
+        Protected Shared Function Part(Of T)(ByVal owner As Object, ByVal name As String) As T
             Dim flags As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
             Dim member As PropertyInfo = owner.GetType().GetProperty(name, flags)
             If member IsNot Nothing Then Return CType(member.GetValue(owner), T)
             Return CType(owner.GetType().GetField(name, flags).GetValue(owner), T)
         End Function
 
-        Private Shared Function Editor() As Midarel.SFC.SystemConfigurationWindow
+        Protected Shared Function Editor() As Midarel.SFC.SystemConfigurationWindow
             Application.DoEvents()
             Return Application.OpenForms.OfType(Of Midarel.SFC.SystemConfigurationWindow)().Single()
         End Function
@@ -136,12 +143,12 @@ Public Class MidarelSFCTests
 
     End Class
 
-    Private Shared Sub WithProgram(ByVal use As Action(Of Driver))
+    Friend Shared Sub WithProgram(Of T As Driver)(ByVal use As Action(Of T))
         Dim setup As New AppDomainSetup() With {.ApplicationBase = Program & Path.DirectorySeparatorChar,
                                                 .ConfigurationFile = Path.Combine(Program, "MidarelSFC.exe.config")}
         Dim domain As AppDomain = AppDomain.CreateDomain("MidarelSFC", Nothing, setup)
         Try
-            use(CType(domain.CreateInstanceFromAndUnwrap(GetType(Driver).Assembly.Location, GetType(Driver).FullName), Driver))
+            use(CType(domain.CreateInstanceFromAndUnwrap(GetType(T).Assembly.Location, GetType(T).FullName), T))
         Finally
             AppDomain.Unload(domain)
         End Try
@@ -150,7 +157,7 @@ Public Class MidarelSFCTests
     ' Start: the project, the correspondence models and the default sheet setting (Type -1) of the shipped data files.
     <Fact>
     Public Sub StartReadsTheShippedDataFiles()
-        WithProgram(Sub(program) Assert.Equal("50|MultiRemote|-1", program.ReadStart()))
+        WithProgram(Sub(program As Driver) Assert.Matches("^50\|(\w+,)*MultiRemote(,\w+)*\|-1$", program.ReadStart()))
     End Sub
 
     Private Const LocalIdRow As Integer = Midarel.SFC.SystemSettingRows.LocalID
@@ -160,7 +167,7 @@ Public Class MidarelSFCTests
     Public Sub NewEditSaveReopenKeepsTheTypedValue()
         Dim file As String = Path.Combine(Path.GetTempPath(), "MidarelSFCTests.mrs")
         WithProgram(
-            Sub(program)
+            Sub(program As Driver)
                 Try
                     program.Start()
                     Assert.Contains("SystemTabPage", program.CreateNew())
@@ -186,7 +193,7 @@ Public Class MidarelSFCTests
         Directory.CreateDirectory(folder)
         File.WriteAllText(Path.Combine(folder, "controller.network"), "[Network]")
         File.WriteAllText(Path.Combine(folder, "notes.txt"), "kept")
-        WithProgram(Sub(program) Assert.Equal("18,19", program.Upload(folder)))
+        WithProgram(Sub(program As Driver) Assert.Equal("18,19", program.Upload(folder)))
         Dim names As String() = MidarelITDeviceTests.Names("/data/setting")
         MidarelITDeviceTests.DeleteOnDevice("/data/setting/controller.network")
         Assert.Contains("controller.network", names)

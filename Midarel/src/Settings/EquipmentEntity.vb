@@ -131,6 +131,11 @@ Namespace Entity
             If other Is Nothing Then Return 1
             Return Me.No.CompareTo(other.No)
         End Function
+
+        ''' <summary>The name: the model select dialogs show the capacity in a cell and find it by its name.</summary>
+        Public Overrides Function ToString() As String
+            Return Me.Name
+        End Function
     End Class
 
     Public Class IndoorCapacityCollection
@@ -156,6 +161,11 @@ Namespace Entity
         Public Function CompareTo(ByVal other As OutdoorCapacity) As Integer Implements IComparable(Of OutdoorCapacity).CompareTo
             If other Is Nothing Then Return 1
             Return Me.No.CompareTo(other.No)
+        End Function
+
+        ''' <summary>The name: the model select dialogs show the capacity in a cell and find it by its name.</summary>
+        Public Overrides Function ToString() As String
+            Return Me.Name
         End Function
     End Class
 
