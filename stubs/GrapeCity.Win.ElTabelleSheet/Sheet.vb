@@ -25,6 +25,40 @@ Public Class Sheet
             If _owner.ProcessSheetKey(keyData) Then Return True
             Return MyBase.ProcessCmdKey(msg, keyData)
         End Function
+
+        ''' <summary>Mono's first row shown (Nothing on other runtimes).</summary>
+        Private Shared ReadOnly FirstRowField As Reflection.FieldInfo = GetType(DataGridView).GetField("first_row_index", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+
+        ''' <summary>
+        ''' Mono's DataGridView scrolls to a new current cell by counting rows and heights with the hidden rows in,
+        ''' so where most rows are hidden it scrolls the shown ones out of sight. After the move the rows are
+        ''' scrolled again by the shown rows only, from the first row shown before it.
+        ''' </summary>
+        Protected Overrides Function SetCurrentCellAddressCore(ByVal columnIndex As Integer, ByVal rowIndex As Integer, ByVal setAnchorCellAddress As Boolean, ByVal validateCurrentCell As Boolean, ByVal throughMouseClick As Boolean) As Boolean
+            Dim first As Integer = If(FirstRowField Is Nothing, -1, CInt(FirstRowField.GetValue(Me)))
+            Dim moved As Boolean = MyBase.SetCurrentCellAddressCore(columnIndex, rowIndex, setAnchorCellAddress, validateCurrentCell, throughMouseClick)
+            If moved AndAlso first >= 0 AndAlso rowIndex >= 0 AndAlso IsHandleCreated Then BeginInvoke(New Action(Sub() ScrollShownRows(first, rowIndex)))
+            Return moved
+        End Function
+
+        Private Sub ScrollShownRows(ByVal first As Integer, ByVal current As Integer)
+            If current >= RowCount OrElse Not Rows(current).Visible Then Return
+            Dim shown As List(Of Integer) = Enumerable.Range(0, RowCount).Where(Function(i) Rows(i).Visible).ToList()
+            Dim height As Func(Of Integer, Integer, Integer) = Function(from, count) shown.Skip(from).Take(count).Sum(Function(i) Rows(i).Height)
+            Dim view As Integer = ClientSize.Height - If(ColumnHeadersVisible, ColumnHeadersHeight, 0) - If(HorizontalScrollBar.Visible, HorizontalScrollBar.Height, 0)
+            Dim at As Integer = shown.IndexOf(current)
+            Dim top As Integer = shown.FindIndex(Function(i) i >= Math.Min(first, current))
+            ' Down until the current row fits, up while the rows below leave room.
+            While top < at AndAlso height(top, at - top + 1) > view
+                top += 1
+            End While
+            While top > 0 AndAlso height(top - 1, shown.Count) <= view
+                top -= 1
+            End While
+            FirstRowField.SetValue(Me, shown(top))
+            VerticalScrollBar.Value = Math.Max(VerticalScrollBar.Minimum, Math.Min(VerticalScrollBar.Maximum, height(0, top)))
+            Invalidate()
+        End Sub
     End Class
 
     Private WithEvents _grid As Grid
