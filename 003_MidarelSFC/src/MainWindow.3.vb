@@ -156,7 +156,7 @@ Partial Public Class MainWindow
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub ExitToolStripButton_Click(sender As Object, e As EventArgs) Handles ExitToolStripButton.Click
+    Private Sub ExitToolStripButton_Click(sender As Object, e As EventArgs) Handles ExitToolStripButton.Click, FileExitToolStripMenuItem.Click
         Me.Close()
     End Sub
 

@@ -1,7 +1,9 @@
 Imports System.IO
+Imports PSC.Framework.Util
 Imports Midarel.Entity
 Imports Midarel.SFC.Entity
 Imports Midarel.SFC.Manager
+Imports Midarel.SFC.Sheets
 
 Partial Public Class MainWindow
     Inherits BaseWindow
@@ -53,6 +55,58 @@ Partial Public Class MainWindow
 
         Catch ex As ApplicationException
             ShowApplicationException(ex)
+
+        Catch ex As Exception
+            ShowException(ex)
+        End Try
+
+    End Sub
+
+    ''' <summary>
+    ''' 選択している履歴を削除 ClickEvent (also the history sheet's Delete key): after message 286 the
+    ''' selected rows leave the project's history; the sheet and 最近使ったファイル are built anew.
+    ''' </summary>
+    Private Sub ToolHistoryDeleteSelectToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ToolHistoryDeleteSelectToolStripMenuItem.Click
+
+        Try
+            If HistorySheet.MaxRows = 0 OrElse MessageManager.Show(286, MessageBoxButtons.OKCancel, MessageBoxIcon.Question) <> DialogResult.OK Then
+                Return
+            End If
+
+            Dim historySheets As New HistorySheets(HistorySheet, Parameter)
+            historySheets.Remove()
+            UpdateHistory()
+
+        Catch ex As Exception
+            ShowException(ex)
+        End Try
+
+    End Sub
+
+    ''' <summary>
+    ''' すべて削除 ClickEvent: the project's history is emptied; the sheet and 最近使ったファイル follow.
+    ''' </summary>
+    Private Sub ToolHistoryDeleteAllToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ToolHistoryDeleteAllToolStripMenuItem.Click
+
+        Try
+            Parameter.ProjectEntity.HistoryCollection.Clear()
+            UpdateHistory()
+
+        Catch ex As Exception
+            ShowException(ex)
+        End Try
+
+    End Sub
+
+    ''' <summary>
+    ''' 初期化ツール ClickEvent: starts the program that app setting Initializer names (relative to the
+    ''' application path, as Initialize checks it), in its own folder.
+    ''' </summary>
+    Private Sub ToolInitializationToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ToolInitializationToolStripMenuItem.Click
+
+        Try
+            Dim initializerPath As String = Path.Combine(AppUtils.GetAppPath, AppUtils.GetAppSetting("Initializer"))
+            Process.Start(New ProcessStartInfo(initializerPath) With {.WorkingDirectory = Path.GetDirectoryName(initializerPath)})
 
         Catch ex As Exception
             ShowException(ex)
