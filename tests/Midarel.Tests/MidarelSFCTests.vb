@@ -27,7 +27,7 @@ Public Class MidarelSFCTests
         Inherits MarshalByRefObject
 
         Private ReadOnly _timer As New Timer With {.Interval = 50}
-        Private _main As Midarel.SFC.MainWindow
+        Protected _main As Midarel.SFC.MainWindow
 
         ''' <summary>What Startup reads: "frequency|systems of the models|type of the default sheet setting".</summary>
         Public Function ReadStart() As String
@@ -53,14 +53,14 @@ Public Class MidarelSFCTests
             Application.DoEvents()
         End Sub
 
-        Private Shared Function Part(Of T)(ByVal owner As Object, ByVal name As String) As T
+        Protected Shared Function Part(Of T)(ByVal owner As Object, ByVal name As String) As T
             Dim flags As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
             Dim member As PropertyInfo = owner.GetType().GetProperty(name, flags)
             If member IsNot Nothing Then Return CType(member.GetValue(owner), T)
             Return CType(owner.GetType().GetField(name, flags).GetValue(owner), T)
         End Function
 
-        Private Shared Function Editor() As Midarel.SFC.SystemConfigurationWindow
+        Protected Shared Function Editor() As Midarel.SFC.SystemConfigurationWindow
             Application.DoEvents()
             Return Application.OpenForms.OfType(Of Midarel.SFC.SystemConfigurationWindow)().Single()
         End Function
@@ -137,11 +137,15 @@ Public Class MidarelSFCTests
     End Class
 
     Private Shared Sub WithProgram(ByVal use As Action(Of Driver))
+        WithProgram(Of Driver)(use)
+    End Sub
+
+    Friend Shared Sub WithProgram(Of T As Driver)(ByVal use As Action(Of T))
         Dim setup As New AppDomainSetup() With {.ApplicationBase = Program & Path.DirectorySeparatorChar,
                                                 .ConfigurationFile = Path.Combine(Program, "MidarelSFC.exe.config")}
         Dim domain As AppDomain = AppDomain.CreateDomain("MidarelSFC", Nothing, setup)
         Try
-            use(CType(domain.CreateInstanceFromAndUnwrap(GetType(Driver).Assembly.Location, GetType(Driver).FullName), Driver))
+            use(CType(domain.CreateInstanceFromAndUnwrap(GetType(T).Assembly.Location, GetType(T).FullName), T))
         Finally
             AppDomain.Unload(domain)
         End Try
