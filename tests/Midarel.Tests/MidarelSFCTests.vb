@@ -27,7 +27,7 @@ Public Class MidarelSFCTests
         Inherits MarshalByRefObject
 
         Private ReadOnly _timer As New Timer With {.Interval = 50}
-        Private _main As Midarel.SFC.MainWindow
+        Protected _main As Midarel.SFC.MainWindow
 
         ''' <summary>The system type and model number the system select dialog is answered with.</summary>
         Public Property Choice As Midarel.SystemTypes = Midarel.SystemTypes.MultiRemote
