@@ -157,6 +157,8 @@ Partial Public Class SystemConfigurationWindow
         'インターフェースアドレス設定
         Dim interfaces = New AddressSheets(Me.shtInterfaceAddress, Me.Settings)
         interfaces.SetValue()
+        ' The interface rows of the system type are shown from the start, as a server edit does.
+        Me.ChangeInterfaceVisible()
 
         Me.ChangeServerItem()
 

@@ -19,7 +19,7 @@ Partial Class UploadWindow
 
     ''' <summary>
     ''' Uploads the files of the folder to the controller at the address entered: the job runs on
-    ''' OperationController (BACnet servers through its BACnet upload) while the progress dialog
+    ''' OperationController (BACnet systems through its BACnet upload) while the progress dialog
     ''' is shown; the dialog closes when the job stops or fails.
     ''' </summary>
     Private Sub Execute()
@@ -52,7 +52,9 @@ Partial Class UploadWindow
             AddHandler controller.ProcessStateChanged, AddressOf dialog.ProcessStateChanged
             AddHandler controller.ProgressChanged, AddressOf dialog.ProgressChanged
 
-            If model.TargetServerType = ServerTypes.BACnet Then
+            If model.SystemType = SystemTypes.BACnet Then
+                ' The BACnet upload (upload_bac_setting) sends the added files it finds in State(0).
+                server.State = New Object() {_addFileList}
                 controller.BeginUploadBACnet(Me.FileFolderTextBox.Text, server)
             Else
                 controller.BeginUpload(Me.FileFolderTextBox.Text, server)

@@ -156,7 +156,7 @@ Public Class MidarelITDeviceTests
         End Try
     End Sub
 
-    Private Shared Function NewFolder() As String
+    Friend Shared Function NewFolder() As String
         Dim dir As String = Path.Combine(Path.GetTempPath(), "midarel-it-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(dir)
         Return dir

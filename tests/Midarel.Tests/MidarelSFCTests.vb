@@ -107,11 +107,13 @@ Public Class MidarelSFCTests
 
         ''' <summary>
         ''' Uploads the files of folder to the controller stand-in on 127.0.0.1 as the upload window's Execute
-        ''' does (OperationController, script 0); returns its start and end codes (18, then 19 or 20).
+        ''' does (OperationController, script 0, for BACnet its BACnet upload); returns its start and end codes (18, then 19 or 20).
         ''' </summary>
-        Public Function Upload(ByVal folder As String) As String
-            Dim model As CorrespondenceModel = New CorrespondenceModelManager().Read().GetCorrespondenceModelCollection(Midarel.SystemTypes.MultiRemote)(0)
-            Dim server As New Midarel.Entity.ServerEntity(model.ModelName) With {.Address = "127.0.0.1", .SystemType = model.SystemType, .ServerType = model.TargetServerType}
+        Public Function Upload(ByVal folder As String, Optional ByVal system As Midarel.SystemTypes = Midarel.SystemTypes.MultiRemote) As String
+            Dim model As CorrespondenceModel = New CorrespondenceModelManager().Read().GetCorrespondenceModelCollection(system)(0)
+            ' State(0): the added files of the BACnet upload (none).
+            Dim server As New Midarel.Entity.ServerEntity(model.ModelName) With {.Address = "127.0.0.1", .SystemType = model.SystemType, .ServerType = model.TargetServerType,
+                                                                                 .State = New Object() {New List(Of FileInfo)}}
             server.SetParameter("SystemDefault", New SystemModelDefaultManager().GetSystemModelDefault(model.SystemType, model.No, True))
             Dim codes As New List(Of Integer)
             Dim finished As New Threading.ManualResetEvent(False)
@@ -122,7 +124,7 @@ Public Class MidarelSFCTests
                                                      codes.Add(e.EventType)
                                                      If e.EventType <> 18 Then finished.Set()
                                                  End Sub
-            controller.BeginUpload(folder, server)
+            If system = Midarel.SystemTypes.BACnet Then controller.BeginUploadBACnet(folder, server) Else controller.BeginUpload(folder, server)
             finished.WaitOne(60000)
             Return String.Join(",", codes)
         End Function
@@ -150,7 +152,7 @@ Public Class MidarelSFCTests
     ' Start: the project, the correspondence models and the default sheet setting (Type -1) of the shipped data files.
     <Fact>
     Public Sub StartReadsTheShippedDataFiles()
-        WithProgram(Sub(program) Assert.Equal("50|MultiRemote|-1", program.ReadStart()))
+        WithProgram(Sub(program) Assert.Equal("50|MultiRemote,BACnet,ChillerRemote,WifiControl,RemoteControllerCascadeMaster|-1", program.ReadStart()))
     End Sub
 
     Private Const LocalIdRow As Integer = Midarel.SFC.SystemSettingRows.LocalID

@@ -135,7 +135,7 @@ Public Class BACnetCommandManager
         ' These objects are created up front so the Finally block always has instances to test.
         ' Each login step replaces them.
         Dim ping As New Ping
-        Dim ftp As New FtpClient
+        Dim ftp As Connects.IFtpClient = New Connects.FrameworkFtpClient
         Dim telnet As Telnet = New Telnet
 
         Try
@@ -208,7 +208,7 @@ Public Class BACnetCommandManager
                                 If datas(0).ToLowerInvariant = "login" Then
                                     ' Each login builds a new client. Timeout defaults to 60000 ms
                                     ' unless a fourth field overrides it.
-                                    ftp = New FtpClient
+                                    ftp = Connects.FtpClientFactory.Create(server)
                                     ftp.Timeout = 60000
                                     ftp.Server = server.Address
                                     ftp.Username = datas(1)

@@ -727,7 +727,7 @@ Namespace Utility
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Shared Function HasNoFunctionChannel(settings As Settings) As Boolean
-      ' Every server's digital I/O and TCS-net interfaces are checked, then the built-in I/O, then
+      ' The digital I/O and TCS-net interfaces each server uses (its counts) are checked, then the built-in I/O, then
       ' pulse input and output. The search returns on the first interface whose channels are all
       ' None.
       For Each relayInterfaces As RelayInterface() In GetUsingDigitalIOInterfaces(settings)
@@ -852,13 +852,13 @@ Namespace Utility
     ''' <remarks></remarks>
     Private Shared Iterator Function GetUsingDigitalIOInterfaces(settings As Settings) As IEnumerable(Of RelayInterface())
       For Each server As ServerSetting In settings.ServerSettings
-        Yield server.DigitalIOInterface
-        Yield server.TcsNetInterface
+        Yield ArrayTake(server.DigitalIOInterface, server.DigitalIOCount)
+        Yield ArrayTake(server.TcsNetInterface, server.TcsNetCount)
       Next
       ' The built-in I/O channels are merged into one interface so they are judged together. It is
       ' reported only when every built-in channel is None, or when there are no built-in channels
-      ' at all.
-      Yield New RelayInterface() {MergeBuildInDigitalIO(settings)}
+      ' at all. The built-in I/O is in use only where it is enabled (as the digital I/O sheet shows it).
+      If settings.SystemSetting.ControllerBuiltInIO = Permissions.Enable Then Yield New RelayInterface() {MergeBuildInDigitalIO(settings)}
     End Function
 
     Private Shared Iterator Function GetUsingPulseInterfaces(settings As Settings) As IEnumerable(Of RelayInterface())

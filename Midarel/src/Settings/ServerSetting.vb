@@ -31,8 +31,6 @@ Namespace Entity
             Me.TcsNetInterface = RelayInterface.CreateArray(TcsNetInterfaceCount, 0)
             Me.DigitalIOInterface = RelayInterface.CreateArray(DigitalIOInterfaceCount, ChannelsPerInterface)
             Me.PulseInterface = RelayInterface.CreateArray(PulseInterfaceCount, ChannelsPerInterface)
-            Me.PulseInputInterface = RelayInterface.CreateArray(1, ChannelsPerInterface)
-            Me.PulseOutputInterface = RelayInterface.CreateArray(1, ChannelsPerInterface)
             Me.BuiltInIOInterface = RelayInterface.CreateArray(1, ChannelsPerInterface)
         End Sub
 
