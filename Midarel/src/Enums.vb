@@ -355,7 +355,6 @@ Public Enum ServerTypes
     SiS
     Inno
     ALL
-    BNIF
     BacNetInterWorksServer
     ModbusInterWorksServer
     CT
@@ -366,7 +365,6 @@ Public Enum ServerTypes
     PCS
     AirServer
     LocalServer
-    BacBNIF
     Compliant_BACnet_JAPAN
     Compliant_BACnet_GC
     Compliant_BACnet_USA

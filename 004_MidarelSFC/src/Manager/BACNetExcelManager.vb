@@ -32,7 +32,7 @@ Partial Public Class BACnetExcelManager
     ''' </summary>
     Protected ReadOnly Property MaxRow() As Integer
         Get
-            If SystemDefault.ServerType <> ServerTypes.BNIF Then
+            If SystemDefault.ServerType <> ServerTypes.BacNetInterWorksServer Then
                 Return MaxRowBac
             End If
             Return MaxRowBnif

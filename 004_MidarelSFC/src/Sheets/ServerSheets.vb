@@ -493,14 +493,14 @@ Namespace Sheets
             Next
 
             ' The base list hides 0, 1, 7, 8 and 9. Outside Japan column 6 is added, and for
-            ' BacBNIF column 5 is added.
+            ' the BACnet interface (InterWorks) server column 5 is added.
             Me.SetHiddenColumns(BACnetHiddenCols)
             'Ver.2.1.0.1 BN-04
             If Me.Settings.CountryType <> CountryTypes.Japan Then
                 Me.SetHiddenColumns(BACnetHiddenColsAddForNoneJapan)
             End If
             'Ver.2.6.1.0 add
-            If Me.Settings.ServerType = ServerTypes.BacBNIF Then
+            If Me.Settings.ServerType = ServerTypes.BacNetInterWorksServer Then
                 Me.SetHiddenColumns(BACnetHiddenColsAddForBNIF)
             End If
 
