@@ -227,7 +227,22 @@ Namespace Editors
 
         Friend Overrides Function FormatValue(ByVal value As Object) As String
             If value Is Nothing OrElse value.ToString() = String.Empty Then Return If(Format.NonFocusNull, String.Empty)
-            Return value.ToString()
+            ' A value of exactly the mask's "_" places (no literals, blank-padded, as the sheets set
+            ' addresses: "192168 1  5  " for "___.___.___.___") is shown in the mask's literals.
+            Dim text As String = value.ToString()
+            Dim literals As Char() = Format.Pattern.Replace("_", String.Empty).ToCharArray()
+            If literals.Length = 0 OrElse text.Length <> Format.Pattern.Length - literals.Length OrElse text.IndexOfAny(literals) >= 0 Then Return text
+            Dim shown As New StringBuilder()
+            Dim index As Integer = 0
+            For Each c As Char In Format.Pattern
+                If c = "_"c Then
+                    shown.Append(text(index))
+                    index += 1
+                Else
+                    shown.Append(c)
+                End If
+            Next
+            Return shown.ToString().Replace(" ", String.Empty)
         End Function
 
         Friend Overrides Function ParseText(ByVal text As String, ByRef value As Object) As Boolean
