@@ -73,9 +73,12 @@ Namespace Entity
 
 #Region "Links and priorities"
     ''' <summary>
-    ''' One signal received from a partner controller (BACnet object of another device).
+    ''' One signal received from a partner controller (BACnet object of another device). Links
+    ''' order by their number (the BACnet file manager sorts the links it writes).
     ''' </summary>
     Public Class ControlLinkEntity
+        Implements IComparable
+
         Public Property No As Integer
         Public Property ServerNo As Integer
         Public Property IOFunction As IOFunctions = IOFunctions.None
@@ -88,6 +91,10 @@ Namespace Entity
         Public Property ObjectNo As Integer
         Public Property SignalLogic As SignalLogics = SignalLogics.On
         Public Property GeneralSignal As SignalLogics = SignalLogics.On
+
+        Public Function CompareTo(ByVal obj As Object) As Integer Implements IComparable.CompareTo
+            Return Me.No.CompareTo(DirectCast(obj, ControlLinkEntity).No)
+        End Function
     End Class
 
     Public Class LinkCollection
