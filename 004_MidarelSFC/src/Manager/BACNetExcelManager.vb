@@ -68,7 +68,7 @@ Partial Public Class BACnetExcelManager
             SetProgress(Me(106))
 
             'Initialize The Settings Object
-            Dim setting As New Midarel.Entity.Settings
+            Dim setting As New Midarel.Entity.Settings(SystemDefault.SystemType)
             setting.SystemType = SystemDefault.SystemType
             setting.ServerType = SystemDefault.ServerType
             setting.CountryType = SystemDefault.CountryType

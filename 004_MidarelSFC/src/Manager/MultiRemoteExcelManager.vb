@@ -80,7 +80,7 @@ Namespace Manager
 
             Try
                 Me.SetProgress(Me(106))
-                Dim setting As New Settings
+                Dim setting As New Settings(Me.SystemDefault.SystemType)
                 setting.SystemType = Me.SystemDefault.SystemType
                 setting.ServerType = Me.SystemDefault.ServerType
                 setting.SystemModelNo = Me.SystemDefault.ModelNo

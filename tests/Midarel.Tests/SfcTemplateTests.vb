@@ -1,0 +1,158 @@
+Imports System.IO
+Imports System.Reflection
+Imports NPOI.HSSF.UserModel
+Imports NPOI.SS.UserModel
+Imports Xunit
+
+''' <summary>
+''' MidarelSFC's Tool > テンプレート出力 and Tool > インポート (issue 20), clicked in the main window of the
+''' program's own domain, the file dialogs answered with a file and the message boxes with OK.
+''' </summary>
+<Collection("controller stand-in")>
+Public Class SfcTemplateTests
+
+    Public Class TemplateDriver
+        Inherits MidarelSFCTests.Driver
+
+        Private WithEvents _answer As New Timer With {.Interval = 50}
+        Private _file As String
+        Private ReadOnly _messages As New List(Of String)
+
+        ''' <summary>A file dialog gets the file typed in and its Open/Save button; a message box is noted and answered OK.</summary>
+        Private Sub Answer(ByVal sender As Object, ByVal e As EventArgs) Handles _answer.Tick
+            Dim flags As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic
+            For Each form As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible).ToList()
+                If form.GetType().Name = "MessageBoxForm" Then
+                    _messages.Add(CStr(form.GetType().GetField("msgbox_text", flags).GetValue(form)))
+                    form.DialogResult = DialogResult.OK
+                ElseIf form.GetType().Name = "DialogForm" Then
+                    Dim dialog As Object = form.GetType().GetField("owner", flags).GetValue(form)
+                    CType(GetType(FileDialog).GetField("fileNameComboBox", flags).GetValue(dialog), ComboBox).Text = _file
+                    CType(GetType(FileDialog).GetField("openSaveButton", flags).GetValue(dialog), Button).PerformClick()
+                End If
+            Next
+        End Sub
+
+        ''' <summary>Clicks the Tool menu item, its file dialog answered with file; returns the messages shown.</summary>
+        Public Function Click(ByVal item As String, ByVal file As String) As String
+            _file = file
+            _messages.Clear()
+            _answer.Start()
+            Part(Of ToolStripMenuItem)(_main, item).PerformClick()
+            Application.DoEvents()
+            _answer.Stop()
+            Return String.Join("|", _messages)
+        End Function
+
+        ''' <summary>"unit name/model/unit number" of each indoor unit of the editor the import opened.</summary>
+        Public Function EditorIndoorUnits() As String
+            Dim settings As Midarel.Entity.Settings = Editor().Settings
+            Return String.Join(",", settings.ZoneSetting.GetIndoorList().Select(Function(unit) String.Join("/", unit.UnitName, unit.ModelName, unit.ModelNo)))
+        End Function
+
+        Public Function EditorIsOpen() As Boolean
+            Return Application.OpenForms.OfType(Of Midarel.SFC.SystemConfigurationWindow)().Any()
+        End Function
+
+        Public Function Message(ByVal id As Integer) As String
+            Return _main.MessageManager.GetMessage(id)
+        End Function
+
+    End Class
+
+    ''' <summary>Fills the body rows of the exported workbook by hand, each value under the label of its column.</summary>
+    Private Shared Sub Fill(ByVal file As String, ParamArray rows As Dictionary(Of String, Object)())
+        Dim book As HSSFWorkbook
+        Using stream As New FileStream(file, FileMode.Open)
+            book = New HSSFWorkbook(stream)
+        End Using
+        Dim sheet As ISheet = book.GetSheet("Address")
+        Dim labels As IRow = sheet.GetRow(4)
+        For r As Integer = 0 To rows.Length - 1
+            Dim row As IRow = sheet.CreateRow(5 + r)
+            For Each label As ICell In labels.Cells
+                Dim value As Object = Nothing
+                If Not rows(r).TryGetValue(label.StringCellValue, value) Then Continue For
+                If TypeOf value Is String Then row.CreateCell(label.ColumnIndex).SetCellValue(CStr(value))
+                If TypeOf value Is Integer Then row.CreateCell(label.ColumnIndex).SetCellValue(CInt(value))
+                If TypeOf value Is Boolean Then row.CreateCell(label.ColumnIndex).SetCellValue(CBool(value))
+            Next
+        Next
+        Using stream As New FileStream(file, FileMode.Create)
+            book.Write(stream)
+        End Using
+    End Sub
+
+    Private Shared Function Unit(ByVal no As Integer, ByVal name As String, ByVal model As String) As Dictionary(Of String, Object)
+        Return New Dictionary(Of String, Object) From {
+            {"No", no}, {"Parent (TRUE/FALSE)", True}, {"Outdoor unit name", "System 1"}, {"Outdoor model", "Outdoor 8HP"},
+            {"Indoor unit name", name}, {"Indoor model", model}, {"Interface No", 1}, {"Line address", 1}, {"Model No", no},
+            {"Parent No", 0}, {"Floor", "1F"}, {"Tenant", "Shop"}, {"Area", "East"}}
+    End Function
+
+    ''' <summary>Works the main window of the program's domain, started as Startup does, with a new workbook path.</summary>
+    Private Shared Function WithMainWindow(ByVal use As Action(Of TemplateDriver, String)) As String
+        Dim workbook As String = Path.Combine(Path.GetTempPath(), "sfc-template-" & Guid.NewGuid().ToString("N") & ".xls")
+        MidarelSFCTests.WithProgram(
+            Sub(program As TemplateDriver)
+                Try
+                    program.Start()
+                    use(program, workbook)
+                Finally
+                    program.Quit()
+                End Try
+            End Sub)
+        Return workbook
+    End Function
+
+    ' テンプレート出力 > a system -> two units filled in by hand -> インポート > the same system opens the
+    ' editor with them, for each Excel manager.
+    <Theory>
+    <InlineData("TSC1TypeCt")>
+    <InlineData("CM")>
+    <InlineData("BacIf")>
+    <InlineData("MultiRemote")>
+    <InlineData("WifiControl")>
+    Public Sub ExportFillImportOpensTheEditorWithTheRows(ByVal system As String)
+        File.Delete(WithMainWindow(
+            Sub(program, workbook)
+                Assert.Equal(program.Message(3), program.Click("ToolTemplate" & system & "ToolStripMenuItem", workbook))
+                Fill(workbook, Unit(1, "Room A", "Cassette 2.8kW"), Unit(2, "Room B", "Cassette 5.6kW"))
+                Assert.Equal("", program.Click("ToolImport" & system & "ToolStripMenuItem", workbook))
+                Assert.Equal("Room A/Cassette 2.8kW/1,Room B/Cassette 5.6kW/2", program.EditorIndoorUnits())
+            End Sub))
+    End Sub
+
+    ' インポート of a workbook of another system (a Compliant template through the Touch screen item)
+    ' shows the import's message and opens no editor.
+    <Fact>
+    Public Sub ImportOfAnotherSystemsWorkbookIsRefused()
+        File.Delete(WithMainWindow(
+            Sub(program, workbook)
+                program.Click("ToolTemplateCMToolStripMenuItem", workbook)
+                Fill(workbook, Unit(1, "Room A", "Cassette 2.8kW"))
+                Assert.Equal(program.Message(1801), program.Click("ToolImportTSC1TypeCtToolStripMenuItem", workbook))
+                Assert.False(program.EditorIsOpen())
+            End Sub))
+    End Sub
+
+    ' 周波数設定 > 60 Hz > Normal, then テンプレート出力 > model list: the workbook lists the outdoor and
+    ' indoor models of that frequency and customer (Data/en/Model.xml).
+    <Fact>
+    Public Sub ModelListListsTheModelsOfTheChosenFrequency()
+        Dim workbook As String = WithMainWindow(
+            Sub(program, file)
+                program.Click("ToolFrequency60HzNormalModelToolStripMenuItem", file)
+                Assert.Equal(program.Message(3), program.Click("ToolTemplateModelListToolStripMenuItem", file))
+            End Sub)
+        Dim sheet As ISheet
+        Using stream As New FileStream(workbook, FileMode.Open)
+            sheet = New HSSFWorkbook(stream).GetSheet("model")
+        End Using
+        File.Delete(workbook)
+        Dim column = Function(index As Integer) String.Join(",", Enumerable.Range(3, 3).Select(Function(row) If(sheet.GetRow(row)?.GetCell(index)?.StringCellValue, "")))
+        Assert.Equal("Outdoor 8HP,,", column(1))
+        Assert.Equal("Cassette 2.8kW,,", column(8))
+    End Sub
+
+End Class
