@@ -41,6 +41,7 @@ Partial Public Class MainWindow
         ElseIf item Is ToolTemplateMultiRemoteToolStripMenuItem OrElse item Is ToolImportMultiRemoteToolStripMenuItem Then
             Return (SystemTypes.MultiRemote, ServerTypes.Undefined, 0)
         End If
+        ' wifi con if
         Return (SystemTypes.WifiControl, ServerTypes.Undefined, 0)
     End Function
 
