@@ -66,13 +66,13 @@ Public Class DownloadProgressDialog
                     ' ダウンロード中表示
                     TransferLabel.Text = String.Format(MessageManager.GetMessage(1905, e.Message))
 
-                Case ProcessState.Completed
+                Case ProcessState.Completed, ProcessState.Failure
                     ' 終了
                     If e.Exception IsNot Nothing Then
                         Common.Trace.Write(e.Exception)
                     End If
-                    ' Completed and Cancelled both close the dialog. An exception carried by
-                    ' Completed is only traced here, not shown.
+                    ' Completed, Failure and Cancelled close the dialog. The exception of a failed
+                    ' run is only traced here, not shown.
                     Me.Close()
 
                 Case ProcessState.Cancelled

@@ -114,4 +114,84 @@ Partial Public Class MainWindow
 
     End Sub
 
+    ''' <summary>
+    ''' download ClickEvent: the setting download window; a download that ends with OK has read the
+    ''' downloaded settings file, which is then opened in the editor and added to the history, as
+    ''' File > Open does.
+    ''' </summary>
+    Private Sub FileDownloadToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles FileDownloadToolStripMenuItem.Click
+
+        Try
+            Using settingDownloadWindow As New SettingDownloadWindow()
+                settingDownloadWindow.Parameter = Parameter
+                settingDownloadWindow.IsSecretMode = IsSecretMode
+
+                If settingDownloadWindow.ShowDialog(Me) <> DialogResult.OK Then
+                    Return
+                End If
+
+                Execute(settingDownloadWindow.DownloadSettings, settingDownloadWindow.DownloadSettingFilePath)
+            End Using
+
+        Catch ex As ApplicationException
+            ShowApplicationException(ex)
+
+        Catch ex As Exception
+            ShowException(ex)
+        End Try
+
+    End Sub
+
+    ''' <summary>
+    ''' pulse check ClickEvent: the pulse check window.
+    ''' </summary>
+    Private Sub ToolPulseCheckStripMenuItem_Click(sender As Object, e As EventArgs) Handles ToolPulseCheckStripMenuItem.Click
+
+        Try
+            Using pulseCheckWindow As New PulseCheckWindow()
+                pulseCheckWindow.Parameter = Parameter
+                pulseCheckWindow.IsSecretMode = IsSecretMode
+                pulseCheckWindow.ShowDialog(Me)
+            End Using
+
+        Catch ex As Exception
+            ShowException(ex)
+        End Try
+
+    End Sub
+
+    ''' <summary>
+    ''' address search > bacnet > bnif and > wifi con if ClickEvent: the address search of the BACnet
+    ''' interface (BNIF) server model, or of the Wifi control model (which has no server type of its own).
+    ''' </summary>
+    Private Sub ToolAddressSearchStripMenuItem_Click(sender As Object, e As EventArgs) Handles ToolAddressSearchBnifStripMenuItem.Click, ToolAddressSearchWifiControlStripMenuItem.Click
+
+        Try
+            If sender Is ToolAddressSearchBnifStripMenuItem Then
+                ExecuteAddressSearch(SystemTypes.BACnet, ServerTypes.BacNetInterWorksServer)
+            Else
+                ExecuteAddressSearch(SystemTypes.WifiControl, ServerTypes.Undefined)
+            End If
+
+        Catch ex As Exception
+            ShowException(ex)
+        End Try
+
+    End Sub
+
+    ''' <summary>
+    ''' usb download ClickEvent: the download package of the BACnet interface (BNIF) server model
+    ''' on the USB drive chosen.
+    ''' </summary>
+    Private Sub ToolUsbDownloadStripMenuItem_Click(sender As Object, e As EventArgs) Handles ToolUsbDownloadStripMenuItem.Click
+
+        Try
+            OutputDownloadFilesToUsb(SystemTypes.BACnet, ServerTypes.BacNetInterWorksServer)
+
+        Catch ex As Exception
+            ShowException(ex)
+        End Try
+
+    End Sub
+
 End Class

@@ -37,6 +37,8 @@ Partial Class SettingDownloadWindow
         Using dialog As New DownloadProgressDialog()
             Dim controller As New OperationController()
             controller.SynchronizingObject = Me
+            ' The command manager reports the end of the run (which closes the dialog) only with a "Complete" text.
+            controller.Messages("Complete") = Me.MessageManager.GetMessage(1903)
             AddHandler controller.StatusChanged, AddressOf StatusChanged
             AddHandler controller.ProcessStateChanged, AddressOf dialog.ProcessStateChanged
             AddHandler controller.ProgressChanged, AddressOf dialog.ProgressChanged

@@ -12,17 +12,18 @@ Module Program
 	''' <summary>
 	''' Options, all "--name value": --disk (the controller's disk folder, required), --address
 	''' (127.0.0.1), --telnet-port (23), --user (empty: the console asks for the password only),
-	''' --password, --prompt ("controller# "), --reboot-seconds (5).
+	''' --password, --prompt ("controller# "), --reboot-seconds (5), --search-model (the model name of
+	''' the second search reply, empty: none).
 	''' </summary>
 	Function Main(ByVal args As String()) As Integer
 		Dim options As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase) From {
 			{"address", "127.0.0.1"}, {"telnet-port", "23"}, {"user", ""}, {"password", "controller"},
-			{"prompt", "controller# "}, {"reboot-seconds", "5"}}
+			{"prompt", "controller# "}, {"reboot-seconds", "5"}, {"search-model", ""}}
 		For i As Integer = 0 To args.Length - 2 Step 2
 			options(args(i).TrimStart("-"c)) = args(i + 1)
 		Next
 		If Not options.ContainsKey("disk") OrElse Not IO.Directory.Exists(options("disk")) Then
-			Console.Error.WriteLine("usage: ControllerStandIn.exe --disk <folder> [--address a] [--telnet-port n] [--user u] [--password p] [--prompt s] [--reboot-seconds n]")
+			Console.Error.WriteLine("usage: ControllerStandIn.exe --disk <folder> [--address a] [--telnet-port n] [--user u] [--password p] [--prompt s] [--reboot-seconds n] [--search-model m]")
 			Return 2
 		End If
 
@@ -32,7 +33,7 @@ Module Program
 		                                options("user"), options("password"), options("prompt"),
 		                                Integer.Parse(options("reboot-seconds")))
 		telnet.Start()
-		Dim search As New SearchResponder(address, disk)
+		Dim search As New SearchResponder(address, disk, options("search-model"))
 		search.Start()
 		Console.WriteLine("telnet {0}:{1}, address search {2}:{3}, disk {4}", address, options("telnet-port"),
 		                  SearchResponder.Group, SearchResponder.Port, disk.Root)

@@ -1,9 +1,12 @@
 ' Stand-in for the controller's answer to the multicast address search of 005 Connects
 ' (MulticastSearcher, MulticastMultiSearcher): the request FF 10 48 02 00 to 224.0.0.1:31048 gets
-' one 78-byte reply, sent straight back to the requesting address and port. The reply suits both
+' a 78-byte reply, sent straight back to the requesting address and port. The reply suits both
 ' parsers as they are written: bytes 0-4 FF 10 48 12 01 (MulticastMultiSearcher.Detect), 8-11 the
 ' address and 12-13 the port, little-endian (DeviceAddress), 14-25 address, mask and gateway of
-' the wired interface and 40-51 those of Wi-Fi, here zero (DeviceInterface).
+' the wired interface and 40-51 those of Wi-Fi, here zero (DeviceInterface). With a model name the
+' stand-in also answers as the Wi-Fi control interface at its address: a second reply, the first
+' followed by the model name in ASCII (DiscoveryResult). The single search takes the first reply,
+' the multi search the one with the model name it looks for.
 Imports System.Net
 Imports System.Net.Sockets
 Imports System.Threading
@@ -19,12 +22,15 @@ Public Class SearchResponder
 
 	Private ReadOnly _address As IPAddress
 	Private ReadOnly _disk As ControllerDisk
+	Private ReadOnly _model As String
 	Private _receiver As UdpClient
 	Private _sender As UdpClient
 
-	Public Sub New(ByVal address As IPAddress, ByVal disk As ControllerDisk)
+	''' <param name="model">The model name of the Wi-Fi control interface reply; empty: no such reply.</param>
+	Public Sub New(ByVal address As IPAddress, ByVal disk As ControllerDisk, ByVal model As String)
 		_address = address
 		_disk = disk
+		_model = model
 	End Sub
 
 	''' <summary>
@@ -49,6 +55,10 @@ Public Class SearchResponder
 			If data.SequenceEqual(Request) Then
 				Dim reply As Byte() = CreateReply()
 				_sender.Send(reply, reply.Length, remote)
+				If _model <> String.Empty Then
+					Dim named As Byte() = reply.Concat(Text.Encoding.ASCII.GetBytes(_model)).ToArray()
+					_sender.Send(named, named.Length, remote)
+				End If
 				Console.WriteLine("search: answered {0}", remote)
 			End If
 		Loop

@@ -20,6 +20,8 @@
 #                                       <prompt>"); a name: "login: " first ("login <user> <pass> <prompt>")
 #   CONTROLLER_PROMPT       "controller# "  Telnet prompt
 #   CONTROLLER_REBOOT_SECONDS 5         Telnet port closed this long after "reboot"
+#   CONTROLLER_SEARCH_MODEL BMS-IWF0320 model name of the second address search reply (the Wi-Fi
+#                                       control interface the multi search looks for); empty: none
 #
 # Disk (controller paths, "/" = workdir/disk):
 #   /etc/rom_version         "<VERSION> 1.00", the Telnet "version" reply
@@ -29,6 +31,10 @@
 #   /data/trend/ (+ one level of sub-folders), /data/history/<yyyyMMdd>/ (date folders)
 #   /data/backup             controller backup files
 #   /data/searchlog          search-object logs
+#   /data/bacnet             a BACnet interface's settings file named by its time (yyyyMMddHHmmss.bns)
+#                            and definition files (floor.def, acname.def: "No,Name"), MidarelSFC File > download
+#   /data/pulse              a power meter's pulse counts (DAILY.whm: "No,pulses") and def/WHM_CH.DEF
+#                            (its channels: "No,device,channel,kWh per pulse"), MidarelSFC Tool > pulse check
 #   /wwwroot/version.xml     web version (" * 1.00 (20/04/01)"), /wwwroot/layout/ layout files,
 #   /wwwroot/location.txt    positions
 # upgrade/versionup.zip (not copied to the disk): a sample MidarelIT Tool > Upgrade folder for this
@@ -48,6 +54,7 @@ password="${CONTROLLER_PASSWORD:-controller}"
 telnet_user="${CONTROLLER_TELNET_USER:-}"
 prompt="${CONTROLLER_PROMPT:-controller# }"
 reboot_seconds="${CONTROLLER_REBOOT_SECONDS:-5}"
+search_model="${CONTROLLER_SEARCH_MODEL-BMS-IWF0320}"
 exe="$here/bin/Debug/net48/ControllerStandIn.exe"
 
 stop() {
@@ -138,7 +145,7 @@ setsid vsftpd "$work/vsftpd.conf" >"$work/vsftpd.out" 2>&1 </dev/null &
 echo $! > "$work/vsftpd.pid"
 
 args=(--disk "$work/disk" --address "$address" --telnet-port "$telnet_port" --password "$password"
-      --prompt "$prompt" --reboot-seconds "$reboot_seconds")
+      --prompt "$prompt" --reboot-seconds "$reboot_seconds" --search-model "$search_model")
 [ -n "$telnet_user" ] && args+=(--user "$telnet_user")
 setsid mono "$exe" "${args[@]}" >"$work/console.log" 2>&1 </dev/null &
 echo $! > "$work/console.pid"

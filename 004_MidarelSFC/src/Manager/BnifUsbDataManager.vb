@@ -195,7 +195,7 @@ Namespace Manager
 
             Using zip As New ZipStream(zipFilePath, ZipFilePass)
                 For Each filePath As String In targetFiles
-                    zip.Write(New ArchiveFileEntry(Path.Combine(_workDirectory, filePath), New FileStream(Path.Combine(_workDirectory, filePath), FileMode.OpenOrCreate)))
+                    zip.Write(New ArchiveFileEntry(filePath, New FileStream(Path.Combine(_workDirectory, filePath), FileMode.OpenOrCreate)))
                 Next
             End Using
         End Sub

@@ -18,7 +18,10 @@ Namespace Connects
         ''' </summary>
         Public Shared ReadOnly WiFiLocation As Integer = &H28
 
-        Public Shared ReadOnly ModelNameLength As Integer = &H8
+        ''' <summary>
+        ''' 11 bytes, the length of the model name MulticastMultiSearcher detects ("BMS-IWF0320").
+        ''' </summary>
+        Public Shared ReadOnly ModelNameLength As Integer = &HB
     End Class
 
 

@@ -50,18 +50,22 @@ Namespace Entity
     ''' What the jobs do with the files of a file mapping. Both programs read the same mapping files;
     ''' where they name one operation differently the names share a value (Zip = Backup: stored in
     ''' the archive; PathReset = Overwrite: extracted under the mapping's Name; SearchSubFolder =
-    ''' RelocateDirectory: the last segment of Name is the file name).
+    ''' RelocateDirectory: the last segment of Name is the file name). MidarelSFC reads the flags
+    ''' under its FileOperationSetting names: Deployment = Download (a downloaded file goes into the
+    ''' definition folder), Recent = Backup (only the newest dated file is taken).
     ''' </summary>
     <Flags()>
     Public Enum FileOperation
         None = 0
         ''' <summary>Downloaded from the device (counted in sizes and traffic).</summary>
         Download = &H1
+        Deployment = Download
         ''' <summary>Deleted on the device by the truncate steps.</summary>
         Remove = &H2
         ''' <summary>Stored in the backup archive and listed in backup.txt.</summary>
         Backup = &H4
         Zip = Backup
+        Recent = Backup
         ''' <summary>Uploaded back to the device by the restore steps.</summary>
         Restore = &H8
         ''' <summary>Handed to the ReportFileManager as a report file.</summary>
