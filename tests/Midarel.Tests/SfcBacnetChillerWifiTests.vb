@@ -100,7 +100,7 @@ Public Class SfcBacnetChillerWifiTests
 
     End Class
 
-    Private Shared ReadOnly EntryStub As New Lazy(Of String)(
+    Friend Shared ReadOnly EntryStub As New Lazy(Of String)(
         Function()
             Dim builder = AppDomain.CurrentDomain.DefineDynamicAssembly(New AssemblyName("midarel-entry"), Emit.AssemblyBuilderAccess.Save, Path.GetTempPath())
             builder.SetCustomAttribute(New Emit.CustomAttributeBuilder(GetType(AssemblyProductAttribute).GetConstructor({GetType(String)}), {"MidarelSFC"}))
