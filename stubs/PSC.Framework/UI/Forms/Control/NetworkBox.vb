@@ -1,6 +1,6 @@
 ' Stand-in for PSC.Framework.UI.Forms.Control.NetworkBox (outside framework): an IPv4 address box of four
 ' number fields. Text is the dotted address ("192.168.0.1"; empty fields stay empty, "..." when all are),
-' FieldChanged is raised when the operator changes a field, keys typed in a field reach the box's KeyDown.
+' FieldChanged is raised when a field changes (typed or set through Text), keys typed in a field reach the box's KeyDown.
 Imports System.ComponentModel
 
 Namespace UI.Forms.Control
@@ -55,6 +55,7 @@ Namespace UI.Forms.Control
             Set(value As String)
                 ' A part that is not a number from 0 to 255 leaves its field empty.
                 Dim parts As String() = If(value, String.Empty).Split("."c)
+                Dim before As String = Me.Text
                 _settingText = True
                 Try
                     For i As Integer = 0 To 3
@@ -65,7 +66,9 @@ Namespace UI.Forms.Control
                 Finally
                     _settingText = False
                 End Try
-                ' FieldChanged is for the operator's edits; the callers validate after setting Text themselves.
+                ' A text set from code that changes a field raises FieldChanged once, as an edit does:
+                ' the windows' FieldChanged handlers keep their Ping buttons in step with the address.
+                If Me.Text <> before Then OnFieldChanged(New NetworkBoxFieldChangedEventArgs())
                 OnTextChanged(EventArgs.Empty)
             End Set
         End Property
