@@ -1,7 +1,9 @@
 ' Stand-in for the spreadsheet control of the outside ElTabelle grid (GrapeCity.Win.ElTabelleSheet.Sheet):
 ' the sheet keeps its cells, rows and columns itself and shows them in a DataGridView that fills it.
 ' Events are raised for what the user does (typing, choosing, clicking, selecting, resizing);
-' values set from code raise no ValueChanging/ValueChanged, except during a ClippingData handler (paste).
+' a value set from code that changes a cell raises ValueChanging and ValueChanged too (the handlers
+' skip those writes by the sheet's Reentrant or their own flags), except while Data loads; CellNotify
+' (ValueChanged) stays the user's edit of the active cell, whose editor its handlers read.
 Imports System.ComponentModel
 Imports GrapeCity.Win.ElTabelleSheet.Editors
 
@@ -79,6 +81,7 @@ Public Class Sheet
     Private _dirty As Boolean
     Private _syncing As Boolean
     Private _userAction As Boolean
+    Private _loading As Boolean
     Private _editingCell As Cell
     ''' <summary>The drop-down shown over a combo cell while it is edited.</summary>
     Private WithEvents _combo As ComboBox
@@ -350,8 +353,10 @@ Public Class Sheet
                 _merges.Clear()
                 _rows.List.Clear()
                 MaxColumns = 0
+                _loading = True
                 value.ApplyTo(Me)
             Finally
+                _loading = False
                 _suspend -= 1
                 _dirty = True
                 RefreshAll()
@@ -373,11 +378,12 @@ Public Class Sheet
         StoreValue(cell, value)
     End Sub
 
-    ''' <summary>Stores a value; during a user action it raises ValueChanging (which may cancel or replace it) and ValueChanged.</summary>
+    ''' <summary>Stores a value; a user's entry or a change raises ValueChanging (which may cancel or replace it), a change ValueChanged.</summary>
     Friend Function StoreValue(ByVal cell As Cell, ByVal value As Object) As Boolean
         Dim position As Position = cell.Position
         Dim oldValue As Object = cell.StoredValue
-        If _userAction Then
+        Dim notify As Boolean = Not _loading
+        If notify AndAlso (_userAction OrElse Not Object.Equals(oldValue, cell.EffectiveEditor.Normalize(value))) Then
             Dim changing As New ValueChangingEventArgs(position, oldValue, value)
             RaiseEvent ValueChanging(Me, changing)
             If changing.Cancel Then Return False
@@ -389,9 +395,9 @@ Public Class Sheet
         Else
             RefreshCell(cell)
         End If
-        If _userAction AndAlso Not Object.Equals(oldValue, cell.StoredValue) Then
+        If notify AndAlso Not Object.Equals(oldValue, cell.StoredValue) Then
             RaiseEvent ValueChanged(Me, New ValueChangedEventArgs(position))
-            RaiseEvent CellNotify(Me, New CellNotifyEventArgs(CellNotifyEvents.ValueChanged, position, EventArgs.Empty))
+            If _userAction Then RaiseEvent CellNotify(Me, New CellNotifyEventArgs(CellNotifyEvents.ValueChanged, position, EventArgs.Empty))
         End If
         Return True
     End Function
