@@ -219,19 +219,43 @@ Namespace Editors
         End Property
     End Class
 
-    ''' <summary>Text typed against a mask; the value is the text.</summary>
+    ''' <summary>
+    ''' Text typed against a mask. A pattern of "_" positions and "." separators (an address) holds
+    ''' as value the characters of its positions, a space for an empty one, and shows them laid into
+    ''' the pattern with "_" for the empty ones ("1921681  10 " shows "192.168.1__.10_"); typed text
+    ''' fills each part's positions from the left. Any other pattern's value is the text.
+    ''' </summary>
     Public Class MaskEditor
         Inherits GridEditor
 
         Public Property Format As MaskFormat = New MaskFormat(String.Empty, String.Empty, String.Empty)
 
+        Private ReadOnly Property Parts As String()
+            Get
+                Dim pattern As String = If(Format.Pattern, String.Empty)
+                If Not pattern.Contains("_") OrElse pattern.Trim("_"c, "."c) <> String.Empty Then Return Nothing
+                Return pattern.Split("."c)
+            End Get
+        End Property
+
         Friend Overrides Function FormatValue(ByVal value As Object) As String
             If value Is Nothing OrElse value.ToString() = String.Empty Then Return If(Format.NonFocusNull, String.Empty)
-            Return value.ToString()
+            Dim raw As String = value.ToString()
+            If Parts Is Nothing OrElse raw.Length <> Format.Pattern.Count(Function(c) c = "_"c) Then Return raw
+            Dim shown As New List(Of String)
+            For Each part As String In Parts
+                shown.Add(raw.Substring(0, part.Length).Replace(" "c, "_"c))
+                raw = raw.Substring(part.Length)
+            Next
+            Return String.Join(".", shown)
         End Function
 
         Friend Overrides Function ParseText(ByVal text As String, ByRef value As Object) As Boolean
             value = If(String.IsNullOrEmpty(text), Nothing, text)
+            Dim typed As String() = If(text, String.Empty).Split("."c)
+            If value IsNot Nothing AndAlso Parts IsNot Nothing AndAlso typed.Length = Parts.Length Then
+                value = String.Concat(typed.Select(Function(t, i) Left(t.Replace("_", String.Empty), Parts(i).Length).PadRight(Parts(i).Length)))
+            End If
             Return True
         End Function
     End Class

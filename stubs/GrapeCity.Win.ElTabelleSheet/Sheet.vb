@@ -1203,6 +1203,12 @@ Public Class Sheet
             Return False
         End If
         If Not AllowClipboard OrElse EditState OrElse ActivePosition.IsEmpty Then Return False
+        ' KeyDown comes first: a handler that handles the key keeps the sheet from copying or pasting.
+        If keyData = (Keys.Control Or Keys.C) OrElse keyData = (Keys.Control Or Keys.V) OrElse keyData = (Keys.Control Or Keys.X) Then
+            Dim key As New KeyEventArgs(keyData)
+            OnKeyDown(key)
+            If key.Handled Then Return True
+        End If
         Select Case keyData
             Case Keys.Control Or Keys.C
                 Return Clip(ClippingAction.Copy)
