@@ -16,8 +16,8 @@ Public Class SfcSystemFamilyTests
 
         ''' <summary>
         ''' Types the text into the project name row of the system sheet and into the unit name of an
-        ''' outdoor unit added as Operation > 室外機 > 新規作成 does (with the first model offered), then writes the DEF files of the
-        ''' editor's file manager into folder as DEF output does.
+        ''' outdoor unit added as Operation > 室外機 > 新規作成 does, its model chosen by a click on its model name and OK in
+        ''' the model dialog, then writes the DEF files of the editor's file manager into folder as DEF output does.
         ''' </summary>
         Public Sub EditAndOutput(ByVal text As String, ByVal folder As String)
             Dim window = Editor()
@@ -28,13 +28,13 @@ Public Class SfcSystemFamilyTests
             system.EditState = True
             system.ActiveCell.Text = text
             system.EditState = False
-            window.GetType().GetMethod("tsbOutdoorNew_Click", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(window, {Nothing, EventArgs.Empty})
-            ' The model the outdoor model dialog offers (Data/en/Model.xml), written to the file.
-            With window.Settings.OutdoorSettings(0)
-                .UnitType = Midarel.UnitTypes.Unit02_SMMS
-                .CapacityNo = 1
-                .FileWrite = Midarel.Permissions.Granted
-            End With
+            Dim flags As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
+            window.GetType().GetMethod("tsbOutdoorNew_Click", flags).Invoke(window, {Nothing, EventArgs.Empty})
+            Using ok As New Timer With {.Interval = 50, .Enabled = True}
+                AddHandler ok.Tick, Sub() Application.OpenForms.OfType(Of Midarel.SFC.OutdoorModelSelectDialog)().ToList().ForEach(Sub(dialog) Part(Of Button)(dialog, "btnOK").PerformClick())
+                window.GetType().GetMethod("shtOutdoor_CellClick", flags).Invoke(window, {Nothing, New ClickEventArgs(Midarel.SFC.OutdoorSettingColumns.ModelName, 0)})
+            End Using
+            window.Settings.OutdoorSettings(0).FileWrite = Midarel.Permissions.Granted
             Dim outdoor As Sheet = Part(Of Sheet)(window, "shtOutdoor")
             outdoor.ActivePosition = New Position(Midarel.SFC.OutdoorSettingColumns.UnitName, 0)
             outdoor.EditState = True
@@ -83,7 +83,7 @@ Public Class SfcSystemFamilyTests
                 End Try
             End Sub)
         Assert.Contains("Tower", File.ReadAllText(Path.Combine(folder, settingFile)))
-        Assert.StartsWith("Tower,", File.ReadAllText(Path.Combine(folder, outdoorFile)))
+        Assert.StartsWith("Tower,Outdoor 10HP", File.ReadAllText(Path.Combine(folder, outdoorFile)))
         Directory.Delete(folder, True)
     End Sub
 

@@ -22,7 +22,7 @@ Public Class SfcZoneNameHistoryTests
             Next
         End Sub
 
-        ''' <summary>Zone tab, floor names: 階層 > 新規作成, the name typed in, then 階層 > コピー; returns "first name:numbers" of the settings' floor names.</summary>
+        ''' <summary>Zone tab, floor names: 階層 > 新規作成, the name typed in, then 階層 > コピー; returns "names:numbers" of the settings' floor names.</summary>
         Public Function AddAndCopyFloorName(ByVal name As String) As String
             _answer.Start()
             Dim window = Editor()
@@ -38,7 +38,7 @@ Public Class SfcZoneNameHistoryTests
             Application.DoEvents()
             _answer.Stop()
             Dim floors = window.Settings.ZoneNameSetting.FloorNames
-            Return floors(0).Name & ":" & String.Join(",", floors.Select(Function(zone) zone.No))
+            Return String.Join(",", floors.Select(Function(zone) zone.Name)) & ":" & String.Join(",", floors.Select(Function(zone) zone.No))
         End Function
 
         ''' <summary>
@@ -77,7 +77,7 @@ Public Class SfcZoneNameHistoryTests
                 Try
                     program.Start()
                     program.CreateNew()
-                    Assert.Equal("3F:1,2", program.AddAndCopyFloorName("3F"))
+                    Assert.Equal("3F,3F1:1,2", program.AddAndCopyFloorName("3F"))
                     program.SaveAndClose(file)
                 Finally
                     program.Quit()
