@@ -154,7 +154,7 @@ Public Class SfcBacnetChillerWifiTests
     ' Chiller remote: the address typed into the server sheet is in the .network file.
     <Fact>
     Public Sub ChillerRemoteDefOutputHoldsTheTypedAddress()
-        Dim text As String = OutputAfter(Midarel.SystemTypes.ChillerRemote, Sub(program) program.Type("shtServerSetting", 2, 0, "192.168.10.20"), "chiller.network")
+        Dim text As String = OutputAfter(Midarel.SystemTypes.ChillerRemote, Sub(program) program.Type("shtServerSetting", 2, 1, "192.168.10.20"), "chiller.network")
         Assert.Contains("Address=192.168.10.20/24", text)
     End Sub
 
