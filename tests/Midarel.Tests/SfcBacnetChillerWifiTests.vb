@@ -172,11 +172,13 @@ Public Class SfcBacnetChillerWifiTests
         Assert.Contains("Tower,", text)
     End Sub
 
-    ' BACnet: a foreign device added on the control communication tab is the BBMD of bacnet_setting.xml.
+    ' BACnet: a foreign device added on the control communication tab is the BBMD of bacnet_setting.xml
+    ' (the project name is required first).
     <Fact>
     Public Sub BACnetDefOutputHoldsTheAddedForeignDevice()
         Dim text As String = OutputAfter(Midarel.SystemTypes.BACnet,
                                          Sub(program)
+                                             program.Type("shtSystem", 0, Midarel.SFC.SystemSettingRows.ProjectName, "Tower")
                                              program.Click("ControlForeignDeviceAddButton")
                                              program.Type("ControlForeignDeviceSheet", 0, 0, "192.168.1.5")
                                              program.Type("ControlForeignDeviceSheet", 1, 0, "255.255.255.0")

@@ -156,7 +156,7 @@ Namespace Sheets
                         Me.ChangeSettingHiddenCompliant()
 
                         'Integration Sever
-                    Case SystemTypes.IntegrationServer
+                    Case SystemTypes.Web
                         'Integration Sever 表示時に行なう
                         Me.ChangeSettingHiddenWebBased()
 
@@ -214,7 +214,7 @@ Namespace Sheets
                     Me.Settings.CompliantSetting.MasterName = Me.sheets.RowHeaders(ServerDisplayRow, CompliantDisplayRow).Caption
 
                     'Integration Sever
-                Case SystemTypes.IntegrationServer
+                Case SystemTypes.Web
                     Dim i As Integer
                     For i = 0 To Me.Settings.ServerSettings.Count - 1
                         Dim server As Midarel.Entity.ServerSetting = Me.Settings.ServerSettings(i)
@@ -553,7 +553,7 @@ Namespace Sheets
                 Case SystemTypes.CompliantAdvance, SystemTypes.CompliantStandard, _
                      SystemTypes.CompliantFlat, SystemTypes.CompliantSimple
                     Return CompliantDisplayRow
-                Case SystemTypes.IntegrationServer
+                Case SystemTypes.Web
                     Return 0
                 Case SystemTypes.BACnet
                     Return 0

@@ -216,11 +216,11 @@ Namespace Sheets
                     Case SystemTypes.Compliant_Windows, SystemTypes.Compliant_Linux,
                         SystemTypes.Compliant_BACnet, SystemTypes.Compliant_ModBus
                         ChangeSettingHiddenCompliant(systemDefault)
-                    Case SystemTypes.WebBased_ControlSystem   ' WebBasedシステム
+                    Case SystemTypes.Web   ' WebBasedシステム
                         ChangeSettingHiddenWebBased()
-                    Case SystemTypes.BACnetDriver     ' BACNET DRIVER
+                    Case SystemTypes.BACnet     ' BACNET DRIVER
                         ChangeSettingHiddenBACnet(systemDefault, isSecretMode)
-                    Case SystemTypes.SiteRemote
+                    Case SystemTypes.ChillerRemote
                         ChangeSettingHiddenChillerRemote()
                     Case SystemTypes.MultiRemote
                         ChangeSettingHiddenMultiRemote()
@@ -562,7 +562,7 @@ Namespace Sheets
                 Return
             End If
 
-            If Settings.SystemType <> SystemTypes.WebBased_ControlSystem Then
+            If Settings.SystemType <> SystemTypes.Web Then
                 With Me.Sheets
                     ' Moving CellPosition makes CellEditor refer to the DivideType cell, and that
                     ' cell remains the current one afterwards. The clone is edited and then
@@ -643,11 +643,11 @@ Namespace Sheets
         ''' </summary>
         Public Sub ChangeInputLimitValue()
 
-            ' MaximumOutdoor is limited to 1..1 for BACnetDriver and to 1..4 for every other
+            ' MaximumOutdoor is limited to 1..1 for BACnet and to 1..4 for every other
             ' system type.
             Me.SetMinValue(0, SystemSettingRows.MaximumOutdoor, 1D)
 
-            If Settings.SystemType = SystemTypes.BACnetDriver Then
+            If Settings.SystemType = SystemTypes.BACnet Then
                 Me.SetMaxValue(0, SystemSettingRows.MaximumOutdoor, 1D)
             Else
                 Me.SetMaxValue(0, SystemSettingRows.MaximumOutdoor, 4D)
