@@ -241,9 +241,10 @@ Namespace Editors
         Friend Overrides Function FormatValue(ByVal value As Object) As String
             If value Is Nothing OrElse value.ToString() = String.Empty Then Return If(Format.NonFocusNull, String.Empty)
             Dim raw As String = value.ToString()
-            If Parts Is Nothing OrElse raw.Length <> Format.Pattern.Count(Function(c) c = "_"c) Then Return raw
+            Dim patternParts As String() = Parts
+            If patternParts Is Nothing OrElse raw.Length <> Format.Pattern.Count(Function(c) c = "_"c) Then Return raw
             Dim shown As New List(Of String)
-            For Each part As String In Parts
+            For Each part As String In patternParts
                 shown.Add(raw.Substring(0, part.Length).Replace(" "c, "_"c))
                 raw = raw.Substring(part.Length)
             Next
@@ -253,8 +254,9 @@ Namespace Editors
         Friend Overrides Function ParseText(ByVal text As String, ByRef value As Object) As Boolean
             value = If(String.IsNullOrEmpty(text), Nothing, text)
             Dim typed As String() = If(text, String.Empty).Split("."c)
-            If value IsNot Nothing AndAlso Parts IsNot Nothing AndAlso typed.Length = Parts.Length Then
-                value = String.Concat(typed.Select(Function(t, i) Left(t.Replace("_", String.Empty), Parts(i).Length).PadRight(Parts(i).Length)))
+            Dim patternParts As String() = Parts
+            If value IsNot Nothing AndAlso patternParts IsNot Nothing AndAlso typed.Length = patternParts.Length Then
+                value = String.Concat(typed.Select(Function(t, i) Left(t.Replace("_", String.Empty), patternParts(i).Length).PadRight(patternParts(i).Length)))
             End If
             Return True
         End Function
