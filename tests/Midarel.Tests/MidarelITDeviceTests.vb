@@ -115,11 +115,11 @@ Public Class MidarelITDeviceTests
         Return New FtpClient() With {.Server = Address, .Username = "controller", .Password = "controller"}
     End Function
 
-    ''' <summary>Puts the sample disk (stubs/Controller/disk) back on the device.</summary>
-    Friend Shared Sub ResetDisk()
+    ''' <summary>Puts the sample disk (stubs/Controller/disk), or the files of the folder disk, on the device.</summary>
+    Friend Shared Sub ResetDisk(Optional ByVal disk As String = Nothing)
         Dim ftp As FtpClient = Connect()
         Try
-            ftp.Put(Path.Combine(Root, "stubs", "Controller", "disk"), "*", "/", True, False)
+            ftp.Put(If(disk, Path.Combine(Root, "stubs", "Controller", "disk")), "*", "/", True, False)
         Finally
             ftp.Close()
         End Try
@@ -147,10 +147,11 @@ Public Class MidarelITDeviceTests
         End Try
     End Function
 
+    ''' <summary>Deletes a file, or a folder's files and sub-folders (a name ending in "/").</summary>
     Friend Shared Sub DeleteOnDevice(ByVal file As String)
         Dim ftp As FtpClient = Connect()
         Try
-            ftp.Delete("/", file)
+            If file.EndsWith("/") Then ftp.Delete(file, String.Empty, True, True) Else ftp.Delete("/", file)
         Finally
             ftp.Close()
         End Try
@@ -165,16 +166,23 @@ Public Class MidarelITDeviceTests
 #End Region
 
     ' Tool > Full Backup, then Tool > Restore from that folder: backup.zip holds backup.txt,
-    ' version.txt and the device's files, those of the trend and history sub-folders too; a
-    ' setting file and a trend sub-folder file deleted in between come back.
+    ' version.txt and the device's files, those of the trend and history sub-folders too (also a
+    ' month and a day that no data file names); a setting file and the trend and history files
+    ' deleted in between come back.
     <Fact>
     Public Sub FullBackupThenRestoreBringsTheFilesBack()
         ResetDisk()
+        Dim added As String = NewFolder()
+        For Each file As String In {"data/trend/202402/trend_02.csv", "data/history/20240315/history.log"}
+            Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(added, file)))
+            IO.File.WriteAllText(Path.Combine(added, file), file & ",1,2,3")
+        Next
+        ResetDisk(added)
         Dim work As String = NewFolder()
         Assert.Equal("Complete", RunJob(SystemTypes.Unicenter, 1, OperationTypes.FullBackup, TruncateGroup.None, workDirectory:=work))
         Using zip As New ZipStream(Path.Combine(work, "backup.zip"), "midarel")
             For Each entry As String In {"backup.txt", "version.txt", "data/setting/system.def", "data/schedule/schedule.dat", "wwwroot/location.txt", "wwwroot/layout/floor1.xml",
-                                    "data/trend/202401/trend_01.csv", "data/history/20240102/history.log"}
+                                    "data/trend/202401/trend_01.csv", "data/history/20240102/history.log", "data/trend/202402/trend_02.csv", "data/history/20240315/history.log"}
                 Assert.True(zip.Exists(entry), entry)
             Next
             zip.Read("version.txt")
@@ -189,10 +197,14 @@ Public Class MidarelITDeviceTests
         Dim original As String = ReadDevice("/data/setting/system.def")
         Dim trend As String = ReadDevice("/data/trend/202401/trend_01.csv")
         DeleteOnDevice("/data/setting/system.def")
-        DeleteOnDevice("/data/trend/202401/trend_01.csv")
+        DeleteOnDevice("/data/trend/")
+        DeleteOnDevice("/data/history/")
+        Assert.Empty(Names("/data/history"))
         Assert.Equal("Complete", RunJob(SystemTypes.Unicenter, 1, OperationTypes.Restore, TruncateGroup.Restore, restoreDirectory:=work))
         Assert.Equal(original, ReadDevice("/data/setting/system.def"))
         Assert.Equal(trend, ReadDevice("/data/trend/202401/trend_01.csv"))
+        Assert.Equal("data/trend/202402/trend_02.csv,1,2,3", ReadDevice("/data/trend/202402/trend_02.csv"))
+        Assert.Equal("data/history/20240315/history.log,1,2,3", ReadDevice("/data/history/20240315/history.log"))
     End Sub
 
     ' Operation > Execute, "Delete only Setting Files" (with the model's layout default).

@@ -5,7 +5,8 @@ Namespace Entity
 
     ''' <summary>
     ''' Which files of a device folder a job handles, and how (FileOperation). A file belongs to the
-    ''' mapping when it lies directly in Path and its name equals Name or matches SearchPattern ("*"
+    ''' mapping when it lies directly in Path (a Path ending in "/*": in it or in any folder below
+    ''' it) and its name equals Name or matches SearchPattern ("*"
     ''' or empty: every file; otherwise a regular expression, case-insensitive, or a * ? wildcard
     ''' where the text is no valid expression).
     ''' </summary>
@@ -35,7 +36,10 @@ Namespace Entity
             Dim index As Integer = full.LastIndexOf("/"c)
             Dim directory As String = If(index < 0, String.Empty, full.Substring(0, index))
             Dim file As String = full.Substring(index + 1)
-            If Not String.Equals(directory, NormalizePath(Path), StringComparison.OrdinalIgnoreCase) Then
+            Dim folder As String = NormalizePath(Path)
+            ' A Path ending in "/*" ("/data/trend/*") names the folder with everything under it.
+            Dim below As Boolean = folder.EndsWith("/*") AndAlso (directory & "/").StartsWith(folder.TrimEnd("*"c), StringComparison.OrdinalIgnoreCase)
+            If Not below AndAlso Not String.Equals(directory, folder, StringComparison.OrdinalIgnoreCase) Then
                 Return False
             End If
             If Not String.IsNullOrEmpty(Name) AndAlso String.Equals(file, Name, StringComparison.OrdinalIgnoreCase) Then
