@@ -43,9 +43,10 @@ Partial Class PulseCheckWindow
         server.ServerType = _serverType
         server.SetParameter("SystemDefault", modelDefault)
 
-        ' The script's read_download_file step fills the pulse list (state 0) from the downloaded
-        ' WHM files and moves the definition folder under the result file's folder (state 1).
-        server.State = New Object() {_pulseCheckList, Path.GetDirectoryName(_outputPath)}
+        ' The script's read_download_file step fills the pulse list (state 1) from the downloaded
+        ' WHM files and moves the definition folder under the result file's folder (state 2); once
+        ' the list holds the channels (state 0), only their present values are read.
+        server.State = New Object() {_pulseCheckList.Count > 0, _pulseCheckList, Path.GetDirectoryName(_outputPath)}
 
         Dim controller As New OperationController()
         controller.SynchronizingObject = Me

@@ -147,6 +147,15 @@ Public Class MidarelITDeviceTests
         End Try
     End Function
 
+    Friend Shared Sub WriteOnDevice(ByVal file As String, ByVal text As String)
+        Dim ftp As FtpClient = Connect()
+        Try
+            ftp.Put(New MemoryStream(Encoding.UTF8.GetBytes(text)), file)
+        Finally
+            ftp.Close()
+        End Try
+    End Sub
+
     Friend Shared Sub DeleteOnDevice(ByVal file As String)
         Dim ftp As FtpClient = Connect()
         Try

@@ -93,11 +93,13 @@ Public Class SfcDeviceJobTests
 
         ''' <summary>
         ''' Tool > pulse check: a run that continues an earlier one (message 1907 answered Yes) into resultFile,
-        ''' one collection from the stand-in, then stop; returns the rows of the pulse list, "interface-channel:pulses,...".
+        ''' one collection from the stand-in, a second after its DAILY.whm is changed to nextCounts, then stop; returns the
+        ''' rows of the pulse list, "interface-channel:start/present/count,...".
         ''' </summary>
-        Public Function CheckPulses(ByVal resultFile As String) As String
+        Public Function CheckPulses(ByVal resultFile As String, ByVal nextCounts As String) As String
             Dim rows As String = Nothing
             Dim started As Boolean = False
+            Dim collections As Integer = 0
             Use("ToolPulseCheckStripMenuItem",
                 Function(window)
                     If TypeOf window IsNot Midarel.SFC.PulseCheckWindow Then Return False
@@ -111,8 +113,14 @@ Public Class SfcDeviceJobTests
                         TouchAddress(window)
                         started = True
                         Part(Of ToolStripMenuItem)(window, "OperationStartToolStripMenuItem").PerformClick()
-                    ElseIf sheet.MaxRows > 0 OrElse _seen.Count > 0 Then
-                        rows = String.Join(",", Enumerable.Range(0, sheet.MaxRows).Select(Function(row) String.Format("{0}-{1}:{2}", sheet(0, row).Value, sheet(1, row).Value, sheet(4, row).Value)))
+                    ElseIf Part(Of Timer)(window, "GetDataTimer").Enabled AndAlso collections = 0 Then
+                        ' A collection has ended (the timer waits for the next one): the counts change and the timer ticks.
+                        collections = 1
+                        MidarelITDeviceTests.WriteOnDevice("/data/pulse/DAILY.whm", nextCounts)
+                        window.GetType().GetMethod("GetDataTimer_Tick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(window, {window, EventArgs.Empty})
+                    ElseIf Part(Of Timer)(window, "GetDataTimer").Enabled Then
+                        rows = String.Join(",", Enumerable.Range(0, sheet.MaxRows).Select(Function(row) String.Format("{0}-{1}:{2}/{3}/{4}", sheet(0, row).Value, sheet(1, row).Value,
+                                                                                                                     sheet(3, row).Value, sheet(4, row).Value, sheet(5, row).Value)))
                         Part(Of ToolStripMenuItem)(window, "OperationStopToolStripMenuItem").PerformClick()
                         window.Close()
                         Return True
@@ -184,17 +192,22 @@ Public Class SfcDeviceJobTests
         Directory.Delete(folder, True)
     End Sub
 
-    ' Tool > pulse check: one collection reads the channels of WHM_CH.DEF and the counts of DAILY.whm into the
-    ' list; the history file gets a line of the counts, stop writes the result file; the definition folder lies
-    ' beside them.
+    ' Tool > pulse check: the first collection reads the channels of WHM_CH.DEF and the counts of DAILY.whm into
+    ' the list as their start; the second, after the counts changed, keeps the start and counts the pulses since.
+    ' The history file gets a line of the counts a collection, stop writes the result file; the definition folder
+    ' lies beside them.
     <Fact>
-    Public Sub PulseCheckCollectsOnceAndWritesTheResultAndHistory()
+    Public Sub PulseCheckCollectsTwiceAndWritesTheResultAndHistory()
+        MidarelITDeviceTests.ResetDisk()
         Dim folder As String = MidarelITDeviceTests.NewFolder()
         Dim result As String = Path.Combine(folder, "result.csv")
-        WithProgram(Sub(program) Assert.Equal("1-1:1250,1-2:340", program.CheckPulses(result)))
-        Assert.Equal("1,2,0.5,340,340,0,170,170,0", IO.File.ReadAllLines(result)(2))
+        WithProgram(Sub(program) Assert.Equal("1-1:1250/1300/50,1-2:340/400/60", program.CheckPulses(result, "1,1300" & vbLf & "2,400" & vbLf)))
+        Assert.Equal("1,2,0.5,340,400,60,170,200,30", IO.File.ReadAllLines(result)(2))
         ' A continued run appends to the history file without a header.
-        Assert.EndsWith(vbTab & "1250" & vbTab & "340", IO.File.ReadAllLines(Directory.GetFiles(folder, "2*.csv").Single()).Single())
+        Dim history As String() = IO.File.ReadAllLines(Directory.GetFiles(folder, "2*.csv").Single())
+        Assert.Equal(2, history.Length)
+        Assert.EndsWith(vbTab & "1250" & vbTab & "340", history(0))
+        Assert.EndsWith(vbTab & "1300" & vbTab & "400", history(1))
         Assert.True(IO.File.Exists(Path.Combine(Directory.GetDirectories(folder, "DEF_*").Single(), "WHM_CH.DEF")))
         Directory.Delete(folder, True)
     End Sub
