@@ -58,31 +58,31 @@ Partial Public Class SystemConfigurationWindow
         ' 入力情報チェック（サーバシート)
 
         ' サーバ名称に使用できない文字が含まれていないかチェックします。
-        If Utility.StringUtility.HasExclusionCharacter(Me.SystemDefault.ExclusionString, Me.Settings.WebServerSetting.Name, Me.Settings.SystemType) Then
+        If Utility.StringUtility.HasExclusionCharacter(Me.SystemDefault.ExclusionString, Me.Settings.ServerSettings(0).Name, Me.Settings.SystemType) Then
             Me.SetSheetFocus(0, 0, shtServerSetting)
             Throw New ApplicationException(String.Format(Me.MessageManager.GetMessage(208, Me.MessageManager.GetMessage(289, Me.MessageManager.GetMessage(237))), Me.shtServerSetting.RowHeaders.Item(0, 0).Caption))
         End If
 
         ' IP
-        If Not System.Net.IPAddress.TryParse(Me.Settings.WebServerSetting.IPAddress, Nothing) Then
+        If Not System.Net.IPAddress.TryParse(Me.Settings.ServerSettings(0).IPAddress, Nothing) Then
             Me.SetSheetFocus(2, 0, Me.shtServerSetting)
             Throw New ApplicationException(String.Format(Me.MessageManager.GetMessage(209), Me.shtServerSetting.RowHeaders.Item(0, 0).Caption, Me.shtServerSetting.ColumnHeaders.Item(2).Caption))
         End If
 
         ' サブネットマスク
-        If Not System.Net.IPAddress.TryParse(Me.Settings.WebServerSetting.SubnetMask, Nothing) Then
+        If Not System.Net.IPAddress.TryParse(Me.Settings.ServerSettings(0).SubnetMask, Nothing) Then
             Me.SetSheetFocus(3, 0, Me.shtServerSetting)
             Throw New ApplicationException(String.Format(Me.MessageManager.GetMessage(209), Me.shtServerSetting.RowHeaders.Item(0, 0).Caption, Me.shtServerSetting.ColumnHeaders.Item(3).Caption))
         End If
 
         ' デフォルトゲートウェイ
-        If Not System.Net.IPAddress.TryParse(Me.Settings.WebServerSetting.DefaultGateway, Nothing) Then
+        If Not System.Net.IPAddress.TryParse(Me.Settings.ServerSettings(0).DefaultGateway, Nothing) Then
             Me.SetSheetFocus(4, 0, Me.shtServerSetting)
             Throw New ApplicationException(String.Format(Me.MessageManager.GetMessage(209), Me.shtServerSetting.RowHeaders.Item(0, 0).Caption, Me.shtServerSetting.ColumnHeaders.Item(4).Caption))
         End If
 
         ' 192.168.0 で始まるか
-        Dim addressString As String = System.Net.IPAddress.Parse(Me.Settings.WebServerSetting.IPAddress).ToString()
+        Dim addressString As String = System.Net.IPAddress.Parse(Me.Settings.ServerSettings(0).IPAddress).ToString()
         If addressString.StartsWith("192.168.0") Then
             Me.SetSheetFocus(2, 0, Me.shtServerSetting)
             Throw New ApplicationException(String.Format(Me.MessageManager.GetMessage(209), Me.shtServerSetting.RowHeaders.Item(0, 0).Caption, Me.shtServerSetting.ColumnHeaders.Item(2).Caption))
@@ -134,7 +134,7 @@ Partial Public Class SystemConfigurationWindow
         ' In Gatway mode only the gateway servers' pulse channels are checked; in every other mode
         ' only the web server's are.
         If Me.Settings.SystemSetting.IntegrationServer <> Midarel.Permissions.Gatway Then
-            serverSettings.Add(Me.Settings.WebServerSetting)
+            serverSettings.Add(Me.Settings.ServerSettings(0))
         Else
             serverSettings.AddRange(Me.Settings.GatawayServerSettings)
         End If

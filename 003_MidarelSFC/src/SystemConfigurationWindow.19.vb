@@ -555,13 +555,13 @@ Partial Public Class SystemConfigurationWindow
 
         'システム種別ごとのチェックと番号設定
         Select Case Me.Settings.SystemType
-            Case SystemTypes.WebBased
+            Case SystemTypes.WebBased, SystemTypes.Web
                 Me.CheckWebBased()
                 Me.Settings.ZoneSetting.SetOutdoorUnitNo(Me.Settings.OutdoorSettings, Me.Parameter.EquipmentEntity)
                 Me.Settings.ZoneSetting.SetOutdoorLocalSerialNo(Me.Settings.OutdoorSettings, Me.Parameter.EquipmentEntity)
 
             Case SystemTypes.EcoSolution,
-                SystemTypes.EcoRj
+                SystemTypes.EcoRj, SystemTypes.MultiLocal, SystemTypes.DualLocal
                 'Touchscreenのチェック
                 Me.CheckTouchScreen()
                 Me.SetOutdoorUnitNo()
@@ -569,7 +569,7 @@ Partial Public Class SystemConfigurationWindow
             Case SystemTypes.Weather,
                 SystemTypes.Aircon,
                 SystemTypes.Elev,
-                SystemTypes.Luna
+                SystemTypes.Luna, SystemTypes.ConventionalLocal, SystemTypes.ConventionalMini, SystemTypes.ConventionalMonoBlock, SystemTypes.ConventionalLyt
                 Me.CheckCompliant()
                 Me.SetOutdoorUnitNo()
 

@@ -20,7 +20,7 @@ Partial Public Class SystemConfigurationWindow
 
         ' Only a web-based system with something other than a zone selected skips the indoor
         ' pass. The outdoor rows above are updated in every case.
-        If TypeOf (Me.ZoneTreeView.SelectedNode.Tag) Is Midarel.Entity.ZoneComposite = False AndAlso Me.Settings.SystemType = SystemTypes.WebBased Then
+        If TypeOf (Me.ZoneTreeView.SelectedNode.Tag) Is Midarel.Entity.ZoneComposite = False AndAlso (Me.Settings.SystemType = SystemTypes.WebBased OrElse Me.Settings.SystemType = SystemTypes.Web) Then
             Exit Sub
         End If
 
@@ -97,7 +97,7 @@ Partial Public Class SystemConfigurationWindow
             Me.shtIndoor.BeginUpdate()
             Me.shtIndoor.IsRunning = True
 
-            If Me.Settings.SystemType <> SystemTypes.WebBased Then
+            If Me.Settings.SystemType <> SystemTypes.WebBased AndAlso Me.Settings.SystemType <> SystemTypes.Web Then
                 Dim indoorSheets = New Sheets.IndoorSheets(shtIndoor, Me.Settings, Nothing)
                 indoorSheets.ChangeZoneNameItem()
             End If
@@ -118,7 +118,7 @@ Partial Public Class SystemConfigurationWindow
             Me.shtIndoor.BeginUpdate()
             Me.shtIndoor.IsRunning = True
 
-            If Me.Settings.SystemType <> SystemTypes.WebBased Then
+            If Me.Settings.SystemType <> SystemTypes.WebBased AndAlso Me.Settings.SystemType <> SystemTypes.Web Then
                 Dim indoorSheets = New Sheets.IndoorSheets(shtIndoor, Me.Settings, Nothing)
                 indoorSheets.ChangeZoneNameItem(zone, changeNoList)
             End If
@@ -390,7 +390,7 @@ Partial Public Class SystemConfigurationWindow
 
         ' Zones can only be appended on web-based systems and under a node tagged with a
         ' ZoneComposite.
-        If Me.Settings.SystemType = SystemTypes.WebBased Then
+        If Me.Settings.SystemType = SystemTypes.WebBased OrElse Me.Settings.SystemType = SystemTypes.Web Then
             If TypeOf (Me.ZoneTreeView.SelectedNode.Tag) Is Midarel.Entity.ZoneComposite = False Then
                 Exit Sub
             End If
@@ -420,7 +420,7 @@ Partial Public Class SystemConfigurationWindow
     ''' </summary>
     Private Sub RemoveZone()
         ' Zones can only be removed on web-based systems with a node selected.
-        If Me.Settings.SystemType = SystemTypes.WebBased AndAlso Me.ZoneTreeView.SelectedNode IsNot Nothing Then
+        If (Me.Settings.SystemType = SystemTypes.WebBased OrElse Me.Settings.SystemType = SystemTypes.Web) AndAlso Me.ZoneTreeView.SelectedNode IsNot Nothing Then
             ' The root zone has no parent and is never removed.
             If Me.ZoneTreeView.SelectedNode.Parent Is Nothing Then
                 Exit Sub
@@ -450,7 +450,7 @@ Partial Public Class SystemConfigurationWindow
             Dim indoorSheets = New Sheets.IndoorSheets(Me.shtIndoor, Me.Settings, parent)
 
             indoorSheets.NumberingModelID()
-            If Me.Settings.SystemType = SystemTypes.WebBased Then
+            If Me.Settings.SystemType = SystemTypes.WebBased OrElse Me.Settings.SystemType = SystemTypes.Web Then
                 indoorSheets.NumberingSerialNo()
             End If
 

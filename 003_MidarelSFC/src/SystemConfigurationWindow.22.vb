@@ -190,7 +190,8 @@ Partial Public Class SystemConfigurationWindow
         Dim serversetting As Midarel.Entity.ServerSetting = Nothing
         Dim isZoneController As Boolean = False
         Select Case Settings.SystemType
-            Case Midarel.SystemTypes.Intelligent, Midarel.SystemTypes.Controller
+            ' MultiLocal and DualLocal: their server is the controller (the touch screen row of the server sheet).
+            Case Midarel.SystemTypes.Intelligent, Midarel.SystemTypes.Controller, Midarel.SystemTypes.MultiLocal, Midarel.SystemTypes.DualLocal
                 If Settings.CountryType = CountryTypes.Japan AndAlso Settings.SystemType = SystemTypes.Intelligent Then
                     ' Japan Intelligent systems number the server currently selected in cmbServer.
                     serversetting = Settings.IntelligentServerSettings(cmbServer.SelectedIndex)
@@ -202,7 +203,8 @@ Partial Public Class SystemConfigurationWindow
             Case Midarel.SystemTypes.CompliantLarge, _
                 Midarel.SystemTypes.CompliantMaster, _
                 Midarel.SystemTypes.CompliantMiddle, _
-                Midarel.SystemTypes.CompliantSmall
+                Midarel.SystemTypes.CompliantSmall, _
+                Midarel.SystemTypes.ConventionalLocal, Midarel.SystemTypes.ConventionalMini, Midarel.SystemTypes.ConventionalMonoBlock, Midarel.SystemTypes.ConventionalLyt
                 serversetting = Settings.CompliantSetting
         End Select
 

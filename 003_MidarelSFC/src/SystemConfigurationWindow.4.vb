@@ -280,7 +280,7 @@ Partial Public Class SystemConfigurationWindow
 
                 ' Web-based systems add into the selected zone rather than the whole zone setting.
                 ' Nothing happens when no node is selected or its tag is not a zone.
-                Case Midarel.SystemTypes.CloudWebCarrier
+                Case Midarel.SystemTypes.CloudWebCarrier, Midarel.SystemTypes.Web
 
                     If Me.ZoneTreeView.SelectedNode Is Nothing Then
                         ' The Finally block still restores the cursor on this early return.
@@ -364,7 +364,7 @@ Partial Public Class SystemConfigurationWindow
                     Sheets.CheckCopy()
                     Sheets.Copy(1)
                     ' Ｗｅｂの時登録番号がコピーされた最下行になるよう再ナンバリングする
-                    If Me.Settings.SystemType = Midarel.SystemTypes.CloudWebCarrier Then
+                    If Me.Settings.SystemType = Midarel.SystemTypes.CloudWebCarrier OrElse Me.Settings.SystemType = Midarel.SystemTypes.Web Then
                         Sheets.NumberingSerialNo()
                     End If
                     ' メニュー使用可、不可の制御

@@ -145,13 +145,14 @@ Namespace Sheets
                 Me.HiddenAll()
                 Select Case Me.Settings.SystemType
                         'Touch Screen
-                    Case SystemTypes.IntelligentTouchController, SystemTypes.IntelligentTouch
+                    Case SystemTypes.IntelligentTouchController, SystemTypes.IntelligentTouch, SystemTypes.MultiLocal, SystemTypes.DualLocal
                         'Touch Screen 表示時に行なう
                         Me.ChangeSettingHiddenTouchScreen()
 
                         'Compliant
                     Case SystemTypes.CompliantSimple, SystemTypes.CompliantAdvance, _
-                        SystemTypes.CompliantStandard, SystemTypes.CompliantFlat
+                        SystemTypes.CompliantStandard, SystemTypes.CompliantFlat, _
+                        SystemTypes.ConventionalLocal, SystemTypes.ConventionalMini, SystemTypes.ConventionalMonoBlock, SystemTypes.ConventionalLyt
                         'Compliant 表示時に行なう
                         Me.ChangeSettingHiddenCompliant()
 
@@ -299,6 +300,9 @@ Namespace Sheets
                     row = Me.sheets.Rows(count)
 
                     Dim server As Midarel.Entity.ServerSetting = Me.Settings.ServerSettings(count - Me.GetStartRowPosition())
+                    ' The touch screen row is the controller and the Compliant row the Compliant server, as SetName, the checks and the file managers read them.
+                    If count = TouchScreenDisplayRow AndAlso count = Me.GetStartRowPosition() Then server = Me.Settings.ControllerSetting
+                    If count = CompliantDisplayRow AndAlso count = Me.GetStartRowPosition() Then server = Me.Settings.CompliantSetting
                     ' The entity is kept on the row it was written to.
                     row.Tag = server
 
@@ -548,10 +552,11 @@ Namespace Sheets
         ''' </summary>
         Public Function GetStartRowPosition() As Integer
             Select Case Me.Settings.SystemType
-                Case SystemTypes.IntelligentTouchController, SystemTypes.IntelligentTouch
+                Case SystemTypes.IntelligentTouchController, SystemTypes.IntelligentTouch, SystemTypes.MultiLocal, SystemTypes.DualLocal
                     Return TouchScreenDisplayRow
                 Case SystemTypes.CompliantAdvance, SystemTypes.CompliantStandard, _
-                     SystemTypes.CompliantFlat, SystemTypes.CompliantSimple
+                     SystemTypes.CompliantFlat, SystemTypes.CompliantSimple, _
+                     SystemTypes.ConventionalLocal, SystemTypes.ConventionalMini, SystemTypes.ConventionalMonoBlock, SystemTypes.ConventionalLyt
                     Return CompliantDisplayRow
                 Case SystemTypes.Web
                     Return 0

@@ -211,10 +211,11 @@ Namespace Sheets
                 Select Case Settings.SystemType
                     ' Each method below only changes rows on top of what HiddenAll left. System
                     ' types not listed here, such as TouchScreen, get no further change.
-                    Case SystemTypes.NewVersion, SystemTypes.CypressExpressII     ' タッチスクリーン
+                    Case SystemTypes.NewVersion, SystemTypes.CypressExpressII, SystemTypes.MultiLocal, SystemTypes.DualLocal     ' タッチスクリーン
                         ChangeSettingHiddenTouchScreen(systemDefault)
                     Case SystemTypes.Compliant_Windows, SystemTypes.Compliant_Linux,
-                        SystemTypes.Compliant_BACnet, SystemTypes.Compliant_ModBus
+                        SystemTypes.Compliant_BACnet, SystemTypes.Compliant_ModBus,
+                        SystemTypes.ConventionalLocal, SystemTypes.ConventionalMini, SystemTypes.ConventionalMonoBlock, SystemTypes.ConventionalLyt
                         ChangeSettingHiddenCompliant(systemDefault)
                     Case SystemTypes.Web   ' WebBasedシステム
                         ChangeSettingHiddenWebBased()
@@ -241,7 +242,8 @@ Namespace Sheets
             With Me.Sheets
 
                 Select Case Settings.SystemType
-                    Case SystemTypes.NewVersion
+                    ' MultiLocal and DualLocal take NewVersion's rows: CypressExpressII shows none for their server types.
+                    Case SystemTypes.NewVersion, SystemTypes.MultiLocal, SystemTypes.DualLocal
                         .Rows(SystemSettingRows.ProjectName).Hidden = False
                         .Rows(SystemSettingRows.CountryType).Hidden = False
                         .Rows(SystemSettingRows.MaximumOutdoor).Hidden = False
@@ -343,7 +345,9 @@ Namespace Sheets
                 Select Case Settings.SystemType
                     ' The Windows and Linux versions share one row set. AEMSProjectName appears
                     ' for them only in Europe.
-                    Case SystemTypes.Compliant_Windows, SystemTypes.Compliant_Linux
+                    ' The Conventional types take the Windows and Linux rows (the first listed; each branch shows the project name that their file manager writes).
+                    Case SystemTypes.Compliant_Windows, SystemTypes.Compliant_Linux,
+                        SystemTypes.ConventionalLocal, SystemTypes.ConventionalMini, SystemTypes.ConventionalMonoBlock, SystemTypes.ConventionalLyt
                         ' Windows版、Linux版
                         .Rows(SystemSettingRows.ProjectName).Hidden = False
                         .Rows(SystemSettingRows.MaximumIndoor).Hidden = False

@@ -808,7 +808,7 @@ Namespace Utility
           systemName = messageManager.GetMessage(10)
         Case SystemTypes.TypeIM_BACnet
           systemName = messageManager.GetMessage(11)
-        Case SystemTypes.TypeBACnet
+        Case SystemTypes.TypeBACnet, SystemTypes.BACnet
           systemName = messageManager.GetMessage(15)
         Case SystemTypes.TypeIM
           systemName = messageManager.GetMessage(20)
@@ -816,6 +816,18 @@ Namespace Utility
           systemName = messageManager.GetMessage(22)
         Case SystemTypes.TypeSPP
           systemName = messageManager.GetMessage(23)
+        Case SystemTypes.MultiLocal, SystemTypes.DualLocal
+          systemName = messageManager.GetMessage(24)
+        Case SystemTypes.ConventionalLocal, SystemTypes.ConventionalMini, SystemTypes.ConventionalMonoBlock, SystemTypes.ConventionalLyt
+          systemName = messageManager.GetMessage(25)
+        Case SystemTypes.Web
+          systemName = messageManager.GetMessage(26)
+        Case SystemTypes.ChillerRemote
+          systemName = messageManager.GetMessage(27)
+        Case SystemTypes.MultiRemote
+          systemName = messageManager.GetMessage(28)
+        Case SystemTypes.WifiControl
+          systemName = messageManager.GetMessage(29)
       End Select
 
       Return systemName

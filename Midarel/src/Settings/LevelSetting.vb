@@ -14,11 +14,11 @@ Namespace Entity
         Public Sub New()
         End Sub
 
-        ''' <summary>A level setting with all levels present and only the first one used.</summary>
-        Public Sub New(ByVal withLevels As Boolean)
+        ''' <summary>A level setting with all levels present: only the first one used, or none (the root zone is then the indoor level).</summary>
+        Public Sub New(ByVal firstLevelUsed As Boolean)
             Dim list As New List(Of LevelEntity)
             For i As Integer = 0 To LevelCount - 1
-                list.Add(New LevelEntity With {.Use = (i = 0), .Name = String.Empty})
+                list.Add(New LevelEntity With {.Use = firstLevelUsed AndAlso (i = 0), .Name = String.Empty})
             Next
             Me.Levels = list.ToArray()
             Me.SubTotalLevel = 1

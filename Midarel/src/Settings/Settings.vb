@@ -23,7 +23,7 @@ Namespace Entity
             Me.WebServerSetting = New WebServerSetting(0, systemType)
             Me.BACnetServerSetting = New BACnetServerSetting(0, systemType)
             Me.ControllerBuildInSetting = New ControllerBuildInSetting(systemType)
-            Me.LevelSetting = New LevelSetting(True)
+            Me.LevelSetting = New LevelSetting(systemType = SystemTypes.Web)
             Me.ZoneSetting.Name = String.Empty
         End Sub
 

@@ -130,7 +130,16 @@ Namespace Entity
         Public Property MaximumGroup As Integer
         Public Property MaximumGroupControl As Integer
         Public Property MaximumHotelControl As Integer
+        ''' <summary>The indoor unit count under the name of the system sheet row that shows it (the checks compare IndoorUnitCount with the units).</summary>
+        <XmlIgnore()>
         Public Property MaximumIndoor As Integer
+            Get
+                Return Me.IndoorUnitCount
+            End Get
+            Set(ByVal value As Integer)
+                Me.IndoorUnitCount = value
+            End Set
+        End Property
         Public Property MaximumOutdoor As Integer
         Public Property NMANotificationDetail As Integer
         Public Property NMANotificationDetail_BACnetToSc As Integer
