@@ -7,6 +7,7 @@ Namespace Entity
     ''' </summary>
     Public Class IndoorSetting
         Inherits ZoneComponent
+        Implements IComparable(Of IndoorSetting)
 
 #Region "Identity"
         ''' <summary>Row number of the unit.</summary>
@@ -74,7 +75,7 @@ Namespace Entity
 
         Public Property FireAlarmChannel As Integer
 
-        Public Property FileWrite As Permissions = Permissions.Disable
+        Public Property FileWrite As Permissions = Permissions.Enable
 
         Public Property GeneralPurposeInterfaceIndoor As Double
 
@@ -88,6 +89,15 @@ Namespace Entity
         ''' <summary>A deep copy of the unit.</summary>
         Public Function Clone() As IndoorSetting
             Return DeepClone(Me)
+        End Function
+
+        ''' <summary>Orders by server, then the serial number the files write for the unit, then row number.</summary>
+        Public Function CompareTo(ByVal other As IndoorSetting) As Integer Implements IComparable(Of IndoorSetting).CompareTo
+            If other Is Nothing Then Return 1
+            Dim result As Integer = Me.Server.CompareTo(other.Server)
+            If result = 0 Then result = Me.LocalSerialNo.CompareTo(other.LocalSerialNo)
+            If result = 0 Then result = Me.No.CompareTo(other.No)
+            Return result
         End Function
 
     End Class

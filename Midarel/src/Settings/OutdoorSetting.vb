@@ -52,7 +52,7 @@ Namespace Entity
         ''' <summary>ModelID of the indoor unit the entry was made from (derived entries).</summary>
         Public Property IndoorSerialNo As Integer
         Public Property PowerMeterChannel As Integer
-        Public Property FileWrite As Permissions = Permissions.Disable
+        Public Property FileWrite As Permissions = Permissions.Enable
         Public Property DemandAlarmSetting As New DemandAlarmCollection
 
         Public Function Clone() As OutdoorSetting
