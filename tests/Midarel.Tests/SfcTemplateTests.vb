@@ -12,7 +12,7 @@ Imports Xunit
 Public Class SfcTemplateTests
 
     Public Class TemplateDriver
-        Inherits MidarelSFCTests.Driver
+        Inherits SfcBacnetChillerWifiTests.Driver
 
         Private WithEvents _answer As New Timer With {.Interval = 50}
         Private _file As String
@@ -106,20 +106,51 @@ Public Class SfcTemplateTests
     End Function
 
     ' テンプレート出力 > a system -> two units filled in by hand -> インポート > the same system opens the
-    ' editor with them, for each Excel manager.
+    ' editor with them, for each Excel manager; with the rows its checker requires typed, DEF output
+    ' writes them into the system's unit file.
     <Theory>
-    <InlineData("TSC1TypeCt")>
-    <InlineData("CM")>
-    <InlineData("BacIf")>
-    <InlineData("MultiRemote")>
-    <InlineData("WifiControl")>
-    Public Sub ExportFillImportOpensTheEditorWithTheRows(ByVal system As String)
+    <InlineData("TSC1", "INDOOR.DEF", ",Room A,Cassette 2.8kW|,Room B,Cassette 5.6kW")>
+    <InlineData("TSC1TypeCt", "INDOOR.DEF", ",Room A,Cassette 2.8kW|,Room B,Cassette 5.6kW")>
+    <InlineData("CM", "INDOOR.DEF", ",Room A,Cassette 2.8kW|,Room B,Cassette 5.6kW")>
+    <InlineData("Smart", "INDOOR.DEF", ",Room A,Cassette 2.8kW|,Room B,Cassette 5.6kW")>
+    <InlineData("BacIf", "exchange_table.txt", "1" & vbTab & "Room A|2" & vbTab & "Room B")>
+    <InlineData("MultiRemote", "objectlist.ini", "1,0x2001,1,1|2,0x2002,1,1")>
+    <InlineData("WifiControl", "indoor.def", ",Room A|,Room B")>
+    Public Sub ExportFillImportThenDefOutputWritesTheRows(ByVal system As String, ByVal unitFile As String, ByVal units As String)
+        Dim folder As String = MidarelITDeviceTests.NewFolder()
         File.Delete(WithMainWindow(
             Sub(program, workbook)
                 Assert.Equal(program.Message(3), program.Click("ToolTemplate" & system & "ToolStripMenuItem", workbook))
                 Fill(workbook, Unit(1, "Room A", "Cassette 2.8kW"), Unit(2, "Room B", "Cassette 5.6kW"))
                 Assert.Equal("", program.Click("ToolImport" & system & "ToolStripMenuItem", workbook))
                 Assert.Equal("Room A/Cassette 2.8kW/1,Room B/Cassette 5.6kW/2", program.EditorIndoorUnits())
+                program.Type("shtSystem", 0, Midarel.SFC.SystemSettingRows.ProjectName, "Tower")
+                If system = "MultiRemote" Then program.Type("shtSystem", 0, Midarel.SFC.SystemSettingRows.LocalID, "T1")
+                If system = "WifiControl" Then program.Type("shtSystem", 0, Midarel.SFC.SystemSettingRows.CodeFileAndTreeLanguage, "English")
+                If unitFile <> "INDOOR.DEF" Then
+                    program.Type("shtServerSetting", 2, 1, "203.0.113.10")
+                    program.Type("shtServerSetting", 3, 1, "255.255.255.0")
+                End If
+                Assert.Contains(unitFile, program.OutputDef(folder))
+            End Sub))
+        Dim written As String = File.ReadAllText(Path.Combine(folder, unitFile))
+        Directory.Delete(folder, True)
+        For Each line As String In units.Split("|"c)
+            Assert.Contains(line, written)
+        Next
+    End Sub
+
+    ' インポート of a workbook whose second unit has no parent number shows the message naming that
+    ' column's label and the unit's sheet row.
+    <Fact>
+    Public Sub ImportNamesTheColumnAndRowOfAnEmptyCell()
+        File.Delete(WithMainWindow(
+            Sub(program, workbook)
+                program.Click("ToolTemplateTSC1ToolStripMenuItem", workbook)
+                Dim second As Dictionary(Of String, Object) = Unit(2, "Room B", "Cassette 5.6kW")
+                second.Remove("Parent No")
+                Fill(workbook, Unit(1, "Room A", "Cassette 2.8kW"), second)
+                Assert.Equal(String.Format(program.Message(214), "Parent No", 7), program.Click("ToolImportTSC1ToolStripMenuItem", workbook))
             End Sub))
     End Sub
 

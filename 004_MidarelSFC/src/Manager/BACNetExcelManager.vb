@@ -88,8 +88,10 @@ Partial Public Class BACnetExcelManager
 
                 SetProgress()
                 ' Server settings must be initialized before the body is read, because the
-                ' interface column fills setting.BACnetServerSetting.TcsNetInterface.
+                ' interface column fills the interfaces of the rows' server. The rows are placed on
+                ' server 1, so the settings have one gateway (the editor keeps a unit's server only up to it).
                 SettingUtility.InitializeServerSetting(setting)
+                setting.SystemSetting.GatewayCount = 1
 
                 Dim template As Midarel.Entity.TemplateEntity = TemplateCollection.GetTemplate(Me.SheetFormatName)
                 GetCheckHeader(excel, setting, template)
@@ -183,7 +185,7 @@ Partial Public Class BACnetExcelManager
                 Select Case body.ToLowerInvariant()
                     Case "no"
                         If value Is Nothing Then
-                            Throw New ApplicationException(Me(214, startColumnIndex + colIndex + 1, currentRow + 1))
+                            Throw New ApplicationException(Me(214, excel.GetValue(startColumnIndex + colIndex, startRowIndex - 1), currentRow + 1))
                         End If
 
                         outdoorItem = New OutdoorSetting
@@ -199,6 +201,8 @@ Partial Public Class BACnetExcelManager
 
                         indoorItem.ModelNo = tempInt32
                         indoorItem.ModelID = tempInt32
+                        ' No counts the rows from 1, so the messages' startRowIndex + No is the unit's sheet row.
+                        indoorItem.No = currentRow - startRowIndex + 1
                         indoorItem.DemandNo = setting.ZoneSetting.DemandNo
                         indoorItem.SubTotalZoneLevel = setting.ZoneSetting.SubTotalZoneLevel
                         indoorItem.TallyClassification = setting.ZoneSetting.TallyClassification
@@ -211,7 +215,7 @@ Partial Public Class BACnetExcelManager
 
                     Case "unitname"
                         If value Is Nothing Then
-                            Throw New ApplicationException(Me(214, startColumnIndex + colIndex + 1, currentRow + 1))
+                            Throw New ApplicationException(Me(214, excel.GetValue(startColumnIndex + colIndex, startRowIndex - 1), currentRow + 1))
                         End If
                         Dim stringValue As String = value.ToString()
                         Dim wordID As Integer = 0
@@ -235,7 +239,7 @@ Partial Public Class BACnetExcelManager
 
                     Case "combinationmodel"
                         If value Is Nothing Then
-                            Throw New ApplicationException(Me(214, startColumnIndex + colIndex + 1, currentRow + 1))
+                            Throw New ApplicationException(Me(214, excel.GetValue(startColumnIndex + colIndex, startRowIndex - 1), currentRow + 1))
                         End If
 
                         outdoorItem.CombinatedModel = value.ToString()
@@ -245,7 +249,7 @@ Partial Public Class BACnetExcelManager
 
                     Case "modelname"
                         If value Is Nothing Then
-                            Throw New ApplicationException(Me(214, startColumnIndex + colIndex + 1, currentRow + 1))
+                            Throw New ApplicationException(Me(214, excel.GetValue(startColumnIndex + colIndex, startRowIndex - 1), currentRow + 1))
                         End If
                         indoorItem.ModelName = value.ToString()
 
@@ -290,7 +294,7 @@ Partial Public Class BACnetExcelManager
 
                     Case "interfaceno"
                         If value Is Nothing Then
-                            Throw New ApplicationException(Me(214, startColumnIndex + colIndex + 1, currentRow + 1))
+                            Throw New ApplicationException(Me(214, excel.GetValue(startColumnIndex + colIndex, startRowIndex - 1), currentRow + 1))
                         End If
 
                         ' Non-numeric text becomes -1, so the range check reports it.
@@ -299,19 +303,19 @@ Partial Public Class BACnetExcelManager
                         End If
                         outdoorItem.InterfaceNo = indoorItem.InterfaceNo
 
-                        If indoorItem.InterfaceNo < 1 OrElse indoorItem.InterfaceNo > setting.BACnetServerSetting.TcsNetInterface.Length Then
+                        If indoorItem.InterfaceNo < 1 OrElse indoorItem.InterfaceNo > setting.ServerSettings(indoorItem.Server).TcsNetInterface.Length Then
                             Throw New ApplicationException(String.Format(wordSetting, Me(1805, Me(273)), currentRow + 1))
                         End If
 
                         Dim interfaceConfig As Midarel.Entity.RelayInterface
                         ' An entry already holding this interface number is reused. Otherwise the
                         ' first slot with InterfaceNo 0 is claimed and TcsNetCount grows by one.
-                        For Each interfaceConfig In setting.BACnetServerSetting.TcsNetInterface
+                        For Each interfaceConfig In setting.ServerSettings(indoorItem.Server).TcsNetInterface
                             If interfaceConfig.InterfaceNo = indoorItem.InterfaceNo Then
                                 Exit For
                             ElseIf interfaceConfig.InterfaceNo = 0 Then
                                 interfaceConfig.InterfaceNo = indoorItem.InterfaceNo
-                                setting.BACnetServerSetting.TcsNetCount += 1
+                                setting.ServerSettings(indoorItem.Server).TcsNetCount += 1
                                 Exit For
                             End If
                         Next
@@ -328,7 +332,7 @@ Partial Public Class BACnetExcelManager
                         End If
 
                         If value Is Nothing Then
-                            Throw New ApplicationException(Me(214, startColumnIndex + colIndex + 1, currentRow + 1))
+                            Throw New ApplicationException(Me(214, excel.GetValue(startColumnIndex + colIndex, startRowIndex - 1), currentRow + 1))
                         End If
 
                         If Not Integer.TryParse(value.ToString(), indoorItem.CentralAddress) Then
@@ -345,7 +349,7 @@ Partial Public Class BACnetExcelManager
 
                     Case "lineaddress"
                         If value Is Nothing Then
-                            Throw New ApplicationException(Me(214, startColumnIndex + colIndex + 1, currentRow + 1))
+                            Throw New ApplicationException(Me(214, excel.GetValue(startColumnIndex + colIndex, startRowIndex - 1), currentRow + 1))
                         End If
 
                         If Not Integer.TryParse(value.ToString(), indoorItem.LineAddress) Then
@@ -419,7 +423,7 @@ Partial Public Class BACnetExcelManager
 
                     Case "modelno"
                         If value Is Nothing Then
-                            Throw New ApplicationException(Me(214, startColumnIndex + colIndex + 1, currentRow + 1))
+                            Throw New ApplicationException(Me(214, excel.GetValue(startColumnIndex + colIndex, startRowIndex - 1), currentRow + 1))
                         End If
 
                         If Not Integer.TryParse(value.ToString(), indoorItem.ModelNo) Then
@@ -440,7 +444,7 @@ Partial Public Class BACnetExcelManager
 
                     Case "parentid"
                         If value Is Nothing Then
-                            Throw New ApplicationException(Me(214, startColumnIndex + colIndex + 1, currentRow + 1))
+                            Throw New ApplicationException(Me(214, excel.GetValue(startColumnIndex + colIndex, startRowIndex - 1), currentRow + 1))
                         End If
 
                         ' Only the number format is checked here; the range is checked after all
@@ -451,7 +455,7 @@ Partial Public Class BACnetExcelManager
 
                     Case Else
                         If value Is Nothing Then
-                            Throw New ApplicationException(Me(214, startColumnIndex + colIndex + 1, currentRow + 1))
+                            Throw New ApplicationException(Me(214, excel.GetValue(startColumnIndex + colIndex, startRowIndex - 1), currentRow + 1))
                         End If
 
                         ' Any other column is converted to the header's Type and written to the

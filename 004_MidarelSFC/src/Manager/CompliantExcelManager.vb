@@ -235,7 +235,7 @@ Namespace Manager
                     Select Case sValue.ToLowerInvariant
                         Case "no"
                             '行:{0}の列:{1}が入力されていません。入力して下さい。
-                            If value Is Nothing Then Throw New ApplicationException(Me(214, sColumnStartNo + index + 1, rowIndex + 1))
+                            If value Is Nothing Then Throw New ApplicationException(Me(214, excel.GetValue(sColumnStartNo + index, sRowStartNo - 1), rowIndex + 1))
 
                             outdoor = New OutdoorSetting()
                             indoor = New IndoorSetting()
@@ -250,6 +250,8 @@ Namespace Manager
                             'ゾーン情報を設定
                             indoor.ModelNo = modelno
                             indoor.ModelID = modelno
+                            ' No counts the rows from 1, so the messages' sRowStartNo + No is the unit's sheet row.
+                            indoor.No = rowIndex - sRowStartNo + 1
                             indoor.DemandNo = setting.ZoneSetting.DemandNo          'ゾーン情報をサーバーのデフォルトから取得
                             indoor.SubTotalZoneLevel = setting.ZoneSetting.SubTotalZoneLevel
                             indoor.TallyClassification = setting.ZoneSetting.TallyClassification
@@ -260,7 +262,7 @@ Namespace Manager
                             setting.SystemSetting.IndoorUnitCount = setting.ZoneSetting.GetIndoorList.Count
 
                         Case "unitname"
-                            If value Is Nothing Then Throw New ApplicationException(Me(214, sColumnStartNo + index + 1, rowIndex + 1))
+                            If value Is Nothing Then Throw New ApplicationException(Me(214, excel.GetValue(sColumnStartNo + index, sRowStartNo - 1), rowIndex + 1))
                             Dim sName As String = value.ToString 'データ取得
                             Dim resourceID As Integer = 0
                             Select Case subValue(1).ToLowerInvariant
@@ -282,7 +284,7 @@ Namespace Manager
 
                         Case "combinationmodel"
                             '組み合わせ RoomAir Conditioner System BC TYPE
-                            If value Is Nothing Then Throw New ApplicationException(Me(214, sColumnStartNo + index + 1, rowIndex + 1))
+                            If value Is Nothing Then Throw New ApplicationException(Me(214, excel.GetValue(sColumnStartNo + index, sRowStartNo - 1), rowIndex + 1))
                             outdoor.CombinatedModel = value.ToString()
                             ' The outdoor data (custom, generic, capacity, UnitType) comes from
                             ' here. The modelname checks below compare against it.
@@ -293,7 +295,7 @@ Namespace Manager
 
                         Case "modelname"
                             'ModelNo
-                            If value Is Nothing Then Throw New ApplicationException(Me(214, sColumnStartNo + index + 1, rowIndex + 1))
+                            If value Is Nothing Then Throw New ApplicationException(Me(214, excel.GetValue(sColumnStartNo + index, sRowStartNo - 1), rowIndex + 1))
                             indoor.ModelName = value.ToString()
                             Dim capacityNo As Integer = 0
                             If Not SetIndoorSetting(indoor, capacityNo) Then
@@ -347,7 +349,7 @@ Namespace Manager
 
 
                         Case "interfaceno"
-                            If value Is Nothing Then Throw New ApplicationException(Me(214, sColumnStartNo + index + 1, rowIndex + 1))
+                            If value Is Nothing Then Throw New ApplicationException(Me(214, excel.GetValue(sColumnStartNo + index, sRowStartNo - 1), rowIndex + 1))
                             ' A non-numeric value becomes -1 so the range check below rejects it.
                             ' centraladdress, lineaddress and modelno do the same.
                             If Not Integer.TryParse(value.ToString(), indoor.InterfaceNo) Then
@@ -373,7 +375,7 @@ Namespace Manager
                             ' ignored on every row, even where filled.
                             If Not isCentralAddressColumn Then Continue For
 
-                            If value Is Nothing Then Throw New ApplicationException(Me(214, sColumnStartNo + index + 1, rowIndex + 1))
+                            If value Is Nothing Then Throw New ApplicationException(Me(214, excel.GetValue(sColumnStartNo + index, sRowStartNo - 1), rowIndex + 1))
                             If Not Integer.TryParse(value.ToString(), indoor.CentralAddress) Then
                                 indoor.CentralAddress = -1
                             End If
@@ -390,7 +392,7 @@ Namespace Manager
                             End If
 
                         Case "lineaddress"
-                            If value Is Nothing Then Throw New ApplicationException(Me(214, sColumnStartNo + index + 1, rowIndex + 1))
+                            If value Is Nothing Then Throw New ApplicationException(Me(214, excel.GetValue(sColumnStartNo + index, sRowStartNo - 1), rowIndex + 1))
                             If Not Integer.TryParse(value.ToString(), indoor.LineAddress) Then
                                 indoor.LineAddress = -1
                             End If
@@ -485,7 +487,7 @@ Namespace Manager
                             End If
                         Case "modelno"
                             '室内機をシステムに割振るシリアルNo
-                            If value Is Nothing Then Throw New ApplicationException(Me(214, sColumnStartNo + index + 1, rowIndex + 1))
+                            If value Is Nothing Then Throw New ApplicationException(Me(214, excel.GetValue(sColumnStartNo + index, sRowStartNo - 1), rowIndex + 1))
                             If Not Integer.TryParse(value.ToString(), indoor.ModelNo) Then
                                 indoor.ModelNo = -1
                             End If
@@ -507,7 +509,7 @@ Namespace Manager
 
                         Case "floor", "tenant", "area"
                             'フロア、テナント、エリア
-                            If value Is Nothing Then Throw New ApplicationException(Me(214, sColumnStartNo + index + 1, rowIndex + 1))
+                            If value Is Nothing Then Throw New ApplicationException(Me(214, excel.GetValue(sColumnStartNo + index, sRowStartNo - 1), rowIndex + 1))
                             Dim zonename As String = value.ToString         'データ取得
                             Dim names As ZoneNameCollection = Nothing       'ゾーン名の正式なコレクション
                             Dim resourceID As Integer = 1                   'エラー出力用のフィールド名称IDを格納
@@ -717,7 +719,7 @@ Namespace Manager
 
                         Case "parentid"
                             '親子機であれば、親ID必須
-                            If value Is Nothing Then Throw New ApplicationException(Me(214, sColumnStartNo + index + 1, rowIndex + 1))
+                            If value Is Nothing Then Throw New ApplicationException(Me(214, excel.GetValue(sColumnStartNo + index, sRowStartNo - 1), rowIndex + 1))
                             ' A non-numeric parent ID is rejected here. Its range 0–128 is checked
                             ' after all rows.
                             If Not Integer.TryParse(value.ToString(), indoor.ParentID) Then
@@ -727,7 +729,7 @@ Namespace Manager
 
                         Case Else
                             '必須入力チェック
-                            If value Is Nothing Then Throw New ApplicationException(Me(214, sColumnStartNo + index + 1, rowIndex + 1))
+                            If value Is Nothing Then Throw New ApplicationException(Me(214, excel.GetValue(sColumnStartNo + index, sRowStartNo - 1), rowIndex + 1))
                             ' The template item value is used as the IndoorSetting property name.
                             ' format.Type decides the conversion.
                             Dim data As Object = ConvertValue(value.ToString(), format.Type) 'データ変換

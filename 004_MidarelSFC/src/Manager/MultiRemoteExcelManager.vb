@@ -101,6 +101,8 @@ Namespace Manager
                     Me.SetProgress()
                     '基本情報設定
                     Midarel.SFC.Utility.SettingUtility.InitializeServerSetting(setting)
+                    ' The rows are placed on server 1: one gateway (the editor keeps a unit's server only up to it).
+                    setting.SystemSetting.GatewayCount = 1
 
                     ' The template is chosen by the sheet format name found during the sheet
                     ' check.
@@ -204,7 +206,7 @@ Namespace Manager
                         '①U室外機番号
                         Case "no"
                             If equpmentValue Is Nothing Then
-                                Throw New System.ApplicationException(Me(MessageID.E214, beginCol + columnIndex + 1, CurrentRowNumber + 1))
+                                Throw New System.ApplicationException(Me(MessageID.E214, excel.GetValue(beginCol + columnIndex, beginRow - 1), CurrentRowNumber + 1))
                             End If
                             ' Each row starts new indoor and outdoor objects here. Every column
                             ' handled after this one writes into them, so the "no" column must
@@ -239,7 +241,7 @@ Namespace Manager
                             '②U系統名
                         Case "unitname"
                             If equpmentValue Is Nothing Then
-                                Throw New System.ApplicationException(Me(MessageID.E214, beginCol + columnIndex + 1, CurrentRowNumber + 1))
+                                Throw New System.ApplicationException(Me(MessageID.E214, excel.GetValue(beginCol + columnIndex, beginRow - 1), CurrentRowNumber + 1))
                             End If
                             Dim unitName As String = equpmentValue.ToString()
                             Dim errorKey As Integer = 0
@@ -263,7 +265,7 @@ Namespace Manager
                             '③W組合機種
                         Case "combinationmodel"
                             If equpmentValue Is Nothing Then
-                                Throw New System.ApplicationException(Me(MessageID.E214, beginCol + columnIndex + 1, CurrentRowNumber + 1))
+                                Throw New System.ApplicationException(Me(MessageID.E214, excel.GetValue(beginCol + columnIndex, beginRow - 1), CurrentRowNumber + 1))
                             End If
                             currentOutdoorSetting.CombinatedModel = equpmentValue.ToString
                             If Me.SetOutdoorSetting(currentOutdoorSetting) = False Then
@@ -273,7 +275,7 @@ Namespace Manager
                             '④X室内機型名
                         Case "modelname"
                             If equpmentValue Is Nothing Then
-                                Throw New System.ApplicationException(Me(MessageID.E214, beginCol + columnIndex + 1, CurrentRowNumber + 1))
+                                Throw New System.ApplicationException(Me(MessageID.E214, excel.GetValue(beginCol + columnIndex, beginRow - 1), CurrentRowNumber + 1))
                             End If
                             currentIndoorSetting.ModelName = equpmentValue.ToString
                             Dim capacityNo As Integer = 0
@@ -324,7 +326,7 @@ Namespace Manager
                             '⑧G系統No
                         Case "interfaceno"
                             If equpmentValue Is Nothing Then
-                                Throw New System.ApplicationException(Me(MessageID.E214, beginCol + columnIndex + 1, CurrentRowNumber + 1))
+                                Throw New System.ApplicationException(Me(MessageID.E214, excel.GetValue(beginCol + columnIndex, beginRow - 1), CurrentRowNumber + 1))
                             End If
                             ' A value that is not a number becomes -1, so it fails the range check
                             ' below with the normal message.
@@ -334,18 +336,18 @@ Namespace Manager
                             currentOutdoorSetting.InterfaceNo = currentIndoorSetting.InterfaceNo
 
                             ' Interface numbers run from 1 to the number of interface slots.
-                            If currentIndoorSetting.InterfaceNo < 1 OrElse currentIndoorSetting.InterfaceNo > setting.BACnetServerSetting.TcsNetInterface.Length Then
+                            If currentIndoorSetting.InterfaceNo < 1 OrElse currentIndoorSetting.InterfaceNo > setting.ServerSettings(currentIndoorSetting.Server).TcsNetInterface.Length Then
                                 Throw New System.ApplicationException(String.Format(unitNoMsg, Me(MessageID.C1805, Me(273)), CurrentRowNumber + 1))
                             End If
                             ' A slot already holding this interface number is reused. Otherwise
                             ' the first slot still at 0 is claimed and the interface count goes up
                             ' by one. If every slot holds another number, nothing changes.
-                            For Each relayInterface As RelayInterface In setting.BACnetServerSetting.TcsNetInterface
+                            For Each relayInterface As RelayInterface In setting.ServerSettings(currentIndoorSetting.Server).TcsNetInterface
                                 If relayInterface.InterfaceNo = currentIndoorSetting.InterfaceNo Then
                                     Exit For
                                 ElseIf relayInterface.InterfaceNo = 0 Then
                                     relayInterface.InterfaceNo = currentIndoorSetting.InterfaceNo
-                                    setting.BACnetServerSetting.TcsNetCount += 1
+                                    setting.ServerSettings(currentIndoorSetting.Server).TcsNetCount += 1
                                     Exit For
                                 End If
                             Next
@@ -362,7 +364,7 @@ Namespace Manager
                                 Continue For
                             End If
                             If equpmentValue Is Nothing Then
-                                Throw New System.ApplicationException(Me(MessageID.E214, beginCol + columnIndex + 1, CurrentRowNumber + 1))
+                                Throw New System.ApplicationException(Me(MessageID.E214, excel.GetValue(beginCol + columnIndex, beginRow - 1), CurrentRowNumber + 1))
                             End If
                             If Integer.TryParse(equpmentValue.ToString, currentIndoorSetting.CentralAddress) = False Then
                                 currentIndoorSetting.CentralAddress = -1
@@ -381,7 +383,7 @@ Namespace Manager
 
                         Case "lineaddress"
                             If equpmentValue Is Nothing Then
-                                Throw New System.ApplicationException(Me(MessageID.E214, beginCol + columnIndex + 1, CurrentRowNumber + 1))
+                                Throw New System.ApplicationException(Me(MessageID.E214, excel.GetValue(beginCol + columnIndex, beginRow - 1), CurrentRowNumber + 1))
                             End If
                             If Integer.TryParse(equpmentValue.ToString, currentIndoorSetting.LineAddress) = False Then
                                 currentIndoorSetting.LineAddress = -1
@@ -465,7 +467,7 @@ Namespace Manager
                             End If
                         Case "modelno"
                             If equpmentValue Is Nothing Then
-                                Throw New System.ApplicationException(Me(MessageID.E214, beginCol + columnIndex + 1, CurrentRowNumber + 1))
+                                Throw New System.ApplicationException(Me(MessageID.E214, excel.GetValue(beginCol + columnIndex, beginRow - 1), CurrentRowNumber + 1))
                             End If
                             ' A value that is not a number becomes -1 and fails the 1–64 range
                             ' check.
@@ -488,7 +490,7 @@ Namespace Manager
 
                         Case "parentid"
                             If equpmentValue Is Nothing Then
-                                Throw New System.ApplicationException(Me(MessageID.E214, beginCol + columnIndex + 1, CurrentRowNumber + 1))
+                                Throw New System.ApplicationException(Me(MessageID.E214, excel.GetValue(beginCol + columnIndex, beginRow - 1), CurrentRowNumber + 1))
                             End If
 
                             ' Unlike the other numeric columns, a parent ID that is not a number
@@ -499,7 +501,7 @@ Namespace Manager
 
                         Case Else
                             If equpmentValue Is Nothing Then
-                                Throw New System.ApplicationException(Me(MessageID.E214, beginCol + columnIndex + 1, CurrentRowNumber + 1))
+                                Throw New System.ApplicationException(Me(MessageID.E214, excel.GetValue(beginCol + columnIndex, beginRow - 1), CurrentRowNumber + 1))
                             End If
 
                             ' Any other column type is taken as the name of an indoor setting

@@ -190,7 +190,7 @@ Namespace Manager
                     Select Case interfaceName.ToLowerInvariant()
                         Case "no"
                             If interfaceValue Is Nothing Then
-                                Throw New System.ApplicationException(Me(214, columnStart + interfaceIndex + 1, (i + 1)))
+                                Throw New System.ApplicationException(Me(214, excel.GetValue(columnStart + interfaceIndex, rowStart - 1), (i + 1)))
                             End If
 
                             outdoor = New OutdoorSetting
@@ -208,6 +208,8 @@ Namespace Manager
                             ' overwritten if the template has a "modelno" column.
                             indoor.ModelNo = modelNo
                             indoor.ModelID = modelNo
+                            ' No counts the rows from 1, so the messages' rowStart + No is the unit's sheet row.
+                            indoor.No = i - rowStart + 1
 
                             indoor.DemandNo = setting.ZoneSetting.DemandNo
 
@@ -230,7 +232,7 @@ Namespace Manager
 
                         Case "unitname"
                             If interfaceValue Is Nothing Then
-                                Throw New System.ApplicationException(Me(214, columnStart + interfaceIndex + 1, (i + 1)))
+                                Throw New System.ApplicationException(Me(214, excel.GetValue(columnStart + interfaceIndex, rowStart - 1), (i + 1)))
                             End If
                             Dim unitName As String = interfaceValue.ToString()
                             Dim indexMessage As Integer = 0
@@ -260,7 +262,7 @@ Namespace Manager
                             '組み合わせ室外名
 
                             If interfaceValue Is Nothing Then
-                                Throw New System.ApplicationException(Me(214, columnStart + interfaceIndex + 1, (i + 1)))
+                                Throw New System.ApplicationException(Me(214, excel.GetValue(columnStart + interfaceIndex, rowStart - 1), (i + 1)))
                             End If
                             outdoor.CombinatedModel = interfaceValue.ToString()
 
@@ -294,7 +296,7 @@ Namespace Manager
 
                         Case "modelname"
                             If interfaceValue Is Nothing Then
-                                Throw New System.ApplicationException(Me(214, columnStart + interfaceIndex + 1, (i + 1)))
+                                Throw New System.ApplicationException(Me(214, excel.GetValue(columnStart + interfaceIndex, rowStart - 1), (i + 1)))
                             End If
 
                             '機種名チェック
@@ -398,7 +400,7 @@ Namespace Manager
 
                         Case "interfaceno"
                             If interfaceValue Is Nothing Then
-                                Throw New System.ApplicationException(Me(214, columnStart + interfaceIndex + 1, (i + 1)))
+                                Throw New System.ApplicationException(Me(214, excel.GetValue(columnStart + interfaceIndex, rowStart - 1), (i + 1)))
                             End If
                             '文字列より、インタフェース番号をチェック
                             If Int32.TryParse(interfaceValue.ToString(), indoor.InterfaceNo) = False Then
@@ -456,7 +458,7 @@ Namespace Manager
                             If bolCentralAddresInput = False Then Continue For 'Noの左の項目、ゲタ行あります
 
                             If interfaceValue Is Nothing Then
-                                Throw New System.ApplicationException(Me(214, columnStart + interfaceIndex + 1, (i + 1)))
+                                Throw New System.ApplicationException(Me(214, excel.GetValue(columnStart + interfaceIndex, rowStart - 1), (i + 1)))
                             End If
 
                             If Int32.TryParse(interfaceValue.ToString(), indoor.CentralAddress) = False Then
@@ -477,7 +479,7 @@ Namespace Manager
 
                         Case "lineaddress"
                             If interfaceValue Is Nothing Then
-                                Throw New System.ApplicationException(Me(214, columnStart + interfaceIndex + 1, (i + 1)))
+                                Throw New System.ApplicationException(Me(214, excel.GetValue(columnStart + interfaceIndex, rowStart - 1), (i + 1)))
                             End If
 
                             If Int32.TryParse(interfaceValue.ToString(), indoor.LineAddress) = False Then
@@ -577,7 +579,7 @@ Namespace Manager
                         Case "modelno"
 
                             If interfaceValue Is Nothing Then
-                                Throw New System.ApplicationException(Me(214, columnStart + interfaceIndex + 1, (i + 1)))
+                                Throw New System.ApplicationException(Me(214, excel.GetValue(columnStart + interfaceIndex, rowStart - 1), (i + 1)))
                             End If
 
                             ' Text that is not a number becomes -1, which fails both checks below.
@@ -620,7 +622,7 @@ Namespace Manager
                         Case "floor", "tenant", "area"
 
                             If interfaceValue Is Nothing Then
-                                Throw New System.ApplicationException(Me(214, columnStart + interfaceIndex + 1, (i + 1)))
+                                Throw New System.ApplicationException(Me(214, excel.GetValue(columnStart + interfaceIndex, rowStart - 1), (i + 1)))
                             End If
                             'フロア・テナント・エリアの一覧取得
                             Dim name As String = interfaceValue.ToString()
@@ -924,7 +926,7 @@ Namespace Manager
 
                             'データがない場合、エラー
                             If interfaceValue Is Nothing Then
-                                Throw New System.ApplicationException(Me(214, columnStart + interfaceIndex + 1, (i + 1)))
+                                Throw New System.ApplicationException(Me(214, excel.GetValue(columnStart + interfaceIndex, rowStart - 1), (i + 1)))
                             End If
 
                             '文字列より、正常か否定をチエクする
@@ -945,7 +947,7 @@ Namespace Manager
                         Case Else
                             'データがない場合、エラー
                             If interfaceValue Is Nothing Then
-                                Throw New System.ApplicationException(Me(214, columnStart + interfaceIndex + 1, (i + 1)))
+                                Throw New System.ApplicationException(Me(214, excel.GetValue(columnStart + interfaceIndex, rowStart - 1), (i + 1)))
                             End If
 
                             ' Any other column is converted by its template type and written to

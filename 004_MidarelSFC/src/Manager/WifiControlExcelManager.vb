@@ -81,8 +81,8 @@ Namespace Manager
 
                     SettingUtility.InitializeServerSetting(retSetting)
 
-                    ' Every row is later put on interface 1, matching this first interface entry.
-                    retSetting.CompliantSetting.TcsNetInterface(0).InterfaceNo = 1
+                    ' Every row is later put on interface 1 of server 0, matching this first interface entry.
+                    retSetting.ServerSettings(0).TcsNetInterface(0).InterfaceNo = 1
                     Dim template As TemplateEntity = Me.TemplateCollection.GetTemplate(Me.SheetFormatName)
                     'ヘッダ部取得
                     Me.GetCheckHeader(xls, retSetting, template)
@@ -148,8 +148,8 @@ Namespace Manager
                             'タイトルの取得
                             If cellValue Is Nothing Then
                                 ' Only a missing cell (Nothing) is rejected. The error names the
-                                ' 1-based column and row.
-                                Throw New ApplicationException(Me(214, startCol + colIndex + 1, row + 1))
+                                ' column's label and the 1-based row.
+                                Throw New ApplicationException(Me(214, excel.GetValue(startCol + colIndex, startRow - 1), row + 1))
                             End If
                             Dim columnFormat As FormatEntity = template.GetTemplate(FormatAreas.Columns, colIndex.ToString)
                             ' Columns without a format entry are read but ignored.

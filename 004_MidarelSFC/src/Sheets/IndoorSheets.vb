@@ -901,7 +901,8 @@ Namespace Sheets
                     serverSetting = Me.Settings.ServerSettings(indoor.Server)
                 Case SystemTypes.Bacnet
                     serverSetting = Me.Settings.ServerSettings(indoor.Server)
-                Case SystemTypes.MultiRemote
+                ' WifiControl's one server is ServerSettings(0), as its server row and WifiControlFileManager read it.
+                Case SystemTypes.MultiRemote, SystemTypes.WifiControl
                     serverSetting = Me.Settings.ServerSettings(indoor.Server)
                 Case SystemTypes.EnOcean
                     serverSetting = Me.Settings.ServerSettings(indoor.Server)

@@ -1583,7 +1583,8 @@ Namespace Sheets
                     Case SystemTypes.BACnet
                         defaultData = Settings.ServerSettings(outdoor.Server)
 
-                    Case SystemTypes.MultiRemote
+                    ' WifiControl's one server is ServerSettings(0), as its server row and WifiControlFileManager read it.
+                    Case SystemTypes.MultiRemote, SystemTypes.WifiControl
                         defaultData = Settings.ServerSettings(outdoor.Server)
 
                     Case SystemTypes.MultiRemote70

@@ -744,10 +744,9 @@ Namespace Utility
     End Function
     Private Shared Function HasNoFunctionChannel(relayInterfaces As RelayInterface()) As Boolean
       For Each relay As RelayInterface In relayInterfaces
-        ' Array.TrueForAll returns True for an empty array, so an interface with no channels
-        ' counts as having no function assigned. A Channels array of Nothing throws
-        ' ArgumentNullException.
-        If Array.TrueForAll(relay.Channels, Function(ch As Channel) As Boolean
+        ' An interface with no channels (a TCS-net line) has no point to release, so it is
+        ' skipped. A Channels array of Nothing throws ArgumentNullException.
+        If relay.Channels.Length > 0 AndAlso Array.TrueForAll(relay.Channels, Function(ch As Channel) As Boolean
                                               Return ch.IOFunction = IOFunctions.None
                                             End Function) Then
           Return True
@@ -856,8 +855,8 @@ Namespace Utility
         Yield ArrayTake(server.TcsNetInterface, server.TcsNetCount)
       Next
       ' The built-in I/O channels are merged into one interface so they are judged together. It is
-      ' reported only when every built-in channel is None, or when there are no built-in channels
-      ' at all. The built-in I/O is in use only where it is enabled (as the digital I/O sheet shows it).
+      ' reported only when every built-in channel is None.
+      ' The built-in I/O is in use only where it is enabled (as the digital I/O sheet shows it).
       If settings.SystemSetting.ControllerBuiltInIO = Permissions.Enable Then Yield New RelayInterface() {MergeBuildInDigitalIO(settings)}
     End Function
 
