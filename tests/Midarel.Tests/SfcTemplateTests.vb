@@ -44,10 +44,10 @@ Public Class SfcTemplateTests
             Return String.Join("|", _messages)
         End Function
 
-        ''' <summary>"unit name/model/unit number" of each indoor unit of the editor the import opened.</summary>
+        ''' <summary>"unit name/model/unit number/interface" of each indoor unit of the editor the import opened.</summary>
         Public Function EditorIndoorUnits() As String
             Dim settings As Midarel.Entity.Settings = Editor().Settings
-            Return String.Join(",", settings.ZoneSetting.GetIndoorList().Select(Function(unit) String.Join("/", unit.UnitName, unit.ModelName, unit.ModelNo)))
+            Return String.Join(",", settings.ZoneSetting.GetIndoorList().Select(Function(unit) String.Join("/", unit.UnitName, unit.ModelName, unit.ModelNo, unit.InterfaceNo)))
         End Function
 
         Public Function EditorIsOpen() As Boolean
@@ -106,7 +106,7 @@ Public Class SfcTemplateTests
     End Function
 
     ' テンプレート出力 > a system -> two units filled in by hand -> インポート > the same system opens the
-    ' editor with them, for each Excel manager; with the rows its checker requires typed, DEF output
+    ' editor with them on their interface, for each Excel manager; with the rows its checker requires typed, DEF output
     ' writes them into the system's unit file.
     <Theory>
     <InlineData("TSC1", "INDOOR.DEF", ",Room A,Cassette 2.8kW|,Room B,Cassette 5.6kW")>
@@ -115,7 +115,7 @@ Public Class SfcTemplateTests
     <InlineData("Smart", "INDOOR.DEF", ",Room A,Cassette 2.8kW|,Room B,Cassette 5.6kW")>
     <InlineData("BacIf", "exchange_table.txt", "1" & vbTab & "Room A|2" & vbTab & "Room B")>
     <InlineData("MultiRemote", "objectlist.ini", "1,0x2001,1,1|2,0x2002,1,1")>
-    <InlineData("WifiControl", "indoor.def", ",Room A|,Room B")>
+    <InlineData("WifiControl", "indoor.def", "1,Room A|2,Room B")>
     Public Sub ExportFillImportThenDefOutputWritesTheRows(ByVal system As String, ByVal unitFile As String, ByVal units As String)
         Dim folder As String = MidarelITDeviceTests.NewFolder()
         File.Delete(WithMainWindow(
@@ -123,7 +123,7 @@ Public Class SfcTemplateTests
                 Assert.Equal(program.Message(3), program.Click("ToolTemplate" & system & "ToolStripMenuItem", workbook))
                 Fill(workbook, Unit(1, "Room A", "Cassette 2.8kW"), Unit(2, "Room B", "Cassette 5.6kW"))
                 Assert.Equal("", program.Click("ToolImport" & system & "ToolStripMenuItem", workbook))
-                Assert.Equal("Room A/Cassette 2.8kW/1,Room B/Cassette 5.6kW/2", program.EditorIndoorUnits())
+                Assert.Equal("Room A/Cassette 2.8kW/1/1,Room B/Cassette 5.6kW/2/1", program.EditorIndoorUnits())
                 program.Type("shtSystem", 0, Midarel.SFC.SystemSettingRows.ProjectName, "Tower")
                 If system = "MultiRemote" Then program.Type("shtSystem", 0, Midarel.SFC.SystemSettingRows.LocalID, "T1")
                 If system = "WifiControl" Then program.Type("shtSystem", 0, Midarel.SFC.SystemSettingRows.CodeFileAndTreeLanguage, "English")

@@ -129,6 +129,7 @@ Namespace Manager
                     'No1, No2のインターフェースを設定
                     setting.CompliantSetting.TcsNetInterface(0).InterfaceNo = 1
                     setting.CompliantSetting.TcsNetInterface(1).InterfaceNo = 2
+                    setting.CompliantSetting.TcsNetCount = 2
 
                     'テンプレートフォーマットを取得
                     template = TemplateCollection.GetTemplate(SheetFormatName)

@@ -176,6 +176,8 @@ Namespace Manager
                                     indoor = New IndoorSetting()
                                     indoor.InterfaceNo = 1
                                     outdoor.InterfaceNo = 1
+                                    ' No counts the rows from 1, as indoor.def writes it.
+                                    indoor.No = row - startRow + 1
                                     SetColumnSettingNo(setting, row, outdoor, indoor, cellValue)
                                     Exit Select
                                 Case "unitname"

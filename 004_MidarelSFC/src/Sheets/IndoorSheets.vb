@@ -893,9 +893,11 @@ Namespace Sheets
                     ' TouchScreen servers are numbered from 1, so the list index is Server - 1.
                     ' The other system types index ServerSettings by Server directly.
                     serverSetting = Me.Settings.IntelligentServerSettings.Item(indoor.Server - 1)
-                Case SystemTypes.Controller
+                ' MultiLocal and DualLocal take the Controller branch: their server 0 is the controller, as the import and TouchScreenFileManager read it.
+                Case SystemTypes.Controller, SystemTypes.MultiLocal, SystemTypes.DualLocal
                     serverSetting = Me.Settings.ControllerSetting
-                Case SystemTypes.CompliantModel, SystemTypes.SmartWeb, SystemTypes.KNX, SystemTypes.P1P2
+                Case SystemTypes.CompliantModel, SystemTypes.SmartWeb, SystemTypes.KNX, SystemTypes.P1P2,
+                    SystemTypes.ConventionalLocal, SystemTypes.ConventionalMini, SystemTypes.ConventionalMonoBlock, SystemTypes.ConventionalLyt
                     serverSetting = Me.Settings.CompliantSetting
                 Case SystemTypes.Web
                     serverSetting = Me.Settings.ServerSettings(indoor.Server)

@@ -1566,10 +1566,12 @@ Namespace Sheets
                         ' server number itself.
                         defaultData = Settings.IntelligentServerSettings(outdoor.Server - 1)
 
-                    Case SystemTypes.CSC
+                    ' MultiLocal and DualLocal take the controller (CSC), as the import and TouchScreenFileManager read it.
+                    Case SystemTypes.CSC, SystemTypes.MultiLocal, SystemTypes.DualLocal
                         defaultData = Settings.ControllerSetting
 
-                    Case SystemTypes.CSM, SystemTypes.CSML, SystemTypes.Simple, SystemTypes.Simplel
+                    Case SystemTypes.CSM, SystemTypes.CSML, SystemTypes.Simple, SystemTypes.Simplel,
+                        SystemTypes.ConventionalLocal, SystemTypes.ConventionalMini, SystemTypes.ConventionalMonoBlock, SystemTypes.ConventionalLyt
                         defaultData = Settings.CompliantSetting
 
                     Case SystemTypes.WEB
