@@ -60,14 +60,15 @@ Public Class SfcTemplateTests
 
     End Class
 
-    ''' <summary>Fills the body rows of the exported workbook by hand, each value under the label of its column.</summary>
-    Private Shared Sub Fill(ByVal file As String, ParamArray rows As Dictionary(Of String, Object)())
+    ''' <summary>Fills the body rows of the exported workbook by hand, each value under the label of its column, and the second header cell (B3) when header is given.</summary>
+    Private Shared Sub Fill(ByVal file As String, ByVal header As String, ParamArray rows As Dictionary(Of String, Object)())
         Dim book As HSSFWorkbook
         Using stream As New FileStream(file, FileMode.Open)
             book = New HSSFWorkbook(stream)
         End Using
         Dim sheet As ISheet = book.GetSheet("Address")
         Dim labels As IRow = sheet.GetRow(4)
+        If header <> "" Then NPOI.SS.Util.CellUtil.GetCell(NPOI.SS.Util.CellUtil.GetRow(2, sheet), 1).SetCellValue(header)
         For r As Integer = 0 To rows.Length - 1
             Dim row As IRow = sheet.CreateRow(5 + r)
             For Each label As ICell In labels.Cells
@@ -106,25 +107,26 @@ Public Class SfcTemplateTests
     End Function
 
     ' テンプレート出力 > a system -> two units filled in by hand -> インポート > the same system opens the
-    ' editor with them on their interface, for each Excel manager; with the rows its checker requires typed, DEF output
+    ' editor with them on their interface, for each Excel manager; with the cells and rows its checker requires filled, DEF output
     ' writes them into the system's unit file.
     <Theory>
-    <InlineData("TSC1", "INDOOR.DEF", ",Room A,Cassette 2.8kW|,Room B,Cassette 5.6kW")>
-    <InlineData("TSC1TypeCt", "INDOOR.DEF", ",Room A,Cassette 2.8kW|,Room B,Cassette 5.6kW")>
-    <InlineData("CM", "INDOOR.DEF", ",Room A,Cassette 2.8kW|,Room B,Cassette 5.6kW")>
-    <InlineData("Smart", "INDOOR.DEF", ",Room A,Cassette 2.8kW|,Room B,Cassette 5.6kW")>
-    <InlineData("BacIf", "exchange_table.txt", "1" & vbTab & "Room A|2" & vbTab & "Room B")>
-    <InlineData("MultiRemote", "objectlist.ini", "1,0x2001,1,1|2,0x2002,1,1")>
-    <InlineData("WifiControl", "indoor.def", "1,Room A|2,Room B")>
-    Public Sub ExportFillImportThenDefOutputWritesTheRows(ByVal system As String, ByVal unitFile As String, ByVal units As String)
+    <InlineData("TSC1", "", "INDOOR.DEF", ",Room A,Cassette 2.8kW|,Room B,Cassette 5.6kW")>
+    <InlineData("TSC1TypeCt", "", "INDOOR.DEF", ",Room A,Cassette 2.8kW|,Room B,Cassette 5.6kW")>
+    <InlineData("CM", "203.0.113.20", "INDOOR.DEF", ",Room A,Cassette 2.8kW|,Room B,Cassette 5.6kW")>
+    <InlineData("Smart", "203.0.113.20", "INDOOR.DEF", ",Room A,Cassette 2.8kW|,Room B,Cassette 5.6kW")>
+    <InlineData("BacIf", "", "exchange_table.txt", "1" & vbTab & "Room A|2" & vbTab & "Room B")>
+    <InlineData("MultiRemote", "", "objectlist.ini", "1,0x2001,1,1|2,0x2002,1,1")>
+    <InlineData("WifiControl", "", "indoor.def", "1,Room A|2,Room B")>
+    Public Sub ExportFillImportThenDefOutputWritesTheRows(ByVal system As String, ByVal header As String, ByVal unitFile As String, ByVal units As String)
         Dim folder As String = MidarelITDeviceTests.NewFolder()
         File.Delete(WithMainWindow(
             Sub(program, workbook)
                 Assert.Equal(program.Message(3), program.Click("ToolTemplate" & system & "ToolStripMenuItem", workbook))
-                Fill(workbook, Unit(1, "Room A", "Cassette 2.8kW"), Unit(2, "Room B", "Cassette 5.6kW"))
+                Fill(workbook, header, Unit(1, "Room A", "Cassette 2.8kW"), Unit(2, "Room B", "Cassette 5.6kW"))
                 Assert.Equal("", program.Click("ToolImport" & system & "ToolStripMenuItem", workbook))
                 Assert.Equal("Room A/Cassette 2.8kW/1/1,Room B/Cassette 5.6kW/2/1", program.EditorIndoorUnits())
                 program.Type("shtSystem", 0, Midarel.SFC.SystemSettingRows.ProjectName, "Tower")
+                If system.StartsWith("TSC") Then program.Type("shtSystem", 0, Midarel.SFC.SystemSettingRows.AEMSProjectName, "Tower")
                 If system = "MultiRemote" Then program.Type("shtSystem", 0, Midarel.SFC.SystemSettingRows.LocalID, "T1")
                 If system = "WifiControl" Then program.Type("shtSystem", 0, Midarel.SFC.SystemSettingRows.CodeFileAndTreeLanguage, "English")
                 If unitFile <> "INDOOR.DEF" Then
@@ -149,7 +151,7 @@ Public Class SfcTemplateTests
                 program.Click("ToolTemplateTSC1ToolStripMenuItem", workbook)
                 Dim second As Dictionary(Of String, Object) = Unit(2, "Room B", "Cassette 5.6kW")
                 second.Remove("Parent No")
-                Fill(workbook, Unit(1, "Room A", "Cassette 2.8kW"), second)
+                Fill(workbook, "", Unit(1, "Room A", "Cassette 2.8kW"), second)
                 Assert.Equal(String.Format(program.Message(214), "Parent No", 7), program.Click("ToolImportTSC1ToolStripMenuItem", workbook))
             End Sub))
     End Sub
@@ -161,7 +163,7 @@ Public Class SfcTemplateTests
         File.Delete(WithMainWindow(
             Sub(program, workbook)
                 program.Click("ToolTemplateCMToolStripMenuItem", workbook)
-                Fill(workbook, Unit(1, "Room A", "Cassette 2.8kW"))
+                Fill(workbook, "", Unit(1, "Room A", "Cassette 2.8kW"))
                 Assert.Equal(program.Message(1801), program.Click("ToolImportTSC1TypeCtToolStripMenuItem", workbook))
                 Assert.False(program.EditorIsOpen())
             End Sub))

@@ -1202,7 +1202,8 @@ Namespace Sheets
                     Case SystemTypes.IG
                         startCount = 1
                         maxUnit = OutdoorMaxSerialNoTsc
-                    Case SystemTypes.CSC
+                    ' MultiLocal and DualLocal number their outdoor units on the controller (CSC), as their checks run this.
+                    Case SystemTypes.CSC, SystemTypes.MultiLocal, SystemTypes.DualLocal
                         startCount = 1
                         maxUnit = OutdoorMaxSerialNoTsc
                         If SettingUtility.CheckTouchScreenNewVersion(Settings) Then

@@ -10,7 +10,8 @@ Namespace Entity
         Public Property LastTenantNameNo As Integer
         Public Property LastAreaNameNo As Integer
         Public Property LastMonthlyReportTenantNameNo As Integer
-        Public Property LastOutdoorUnitNo As String = String.Empty
+        ''' <summary>Last outdoor unit number handed out, one a server, comma separated ("0": none yet on one server).</summary>
+        Public Property LastOutdoorUnitNo As String = "0"
         Public Property LastLocalIndoorSerialNo As String = String.Empty
         Public Property LastPowerMeterSerialNo As Integer
     End Class
