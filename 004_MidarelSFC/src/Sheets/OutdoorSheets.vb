@@ -1202,7 +1202,8 @@ Namespace Sheets
                     Case SystemTypes.IG
                         startCount = 1
                         maxUnit = OutdoorMaxSerialNoTsc
-                    Case SystemTypes.CSC
+                    ' MultiLocal and DualLocal number their outdoor units on the controller (CSC), as their checks run this.
+                    Case SystemTypes.CSC, SystemTypes.MultiLocal, SystemTypes.DualLocal
                         startCount = 1
                         maxUnit = OutdoorMaxSerialNoTsc
                         If SettingUtility.CheckTouchScreenNewVersion(Settings) Then
@@ -1566,10 +1567,12 @@ Namespace Sheets
                         ' server number itself.
                         defaultData = Settings.IntelligentServerSettings(outdoor.Server - 1)
 
-                    Case SystemTypes.CSC
+                    ' MultiLocal and DualLocal take the controller (CSC), as the import and TouchScreenFileManager read it.
+                    Case SystemTypes.CSC, SystemTypes.MultiLocal, SystemTypes.DualLocal
                         defaultData = Settings.ControllerSetting
 
-                    Case SystemTypes.CSM, SystemTypes.CSML, SystemTypes.Simple, SystemTypes.Simplel
+                    Case SystemTypes.CSM, SystemTypes.CSML, SystemTypes.Simple, SystemTypes.Simplel,
+                        SystemTypes.ConventionalLocal, SystemTypes.ConventionalMini, SystemTypes.ConventionalMonoBlock, SystemTypes.ConventionalLyt
                         defaultData = Settings.CompliantSetting
 
                     Case SystemTypes.WEB
@@ -1583,7 +1586,8 @@ Namespace Sheets
                     Case SystemTypes.BACnet
                         defaultData = Settings.ServerSettings(outdoor.Server)
 
-                    Case SystemTypes.MultiRemote
+                    ' WifiControl's one server is ServerSettings(0), as its server row and WifiControlFileManager read it.
+                    Case SystemTypes.MultiRemote, SystemTypes.WifiControl
                         defaultData = Settings.ServerSettings(outdoor.Server)
 
                     Case SystemTypes.MultiRemote70
