@@ -200,7 +200,7 @@ Partial Public Class SystemConfigurationWindow
                 Dim outdoor As OutdoorSetting = DirectCast(Me.shtOutdoor.Rows(rowIndex).Tag, OutdoorSetting)
 
                 ' 一体管理形式の場合
-                If Me.Settings.SystemSetting.IntegrationServer <> Midarel.Permissions.Web AndAlso outdoor.Server = 0 Then
+                If Me.Settings.SystemSetting.IntegrationServer <> Midarel.Permissions.Disable AndAlso outdoor.Server = 0 Then
                     ' サーバ0B指定無し
                     Me.SetSheetFocus(0, rowIndex, Me.shtOutdoor)
                     Throw New ApplicationException(Me.MessageManager.GetMessage(232))
@@ -321,7 +321,7 @@ Partial Public Class SystemConfigurationWindow
                 ' 機器情報の入力チェック
 
                 ' サーバー
-                If Me.Settings.SystemSetting.IntegrationServer <> Midarel.Permissions.Web AndAlso indoor.Server = 0 Then
+                If Me.Settings.SystemSetting.IntegrationServer <> Midarel.Permissions.Disable AndAlso indoor.Server = 0 Then
                     ' サーバ指定が無い場合
                     Me.SetZoneFocus(zone)
                     ' SetZoneFocus runs first so that shtIndoor shows this zone's units before the

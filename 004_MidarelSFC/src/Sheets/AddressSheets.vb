@@ -74,7 +74,7 @@ Namespace Sheets
                     Case SystemTypes.CompliantLocal, SystemTypes.CompliantMultiRemote, SystemTypes.CompliantOutdoorRemote,
                         SystemTypes.Compliant485Steel
                         Call ChangeRelayHiddenCompliant()
-                    Case SystemTypes.WebBased
+                    Case SystemTypes.WebBased, SystemTypes.Web
                         Call ChangeRelayHiddenWebBased()
                     Case SystemTypes.BACnetLocal
                         Call ChangeRelayHiddenBACnet(isSecretMode)
@@ -104,7 +104,7 @@ Namespace Sheets
                     Case SystemTypes.CompliantMultiRemote, SystemTypes.CompliantOutdoorRemote,
                              SystemTypes.CompliantLocal, SystemTypes.Compliant485Steel
                         Call SetValueCompliant()
-                    Case SystemTypes.WebBased
+                    Case SystemTypes.WebBased, SystemTypes.Web
                         Call SetValueWebBased()
                     Case SystemTypes.BACnetLocal
                         Call SetValueBACnet()
@@ -132,7 +132,7 @@ Namespace Sheets
                     Case SystemTypes.CompliantMultiRemote, SystemTypes.CompliantOutdoorRemote,
                              SystemTypes.CompliantLocal, SystemTypes.Compliant485Steel
                         Call NumberingAddressDataCompliant()
-                    Case SystemTypes.WebBased
+                    Case SystemTypes.WebBased, SystemTypes.Web
                         Call NumberingAddressDataWebBased()
                     Case SystemTypes.BACnetLocal
                         Call NumberingAddressDataBACnet()
@@ -159,9 +159,9 @@ Namespace Sheets
                 Dim canUsed As Boolean = True
 
                 ' Rows are shown only when canUsed is False. That happens for server 0 when
-                ' IntegrationServer is Free, and for servers 1 to GatewayCount when it is Valid;
+                ' IntegrationServer is Disable, and for servers 1 to GatewayCount when it is Valid;
                 ' every other server keeps all 16 of its rows hidden.
-                If serverIndex = 0 AndAlso Settings.SystemSetting.IntegrationServer = Permissions.Free Then
+                If serverIndex = 0 AndAlso Settings.SystemSetting.IntegrationServer = Permissions.Disable Then
                     canUsed = False
                 ElseIf serverIndex <> 0 AndAlso serverIndex < Settings.SystemSetting.GatewayCount + 1 _
                         AndAlso Settings.SystemSetting.IntegrationServer = Permissions.Valid Then

@@ -2429,7 +2429,7 @@ Namespace Sheets
             If Me.Settings.SystemSetting.IntegrationServer <> Permissions.Accessible Then
                 'ゲートウェイ０用のコンボボックスを設定する
                 Dim itemAll As New ComboItem
-                itemAll.Content = Me.Settings.WebServerSetting.MasterName
+                itemAll.Content = Me.Settings.ServerSettings(0).MasterName
                 itemAll.Value = 0
                 editor.Items.Add(itemAll)
                 For Each indoor As IndoorSetting In Me.Settings.ZoneSetting.GetIndoorList

@@ -1574,7 +1574,7 @@ Namespace Sheets
 
                     Case SystemTypes.WEB
                         '(SystemType = 20) = Web
-                        defaultData = Settings.WebServerSetting()
+                        defaultData = Settings.ServerSettings(0)
                         ' WEB uses the web server's interfaces only when there are no gateways.
                         If Settings.SystemSetting.GatewayCount > 0 Then
                             defaultData = Settings.ServerSettings(outdoor.Server)
@@ -1859,7 +1859,7 @@ Namespace Sheets
             ' every row is set to it, children included.
             If Settings.SystemSetting.IntegrationServer <> Permissions.Permit Then
                 Dim item As New ComboItem()
-                item.Content = Settings.WebServerSetting.MasterName
+                item.Content = Settings.ServerSettings(0).MasterName
                 item.Value = 0
                 editor.Items.Add(item)
 

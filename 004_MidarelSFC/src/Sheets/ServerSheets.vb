@@ -380,10 +380,10 @@ Namespace Sheets
 
         Private Sub ChangeSettingHiddenWebBased()
             Dim locked As Boolean = True
-            ' When the IntegrationServer permission is anything but Optional, the counts of row 0
+            ' When the IntegrationServer permission is anything but Disable, the counts of row 0
             ' are zeroed in both the settings and the sheet, and the count cells are disabled.
             ' Despite its name, locked = True leaves them enabled.
-            If Not Me.Settings.SystemSetting.IntegrationServer = Permissions.Optional Then
+            If Not Me.Settings.SystemSetting.IntegrationServer = Permissions.Disable Then
                 locked = False
                 ' Reentrant is turned off only around the three writes and set back to True
                 ' afterwards, not to its earlier value.
