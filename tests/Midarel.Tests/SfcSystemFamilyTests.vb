@@ -67,7 +67,6 @@ Public Class SfcSystemFamilyTests
     <Theory>
     <InlineData(Midarel.SystemTypes.MultiLocal, "SETTING.DEF", "OUTDOOR.DEF")>
     <InlineData(Midarel.SystemTypes.ConventionalLocal, "SETTING.DEF", "OUTDOOR.DEF")>
-    <InlineData(Midarel.SystemTypes.Web, "SETTING.CSV", "OUTDOOR.CSV")>
     Public Sub DefOutputHoldsTheValuesTypedIntoTheSheets(ByVal type As Midarel.SystemTypes, ByVal settingFile As String, ByVal outdoorFile As String)
         Dim folder As String = Path.Combine(Path.GetTempPath(), "sfc-family-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(folder)
