@@ -329,7 +329,7 @@ Namespace Editors
 
         Public Property ValueAsIndex As Boolean
         Public Property ShowDropDown As Visibility = Visibility.Visible
-        ''' <summary>When its pattern is set, the pattern is shown as the cell text.</summary>
+        ''' <summary>When its pattern is set, the pattern is shown as the text of a value that no item holds.</summary>
         Public Property Format As MaskFormat
 
         Public Overrides Function Clone() As Object
@@ -381,9 +381,9 @@ Namespace Editors
         End Function
 
         Friend Overrides Function FormatValue(ByVal value As Object) As String
-            If Me.Format IsNot Nothing AndAlso Not String.IsNullOrEmpty(Me.Format.Pattern) Then Return Me.Format.Pattern
             Dim index As Integer = IndexOfValue(value)
             If index >= 0 Then Return _items(index).ToString()
+            If Me.Format IsNot Nothing AndAlso Not String.IsNullOrEmpty(Me.Format.Pattern) Then Return Me.Format.Pattern
             Return If(value Is Nothing, String.Empty, value.ToString())
         End Function
 

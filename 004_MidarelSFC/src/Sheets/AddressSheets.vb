@@ -102,7 +102,8 @@ Namespace Sheets
                     Case SystemTypes.TouchScreen, SystemTypes.TouchScreen4point0
                         Call SetValueTouchScreen()
                     Case SystemTypes.CompliantMultiRemote, SystemTypes.CompliantOutdoorRemote,
-                             SystemTypes.CompliantLocal, SystemTypes.Compliant485Steel
+                             SystemTypes.CompliantLocal, SystemTypes.Compliant485Steel,
+                             SystemTypes.ConventionalLocal, SystemTypes.ConventionalMini, SystemTypes.ConventionalMonoBlock, SystemTypes.ConventionalLyt
                         Call SetValueCompliant()
                     Case SystemTypes.WebBased
                         Call SetValueWebBased()

@@ -95,6 +95,8 @@ Namespace Sheets
                 Dim addUnit As New IndoorSetting
                 Me._zone.Add(addUnit)
                 addUnit.ModelNo = 0
+                ' A new unit has no parent (ParentID 0 below), so it is a parent itself, as the checks and file managers read it.
+                addUnit.IsParent = True
                 addUnit.DemandNo = Me._zone.DemandNo
                 addUnit.SubTotalZoneLevel = Me._zone.SubTotalZoneLevel
                 addUnit.TallyClassification = Me._zone.TallyClassification
@@ -895,7 +897,8 @@ Namespace Sheets
                     serverSetting = Me.Settings.IntelligentServerSettings.Item(indoor.Server - 1)
                 Case SystemTypes.Controller
                     serverSetting = Me.Settings.ControllerSetting
-                Case SystemTypes.CompliantModel, SystemTypes.SmartWeb, SystemTypes.KNX, SystemTypes.P1P2
+                Case SystemTypes.CompliantModel, SystemTypes.SmartWeb, SystemTypes.KNX, SystemTypes.P1P2, _
+                     SystemTypes.ConventionalLocal, SystemTypes.ConventionalMini, SystemTypes.ConventionalMonoBlock, SystemTypes.ConventionalLyt
                     serverSetting = Me.Settings.CompliantSetting
                 Case SystemTypes.Web
                     serverSetting = Me.Settings.ServerSettings(indoor.Server)

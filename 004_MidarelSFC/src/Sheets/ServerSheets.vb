@@ -324,7 +324,8 @@ Namespace Sheets
                             Me.Sheets.SetValue(5, count, server.TcsNetCount)
                             Me.SetMinValue(5, count, 1D)
                         Case SystemTypes.CompliantAdvance, SystemTypes.CompliantStandard, _
-                             SystemTypes.CompliantFlat, SystemTypes.CompliantSimple
+                             SystemTypes.CompliantFlat, SystemTypes.CompliantSimple, _
+                             SystemTypes.ConventionalLocal, SystemTypes.ConventionalMini, SystemTypes.ConventionalMonoBlock, SystemTypes.ConventionalLyt
                             ' Compliant types always show 2, whatever TcsNetCount holds.
                             Me.Sheets.SetValue(5, count, 2)
                         Case SystemTypes.BACnet
