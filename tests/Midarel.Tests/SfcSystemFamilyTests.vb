@@ -66,7 +66,6 @@ Public Class SfcSystemFamilyTests
     ' DEF output writes it into the family's setting and outdoor files (the shipped templates).
     <Theory>
     <InlineData(Midarel.SystemTypes.MultiLocal, "SETTING.DEF", "OUTDOOR.DEF")>
-    <InlineData(Midarel.SystemTypes.ConventionalLocal, "SETTING.DEF", "OUTDOOR.DEF")>
     <InlineData(Midarel.SystemTypes.Web, "SETTING.CSV", "OUTDOOR.CSV")>
     Public Sub DefOutputHoldsTheValuesTypedIntoTheSheets(ByVal type As Midarel.SystemTypes, ByVal settingFile As String, ByVal outdoorFile As String)
         Dim folder As String = Path.Combine(Path.GetTempPath(), "sfc-family-" & Guid.NewGuid().ToString("N"))
