@@ -826,7 +826,8 @@ Namespace Sheets
                         If Settings.ServerType = ServerTypes.S11 Then
                             Me.Sheets.Columns(5).Hidden = True
                         End If
-                    Case SystemTypes.CSM, SystemTypes.CSML, SystemTypes.Simple, SystemTypes.Simplel
+                    Case SystemTypes.CSM, SystemTypes.CSML, SystemTypes.Simple, SystemTypes.Simplel, _
+                         SystemTypes.ConventionalLocal, SystemTypes.ConventionalMini, SystemTypes.ConventionalMonoBlock, SystemTypes.ConventionalLyt
                         Me.Sheets.Columns(0).Hidden = True  ' "サーバー"
                     Case SystemTypes.BACnet
                         Me.Sheets.Columns(0).Hidden = True  ' "サーバー"
