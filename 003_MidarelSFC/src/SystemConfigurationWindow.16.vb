@@ -377,7 +377,7 @@ Partial Public Class SystemConfigurationWindow
 
             ' SkyEye counts only the controller's nets. Any other system type leaves the total at
             ' 0, so any counted parent unit exceeds it.
-            Case SystemTypes.SkyEye
+            Case SystemTypes.SkyEye, SystemTypes.MultiLocal, SystemTypes.DualLocal ' MultiLocal, DualLocal: SkyEye's branch (the controller's nets, which their file manager writes)
                 totalValidInterface = 24 * Me.Settings.ControllerSetting.TcsNetCount
         End Select
 

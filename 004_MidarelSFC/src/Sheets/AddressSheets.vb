@@ -69,7 +69,7 @@ Namespace Sheets
 
                 '（リレー）
                 Select Case Settings.SystemType
-                    Case SystemTypes.TouchScreen, SystemTypes.TouchScreen4point0
+                    Case SystemTypes.TouchScreen, SystemTypes.TouchScreen4point0, SystemTypes.MultiLocal, SystemTypes.DualLocal
                         Call ChangeRelayHiddenTouchScreen()
                     Case SystemTypes.CompliantLocal, SystemTypes.CompliantMultiRemote, SystemTypes.CompliantOutdoorRemote,
                         SystemTypes.Compliant485Steel
@@ -99,7 +99,7 @@ Namespace Sheets
                 Me.BeginOperation()
 
                 Select Case Settings.SystemType
-                    Case SystemTypes.TouchScreen, SystemTypes.TouchScreen4point0
+                    Case SystemTypes.TouchScreen, SystemTypes.TouchScreen4point0, SystemTypes.MultiLocal, SystemTypes.DualLocal
                         Call SetValueTouchScreen()
                     Case SystemTypes.CompliantMultiRemote, SystemTypes.CompliantOutdoorRemote,
                              SystemTypes.CompliantLocal, SystemTypes.Compliant485Steel
@@ -127,7 +127,7 @@ Namespace Sheets
                 Me.BeginOperation()
 
                 Select Case Settings.SystemType
-                    Case SystemTypes.TouchScreen, SystemTypes.TouchScreen4point0
+                    Case SystemTypes.TouchScreen, SystemTypes.TouchScreen4point0, SystemTypes.MultiLocal, SystemTypes.DualLocal
                         Call NumberingAddressDataTouchScreen()
                     Case SystemTypes.CompliantMultiRemote, SystemTypes.CompliantOutdoorRemote,
                              SystemTypes.CompliantLocal, SystemTypes.Compliant485Steel
@@ -303,7 +303,7 @@ Namespace Sheets
                     Next gatewayIndex
                     '-マルチリモコン設定　終端
 
-                Case SystemTypes.TouchScreen4point0
+                Case SystemTypes.TouchScreen4point0, SystemTypes.MultiLocal, SystemTypes.DualLocal ' MultiLocal, DualLocal: TouchScreen4point0's branch (the controller's nets, which their file manager writes)
 
                     '■TCSﾊﾞｯｸｱｯﾌﾟデータ
                     '表示
@@ -545,7 +545,7 @@ Namespace Sheets
                     Next gatewayIndex
                     '-マルチリモコン設定　終端
 
-                Case SystemTypes.TouchScreen4point0
+                Case SystemTypes.TouchScreen4point0, SystemTypes.MultiLocal, SystemTypes.DualLocal ' MultiLocal, DualLocal: TouchScreen4point0's branch (the controller's nets, which their file manager writes)
 
                     '■TCSﾊﾞｯｸｱｯﾌﾟデータ
                     Call SetValueRepeatedly(TouchScreenDisplayStartRow, controllerSetting.TcsNetInterface)
@@ -714,7 +714,7 @@ Namespace Sheets
 
             'TCSﾊﾞｯｸｱｯﾌﾟﾃﾞｰﾀ
             '制御BOX中の見え方
-            If Settings.SystemType = SystemTypes.TouchScreen4point0 Then
+            If Settings.SystemType = SystemTypes.TouchScreen4point0 OrElse Settings.SystemType = SystemTypes.MultiLocal OrElse Settings.SystemType = SystemTypes.DualLocal Then ' MultiLocal, DualLocal: TouchScreen4point0's branch (the controller's nets, which their file manager writes)
                 Call NumberingAddressDataRepeatedly(controllerSetting.TcsNetCount,
                                                     controllerSetting.TcsNetInterface, 144)
             End If

@@ -624,7 +624,7 @@ Namespace Sheets
 
             Me.Sheets.SetValue(ElementIndex.Server, row, indoor.Server)
             Select Case Me.Settings.SystemType
-                Case SystemTypes.Controller
+                Case SystemTypes.Controller, SystemTypes.MultiLocal, SystemTypes.DualLocal ' MultiLocal, DualLocal: Controller's branch (the controller, which their file manager writes)
                     Me.ChangeInterfaceItem(row)
                 Case SystemTypes.CompliantModel, SystemTypes.SmartWeb, SystemTypes.KNX, SystemTypes.P1P2
                     Me.ChangeInterfaceItem(row)
@@ -733,7 +733,7 @@ Namespace Sheets
 
             '2009/11/24　SRC-ME-048対応
             Select Case Me.Settings.SystemType
-                Case SystemTypes.TouchScreen, SystemTypes.Controller
+                Case SystemTypes.TouchScreen, SystemTypes.Controller, SystemTypes.MultiLocal, SystemTypes.DualLocal
                     maxIndoor = IndoorSheets.IndoorMaxUnitToServerTsc
                     currentIndoorCount = Me.Sheets.MaxRows
                     maxIndoorString = Me.GetMessage(MessageID.M273)
@@ -867,7 +867,7 @@ Namespace Sheets
         Public Sub ChangeServerItem()
 
             Select Case Me.Settings.SystemType
-                Case SystemTypes.TouchScreen, SystemTypes.Controller
+                Case SystemTypes.TouchScreen, SystemTypes.Controller, SystemTypes.MultiLocal, SystemTypes.DualLocal
                     Me.ChangeServerItemTouchScreen()
                 Case SystemTypes.CompliantModel, SystemTypes.SmartWeb, SystemTypes.KNX, SystemTypes.P1P2
                     Me.ChangeServerItemCompliant()
@@ -893,7 +893,7 @@ Namespace Sheets
                     ' TouchScreen servers are numbered from 1, so the list index is Server - 1.
                     ' The other system types index ServerSettings by Server directly.
                     serverSetting = Me.Settings.IntelligentServerSettings.Item(indoor.Server - 1)
-                Case SystemTypes.Controller
+                Case SystemTypes.Controller, SystemTypes.MultiLocal, SystemTypes.DualLocal ' MultiLocal, DualLocal: Controller's branch (the controller, which their file manager writes)
                     serverSetting = Me.Settings.ControllerSetting
                 Case SystemTypes.CompliantModel, SystemTypes.SmartWeb, SystemTypes.KNX, SystemTypes.P1P2
                     serverSetting = Me.Settings.CompliantSetting
@@ -954,7 +954,7 @@ Namespace Sheets
                     Me.Sheets.SetValue(ElementIndex.InterfaceNo, row, serverSetting.TcsNetInterface(0).InterfaceNo)
                     Dim enabled As Boolean = False
                     Select Case Me.Settings.SystemType
-                        Case SystemTypes.TouchScreen, SystemTypes.Controller
+                        Case SystemTypes.TouchScreen, SystemTypes.Controller, SystemTypes.MultiLocal, SystemTypes.DualLocal
                             enabled = True
                         Case Else
                     End Select
@@ -2101,7 +2101,7 @@ Namespace Sheets
 
             'serverCountは台数(1-8)
             Select Case Me.Settings.SystemType
-                Case SystemTypes.TouchScreen, SystemTypes.Controller
+                Case SystemTypes.TouchScreen, SystemTypes.Controller, SystemTypes.MultiLocal, SystemTypes.DualLocal
                     serverCount = 1
                     judge1 = False
                 Case SystemTypes.CompliantModel, SystemTypes.SmartWeb, SystemTypes.KNX, SystemTypes.P1P2
@@ -2202,7 +2202,7 @@ Namespace Sheets
             '2010.01.07
             ' sort
             Select Case Me.Settings.SystemType
-                Case SystemTypes.TouchScreen, SystemTypes.Controller, SystemTypes.Bacnet, SystemTypes.MultiRemote
+                Case SystemTypes.TouchScreen, SystemTypes.Controller, SystemTypes.Bacnet, SystemTypes.MultiRemote, SystemTypes.MultiLocal, SystemTypes.DualLocal
                     sList.Sort(New CompareNo)
                 Case SystemTypes.CompliantModel, SystemTypes.SmartWeb, SystemTypes.KNX, SystemTypes.P1P2, SystemTypes.EnOcean
                     sList.Sort(New CompareLocalSerialNo)
@@ -2477,7 +2477,7 @@ Namespace Sheets
             Dim editor As SuperiorComboEditor = DirectCast(column.Editor, SuperiorComboEditor)
             editor.Items.Clear()
             ' Controller has a single blank server 0 and the column is locked.
-            If Me.Settings.SystemType = SystemTypes.Controller Then
+            If Me.Settings.SystemType = SystemTypes.Controller OrElse Me.Settings.SystemType = SystemTypes.MultiLocal OrElse Me.Settings.SystemType = SystemTypes.DualLocal Then ' MultiLocal, DualLocal: Controller's branch (the controller, which their file manager writes)
                 Dim item As New ComboItem
                 item.Content = String.Empty
                 item.Value = 0

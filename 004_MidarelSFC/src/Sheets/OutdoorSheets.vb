@@ -111,7 +111,7 @@ Namespace Sheets
                     Case SystemTypes.IG  'IG
                         Return Me.OutdoorMaxParentUnitTsc * Settings.IntelligentServerSettings(serverIndex).TcsNetCount
 
-                    Case SystemTypes.CSC
+                    Case SystemTypes.CSC, SystemTypes.MultiLocal, SystemTypes.DualLocal ' MultiLocal, DualLocal: CSC's branch (the controller, which their file manager writes)
                         Return Me.OutdoorMaxParentUnitTsc * Settings.ControllerSetting.TcsNetCount
 
                     Case Else
@@ -821,7 +821,7 @@ Namespace Sheets
                 ' Hiding column 0 is why Add, Insert and Copy put focus on column 1 for these
                 ' types; other system types keep every column visible.
                 Select Case Settings.SystemType
-                    Case SystemTypes.CSC
+                    Case SystemTypes.CSC, SystemTypes.MultiLocal, SystemTypes.DualLocal ' MultiLocal, DualLocal: CSC's branch (the controller, which their file manager writes)
                         Me.Sheets.Columns(0).Hidden = True  ' "サーバー"
                         If Settings.ServerType = ServerTypes.S11 Then
                             Me.Sheets.Columns(5).Hidden = True
@@ -1202,7 +1202,7 @@ Namespace Sheets
                     Case SystemTypes.IG
                         startCount = 1
                         maxUnit = OutdoorMaxSerialNoTsc
-                    Case SystemTypes.CSC
+                    Case SystemTypes.CSC, SystemTypes.MultiLocal, SystemTypes.DualLocal ' MultiLocal, DualLocal: CSC's branch (the controller, which their file manager writes)
                         startCount = 1
                         maxUnit = OutdoorMaxSerialNoTsc
                         If SettingUtility.CheckTouchScreenNewVersion(Settings) Then
@@ -1509,7 +1509,7 @@ Namespace Sheets
         ''' </summary>
         Public Sub ChangeServerItems()
             Select Case Settings.SystemType
-                Case SystemTypes.IG, SystemTypes.CSC
+                Case SystemTypes.IG, SystemTypes.CSC, SystemTypes.MultiLocal, SystemTypes.DualLocal
                     ' インテリジェントサーバー
                     Me.ChangeServerItemsTouchScreen()
 
@@ -1566,7 +1566,7 @@ Namespace Sheets
                         ' server number itself.
                         defaultData = Settings.IntelligentServerSettings(outdoor.Server - 1)
 
-                    Case SystemTypes.CSC
+                    Case SystemTypes.CSC, SystemTypes.MultiLocal, SystemTypes.DualLocal ' MultiLocal, DualLocal: CSC's branch (the controller, which their file manager writes)
                         defaultData = Settings.ControllerSetting
 
                     Case SystemTypes.CSM, SystemTypes.CSML, SystemTypes.Simple, SystemTypes.Simplel
@@ -1623,7 +1623,7 @@ Namespace Sheets
                         Me.Sheets.SetValue(1, row, defaultData.TcsNetInterface(0).InterfaceNo)
                         Dim isEnabled As Boolean = False
                         Select Case Settings.SystemType
-                            Case SystemTypes.IG, SystemTypes.CSC
+                            Case SystemTypes.IG, SystemTypes.CSC, SystemTypes.MultiLocal, SystemTypes.DualLocal
                                 isEnabled = True
                             Case Else
 
@@ -1743,7 +1743,7 @@ Namespace Sheets
                         servers.Add(Settings.ControllerSetting)
                     End If
 
-                Case SystemTypes.CSC
+                Case SystemTypes.CSC, SystemTypes.MultiLocal, SystemTypes.DualLocal ' MultiLocal, DualLocal: CSC's branch (the controller, which their file manager writes)
                     servers.Add(Settings.ControllerSetting)
 
                 Case SystemTypes.CSM, SystemTypes.CSML, SystemTypes.Simple, SystemTypes.Simplel
@@ -1907,7 +1907,7 @@ Namespace Sheets
             editor.Items.Clear()
 
             ' CSC offers one blank choice, value 0, and every row is set to it.
-            If Settings.SystemType = SystemTypes.CSC Then
+            If Settings.SystemType = SystemTypes.CSC OrElse Settings.SystemType = SystemTypes.MultiLocal OrElse Settings.SystemType = SystemTypes.DualLocal Then ' MultiLocal, DualLocal: CSC's branch (the controller, which their file manager writes)
                 Dim item As New ComboItem()
                 item.Content = String.Empty
                 item.Value = 0
@@ -2073,7 +2073,7 @@ Namespace Sheets
             Select Case Settings.SystemType
                 Case SystemTypes.IG
                     url = Me.GetMessage(MessageID.M273)
-                Case SystemTypes.CSC
+                Case SystemTypes.CSC, SystemTypes.MultiLocal, SystemTypes.DualLocal ' MultiLocal, DualLocal: CSC's branch (the controller, which their file manager writes)
                     url = Me.GetMessage(MessageID.M273)
                 Case SystemTypes.CSM, SystemTypes.CSML, SystemTypes.Simple, SystemTypes.Simplel
                     url = Me.GetMessage(MessageID.M272)

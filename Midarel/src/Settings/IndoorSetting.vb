@@ -15,8 +15,17 @@ Namespace Entity
         ''' <summary>Unit number that ParentID values of other units refer to.</summary>
         Public Property ModelID As Integer
 
-        ''' <summary>ModelID of the parent unit of a multi (group) unit; 0 = none.</summary>
+        ''' <summary>ModelID of the parent unit of a multi (group) unit; 0 = none, and the unit is a parent (IsParent), as the sheet's parent column sets it.</summary>
         Public Property ParentID As Integer
+            Get
+                Return _parentID
+            End Get
+            Set(ByVal value As Integer)
+                _parentID = value
+                Me.IsParent = (value = 0)
+            End Set
+        End Property
+        Private _parentID As Integer
 
         Public Property ModelNo As Integer
 
@@ -26,7 +35,7 @@ Namespace Entity
 
         Public Property IsMulti As Boolean
 
-        Public Property IsParent As Boolean
+        Public Property IsParent As Boolean = True
 
         ''' <summary>Group type (the program's GroupTypes value).</summary>
         Public Property GroupType As Integer

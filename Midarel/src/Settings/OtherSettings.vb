@@ -10,8 +10,8 @@ Namespace Entity
         Public Property LastTenantNameNo As Integer
         Public Property LastAreaNameNo As Integer
         Public Property LastMonthlyReportTenantNameNo As Integer
-        Public Property LastOutdoorUnitNo As String = String.Empty
-        Public Property LastLocalIndoorSerialNo As String = String.Empty
+        Public Property LastOutdoorUnitNo As String = "0"
+        Public Property LastLocalIndoorSerialNo As String = "0"
         Public Property LastPowerMeterSerialNo As Integer
     End Class
 
