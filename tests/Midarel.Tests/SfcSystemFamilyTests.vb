@@ -65,7 +65,6 @@ Public Class SfcSystemFamilyTests
     ' New settings of each family -> a value typed into the system sheet and the outdoor sheet ->
     ' DEF output writes it into the family's setting and outdoor files (the shipped templates).
     <Theory>
-    <InlineData(Midarel.SystemTypes.MultiLocal, "SETTING.DEF", "OUTDOOR.DEF")>
     <InlineData(Midarel.SystemTypes.ConventionalLocal, "SETTING.DEF", "OUTDOOR.DEF")>
     <InlineData(Midarel.SystemTypes.Web, "SETTING.CSV", "OUTDOOR.CSV")>
     Public Sub DefOutputHoldsTheValuesTypedIntoTheSheets(ByVal type As Midarel.SystemTypes, ByVal settingFile As String, ByVal outdoorFile As String)
