@@ -95,8 +95,6 @@ Namespace Sheets
                 Dim addUnit As New IndoorSetting
                 Me._zone.Add(addUnit)
                 addUnit.ModelNo = 0
-                ' A new unit has no parent (ParentID 0 below), so it is a parent itself, as the checks and file managers read it.
-                addUnit.IsParent = True
                 addUnit.DemandNo = Me._zone.DemandNo
                 addUnit.SubTotalZoneLevel = Me._zone.SubTotalZoneLevel
                 addUnit.TallyClassification = Me._zone.TallyClassification
@@ -626,7 +624,7 @@ Namespace Sheets
 
             Me.Sheets.SetValue(ElementIndex.Server, row, indoor.Server)
             Select Case Me.Settings.SystemType
-                Case SystemTypes.Controller
+                Case SystemTypes.Controller, SystemTypes.MultiLocal, SystemTypes.DualLocal ' MultiLocal, DualLocal: Controller's branch (the controller, which their file manager writes)
                     Me.ChangeInterfaceItem(row)
                 Case SystemTypes.CompliantModel, SystemTypes.SmartWeb, SystemTypes.KNX, SystemTypes.P1P2
                     Me.ChangeInterfaceItem(row)
@@ -735,7 +733,7 @@ Namespace Sheets
 
             '2009/11/24　SRC-ME-048対応
             Select Case Me.Settings.SystemType
-                Case SystemTypes.TouchScreen, SystemTypes.Controller
+                Case SystemTypes.TouchScreen, SystemTypes.Controller, SystemTypes.MultiLocal, SystemTypes.DualLocal
                     maxIndoor = IndoorSheets.IndoorMaxUnitToServerTsc
                     currentIndoorCount = Me.Sheets.MaxRows
                     maxIndoorString = Me.GetMessage(MessageID.M273)
@@ -869,7 +867,7 @@ Namespace Sheets
         Public Sub ChangeServerItem()
 
             Select Case Me.Settings.SystemType
-                Case SystemTypes.TouchScreen, SystemTypes.Controller
+                Case SystemTypes.TouchScreen, SystemTypes.Controller, SystemTypes.MultiLocal, SystemTypes.DualLocal
                     Me.ChangeServerItemTouchScreen()
                 Case SystemTypes.CompliantModel, SystemTypes.SmartWeb, SystemTypes.KNX, SystemTypes.P1P2
                     Me.ChangeServerItemCompliant()
@@ -959,7 +957,7 @@ Namespace Sheets
                     Me.Sheets.SetValue(ElementIndex.InterfaceNo, row, serverSetting.TcsNetInterface(0).InterfaceNo)
                     Dim enabled As Boolean = False
                     Select Case Me.Settings.SystemType
-                        Case SystemTypes.TouchScreen, SystemTypes.Controller
+                        Case SystemTypes.TouchScreen, SystemTypes.Controller, SystemTypes.MultiLocal, SystemTypes.DualLocal
                             enabled = True
                         Case Else
                     End Select
@@ -2106,7 +2104,7 @@ Namespace Sheets
 
             'serverCountは台数(1-8)
             Select Case Me.Settings.SystemType
-                Case SystemTypes.TouchScreen, SystemTypes.Controller
+                Case SystemTypes.TouchScreen, SystemTypes.Controller, SystemTypes.MultiLocal, SystemTypes.DualLocal
                     serverCount = 1
                     judge1 = False
                 Case SystemTypes.CompliantModel, SystemTypes.SmartWeb, SystemTypes.KNX, SystemTypes.P1P2
@@ -2207,7 +2205,7 @@ Namespace Sheets
             '2010.01.07
             ' sort
             Select Case Me.Settings.SystemType
-                Case SystemTypes.TouchScreen, SystemTypes.Controller, SystemTypes.Bacnet, SystemTypes.MultiRemote
+                Case SystemTypes.TouchScreen, SystemTypes.Controller, SystemTypes.Bacnet, SystemTypes.MultiRemote, SystemTypes.MultiLocal, SystemTypes.DualLocal
                     sList.Sort(New CompareNo)
                 Case SystemTypes.CompliantModel, SystemTypes.SmartWeb, SystemTypes.KNX, SystemTypes.P1P2, SystemTypes.EnOcean
                     sList.Sort(New CompareLocalSerialNo)
@@ -2482,7 +2480,7 @@ Namespace Sheets
             Dim editor As SuperiorComboEditor = DirectCast(column.Editor, SuperiorComboEditor)
             editor.Items.Clear()
             ' Controller has a single blank server 0 and the column is locked.
-            If Me.Settings.SystemType = SystemTypes.Controller Then
+            If Me.Settings.SystemType = SystemTypes.Controller OrElse Me.Settings.SystemType = SystemTypes.MultiLocal OrElse Me.Settings.SystemType = SystemTypes.DualLocal Then ' MultiLocal, DualLocal: Controller's branch (the controller, which their file manager writes)
                 Dim item As New ComboItem
                 item.Content = String.Empty
                 item.Value = 0

@@ -12,7 +12,7 @@ Namespace Entity
         Public Property LastMonthlyReportTenantNameNo As Integer
         ''' <summary>Last outdoor unit number handed out, one a server, comma separated ("0": none yet on one server).</summary>
         Public Property LastOutdoorUnitNo As String = "0"
-        Public Property LastLocalIndoorSerialNo As String = String.Empty
+        Public Property LastLocalIndoorSerialNo As String = "0"
         Public Property LastPowerMeterSerialNo As Integer
     End Class
 
