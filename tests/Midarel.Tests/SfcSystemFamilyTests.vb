@@ -1,12 +1,11 @@
 Imports System.IO
-Imports GrapeCity.Win.ElTabelleSheet
 Imports Midarel.SFC.Entity
 Imports Midarel.SFC.Manager
 Imports Xunit
 
 ''' <summary>
-''' MidarelSFC's Touch screen, Compliant and Web system types (issue 17), run in the program's
-''' domain with its shipped data files (models, BMS list, templates).
+''' MidarelSFC's Tool > data convert for the Touch screen and Web system types (issue 17), run in the
+''' program's domain with its shipped data files (models, BMS list, templates).
 ''' </summary>
 <Collection("controller stand-in")>
 Public Class SfcSystemFamilyTests
