@@ -580,7 +580,7 @@ Partial Public Class SystemConfigurationWindow
 
             ' Chiller sets no outdoor unit numbers here. System types not listed get no check at
             ' all, but power meter numbers are set for every type.
-            Case SystemTypes.Chiller
+            Case SystemTypes.Chiller, SystemTypes.ChillerRemote
                 'チラーリモコンのチェック
                 Me.CheckChillerRemote()
 

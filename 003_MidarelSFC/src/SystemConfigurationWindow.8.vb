@@ -141,6 +141,9 @@ Partial Public Class SystemConfigurationWindow
                             If cnt1 = e.Position.Row Then Continue For
                         Case SystemTypes.XMPTRM
                             If cnt1 = e.Position.Row Then Continue For
+                        Case SystemTypes.BACnet, SystemTypes.ChillerRemote, SystemTypes.MultiRemote, SystemTypes.WifiControl
+                            ' ServerSheets.SetValue shows server k on row GetStartRowPosition() + k.
+                            If cnt1 = e.Position.Row - New ServerSheets(shtServerSetting, Settings).GetStartRowPosition() Then Continue For
 
                     End Select
                     ' This is an exact string comparison, so addresses that differ only in zero

@@ -712,39 +712,39 @@ Public Enum SettingMethodType
 End Enum
 
 Public Enum ControlObjects
-    AI_05
-    AI_06
-    AO_05
-    AO_06
-    AI_07
-    AO_07
-    AO_08
-    MI_03
-    MI_04
-    MO_03
-    MO_04
-    EnergyControl
-    CoolHeatModeSwitch
-    CoolingControl
-    HeatingControl
-    RemoteControl
-    CoolHeatCommon_HeatingControl
-    TemperatureRange
-    HumidityRange
-    CoolHeatCommon_SetpointAdjustment
-    LeaveLatency
-    ReturnLatency
-    ElectricityPriceRange
-    CalendarWarningRange
-    HighLowLimitEnable
-    TemperatureControlRange
-    HumidifierControlRange
-    VentilationMode
-    VentilationStatus
-    VentilationCapacity
-    VentilationCapacityStatus
-    AccumulatedTimeFilterTime
-    CentralizedLockVMode
+    <Value(ControlObjectTypes.AI)> AI_05
+    <Value(ControlObjectTypes.AI)> AI_06
+    <Value(ControlObjectTypes.AO)> AO_05
+    <Value(ControlObjectTypes.AO)> AO_06
+    <Value(ControlObjectTypes.AI)> AI_07
+    <Value(ControlObjectTypes.AO)> AO_07
+    <Value(ControlObjectTypes.AO)> AO_08
+    <Value(ControlObjectTypes.CoolingOrHeating)> MI_03
+    <Value(ControlObjectTypes.CoolingOrHeating)> MI_04
+    <Value(ControlObjectTypes.CoolingOrHeating)> MO_03
+    <Value(ControlObjectTypes.CoolingOrHeating)> MO_04
+    <Value(ControlObjectTypes.CoolingOrHeating)> EnergyControl
+    <Value(ControlObjectTypes.CoolingOrHeating)> CoolHeatModeSwitch
+    <Value(ControlObjectTypes.CoolingOrHeating)> CoolingControl
+    <Value(ControlObjectTypes.CoolingOrHeating)> HeatingControl
+    <Value(ControlObjectTypes.CoolingOrHeating)> RemoteControl
+    <Value(ControlObjectTypes.CoolingOrHeating)> CoolHeatCommon_HeatingControl
+    <Value(ControlObjectTypes.CoolingOrHeating)> TemperatureRange
+    <Value(ControlObjectTypes.CoolingOrHeating)> HumidityRange
+    <Value(ControlObjectTypes.CoolingOrHeating)> CoolHeatCommon_SetpointAdjustment
+    <Value(ControlObjectTypes.CoolingOrHeating)> LeaveLatency
+    <Value(ControlObjectTypes.CoolingOrHeating)> ReturnLatency
+    <Value(ControlObjectTypes.CoolingOrHeating)> ElectricityPriceRange
+    <Value(ControlObjectTypes.CoolingOrHeating)> CalendarWarningRange
+    <Value(ControlObjectTypes.CoolingOrHeating)> HighLowLimitEnable
+    <Value(ControlObjectTypes.CoolingOrHeating)> TemperatureControlRange
+    <Value(ControlObjectTypes.CoolingOrHeating)> HumidifierControlRange
+    <Value(ControlObjectTypes.CoolingOrHeating)> VentilationMode
+    <Value(ControlObjectTypes.CoolingOrHeating)> VentilationStatus
+    <Value(ControlObjectTypes.CoolingOrHeating)> VentilationCapacity
+    <Value(ControlObjectTypes.CoolingOrHeating)> VentilationCapacityStatus
+    <Value(ControlObjectTypes.CoolingOrHeating)> AccumulatedTimeFilterTime
+    <Value(ControlObjectTypes.CoolingOrHeating)> CentralizedLockVMode
 End Enum
 
 Public Enum ReturnMethod

@@ -1972,7 +1972,7 @@ NextData:
             Dim formatData As New List(Of String)
             Select Case Settings.ServerType
 
-                Case ServerTypes.Vnet, ServerTypes.BacNetInterWorksServer
+                Case ServerTypes.Vnet, ServerTypes.BacNetInterWorksServer, ServerTypes.LocalServer ' LocalServer (bac local): the first branch, its server's address, mask and gateway
                     formatData.AddRange( _
                         New String() {IPAddress, SubnetMask, DefaultGateway})
 

@@ -76,9 +76,9 @@ Namespace Sheets
                         Call ChangeRelayHiddenCompliant()
                     Case SystemTypes.WebBased
                         Call ChangeRelayHiddenWebBased()
-                    Case SystemTypes.BACnetLocal
+                    Case SystemTypes.BACnetLocal, SystemTypes.BACnet
                         Call ChangeRelayHiddenBACnet(isSecretMode)
-                    Case SystemTypes.BACnetMultiRemote
+                    Case SystemTypes.BACnetMultiRemote, SystemTypes.MultiRemote
                         Call ChangeRelayHiddenMultiRemote()
 
                 End Select
@@ -106,9 +106,9 @@ Namespace Sheets
                         Call SetValueCompliant()
                     Case SystemTypes.WebBased
                         Call SetValueWebBased()
-                    Case SystemTypes.BACnetLocal
+                    Case SystemTypes.BACnetLocal, SystemTypes.BACnet
                         Call SetValueBACnet()
-                    Case SystemTypes.BACnetMultiRemote
+                    Case SystemTypes.BACnetMultiRemote, SystemTypes.MultiRemote
                         Call SetValueMultiRemote()
 
                 End Select
@@ -134,9 +134,9 @@ Namespace Sheets
                         Call NumberingAddressDataCompliant()
                     Case SystemTypes.WebBased
                         Call NumberingAddressDataWebBased()
-                    Case SystemTypes.BACnetLocal
+                    Case SystemTypes.BACnetLocal, SystemTypes.BACnet
                         Call NumberingAddressDataBACnet()
-                    Case SystemTypes.BACnetMultiRemote
+                    Case SystemTypes.BACnetMultiRemote, SystemTypes.MultiRemote
                         Call NumberingAddressDataMultiRemote()
 
                 End Select
@@ -932,9 +932,9 @@ Namespace Sheets
                     isSame = CheckSameAddressCompliant(changeRow, address)
                 Case SystemTypes.WebBased
                     isSame = CheckSameAddressWebBased(changeRow, address)
-                Case SystemTypes.BACnetLocal
+                Case SystemTypes.BACnetLocal, SystemTypes.BACnet
                     isSame = CheckSameAddressBACnet(changeRow, address)
-                Case SystemTypes.BACnetMultiRemote
+                Case SystemTypes.BACnetMultiRemote, SystemTypes.MultiRemote
                     isSame = CheckSameAddressMultiRemote(changeRow, address)
 
             End Select

@@ -33,7 +33,7 @@ Public Class ConstUtility
                 maxIndoor = IndoorMaxUnitToServerTsc
             Case SystemTypes.MultiMulti, SystemTypes.MultiCmb, SystemTypes.MultiHp, SystemTypes.MultiHr
                 maxIndoor = IndoorMaxUnitToServerCm
-            Case SystemTypes.BacnetSys
+            Case SystemTypes.BacnetSys, SystemTypes.BACnet
                 Select Case settings.ServerType
                     Case ServerTypes.TCCIF_BACnet
                         maxIndoor = IndoorMaxUnitToServerBacIF
@@ -45,7 +45,7 @@ Public Class ConstUtility
                 If isALL AndAlso settings.BACnetSetting.IndoorCountType = IndoorCountTypes.PerFamily Then
                     maxIndoor = maxIndoor * IndoorMaxFamily
                 End If
-            Case SystemTypes.MultiremoteSys
+            Case SystemTypes.MultiremoteSys, SystemTypes.MultiRemote
                 maxIndoor = IndoorMaxUnitToServerMultiRemote
             Case SystemTypes.WifiControl
                 maxIndoor = IndoorMaxUnitToServerWifiControl

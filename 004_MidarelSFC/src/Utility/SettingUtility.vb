@@ -147,8 +147,10 @@ Namespace Utility
             settings.SystemSetting.FirstDayOfWeek = FirstDayOfWeeks.MONDAY
           End If
 
-        Case SystemTypes.TypeBACnet
+        Case SystemTypes.TypeBACnet, SystemTypes.BACnet
           settings.SystemSetting.IndoorUnitCount = 1
+          ' One gateway: server 1, whose interfaces and exchange table the file manager writes.
+          settings.SystemSetting.GatewayCount = 1
           If settings.CountryType = CountryTypes.USA Then
             settings.SystemSetting.TemperatureUnit = TemperatureUnits.CelsiusKansaiElectronic
           Else
@@ -165,7 +167,8 @@ Namespace Utility
                    ServerTypes.Compliant_BACnet_GC, _
                    ServerTypes.Compliant_BACnet_USA, _
                    ServerTypes.Corresponding_BACnet_GC, _
-                   ServerTypes.Corresponding_BACnet_SELECT
+                   ServerTypes.Corresponding_BACnet_SELECT, _
+                   ServerTypes.BacNetInterWorksServer, ServerTypes.LocalServer, ServerTypes.Undefined ' BACnet's models: the objects and priorities its file manager writes
               Dim objCoolHeatStatus As ControlObjectEntity
               ' Creates one entry per member of ControlObjects, in the order Enum.GetValues
               ' returns them, which is sorted by value. A new enum member therefore gets an object
@@ -281,6 +284,9 @@ Namespace Utility
           settings.SystemSetting.IndoorUnitCount = 1
           settings.SystemSetting.CodeFileLanguage = "en"
           '室外機台数の規格的に１固定で変更不可
+        Case SystemTypes.MultiRemote
+          ' One gateway: server 1, the server row the sheet shows and new units take.
+          settings.SystemSetting.GatewayCount = 1
         Case Else
 
       End Select
@@ -327,7 +333,7 @@ Namespace Utility
           For i As Integer = 0 To 8
             settings.ServerSettings.Add(New ServerSetting(i, settings.SystemType))
           Next
-        Case SystemTypes.TypeBACnet
+        Case SystemTypes.TypeBACnet, SystemTypes.BACnet
           For i As Integer = 0 To 1
             Dim server As New ServerSetting(i, settings.SystemType)
             server.TcsNetCount = 1
@@ -399,6 +405,8 @@ Namespace Utility
             settings.ServerSettings.Add(New ServerSetting(i, settings.SystemType))
           Next
       End Select
+      ' Wifi control's one TCS-net line (the server row's fixed count 1) is interface 1, where WifiControlExcelManager puts every unit.
+      If settings.SystemType = SystemTypes.WifiControl Then settings.ServerSettings(0).TcsNetInterface(0).InterfaceNo = 1
     End Sub
 
     ''' <summary>
@@ -656,7 +664,7 @@ Namespace Utility
       Dim indoor As IndoorSetting = Nothing
       'BACNET固有設定より室内機台数を取得
       Select Case settings.SystemType
-        Case SystemTypes.TypeBACnet
+        Case SystemTypes.TypeBACnet, SystemTypes.BACnet
           ' In multi-control mode, only parent units are counted. Otherwise every entry counts,
           ' and an empty list gives 0.
           If settings.BACnetSetting.IndoorCountType = IndoorCountTypes.MultiControl Then

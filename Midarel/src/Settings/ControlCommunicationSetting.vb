@@ -38,9 +38,12 @@ Namespace Entity
     End Class
 
     ''' <summary>
-    ''' One BACnet control object with its event and COV settings.
+    ''' One BACnet control object with its event and COV settings. Objects order by their object (the object sheet
+    ''' sorts and searches the list, a row block per object).
     ''' </summary>
     Public Class ControlObjectEntity
+        Implements IComparable
+
         Public Property Objects As ControlObjects
         Public Property ObjectType As ControlObjectTypes
         Public Property Events As New ControlObjectEventEntity
@@ -51,6 +54,10 @@ Namespace Entity
         ''' <summary>Event judge time in seconds.</summary>
         Public Property EventJudgeTime As Integer
         Public Property CovOnOff As Permissions = Permissions.Enable
+
+        Public Function CompareTo(ByVal obj As Object) As Integer Implements IComparable.CompareTo
+            Return Me.Objects.CompareTo(DirectCast(obj, ControlObjectEntity).Objects)
+        End Function
     End Class
 
     ''' <summary>Event kinds (event enable or event state) of a control object.</summary>
