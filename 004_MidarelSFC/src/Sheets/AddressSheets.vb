@@ -76,9 +76,9 @@ Namespace Sheets
                         Call ChangeRelayHiddenCompliant()
                     Case SystemTypes.WebBased, SystemTypes.Web
                         Call ChangeRelayHiddenWebBased()
-                    Case SystemTypes.BACnetLocal
+                    Case SystemTypes.BACnetLocal, SystemTypes.BACnet
                         Call ChangeRelayHiddenBACnet(isSecretMode)
-                    Case SystemTypes.BACnetMultiRemote
+                    Case SystemTypes.BACnetMultiRemote, SystemTypes.MultiRemote
                         Call ChangeRelayHiddenMultiRemote()
 
                 End Select
@@ -107,9 +107,9 @@ Namespace Sheets
                         Call SetValueCompliant()
                     Case SystemTypes.WebBased, SystemTypes.Web
                         Call SetValueWebBased()
-                    Case SystemTypes.BACnetLocal
+                    Case SystemTypes.BACnetLocal, SystemTypes.BACnet
                         Call SetValueBACnet()
-                    Case SystemTypes.BACnetMultiRemote
+                    Case SystemTypes.BACnetMultiRemote, SystemTypes.MultiRemote
                         Call SetValueMultiRemote()
 
                 End Select
@@ -135,9 +135,9 @@ Namespace Sheets
                         Call NumberingAddressDataCompliant()
                     Case SystemTypes.WebBased, SystemTypes.Web
                         Call NumberingAddressDataWebBased()
-                    Case SystemTypes.BACnetLocal
+                    Case SystemTypes.BACnetLocal, SystemTypes.BACnet
                         Call NumberingAddressDataBACnet()
-                    Case SystemTypes.BACnetMultiRemote
+                    Case SystemTypes.BACnetMultiRemote, SystemTypes.MultiRemote
                         Call NumberingAddressDataMultiRemote()
 
                 End Select
@@ -933,9 +933,9 @@ Namespace Sheets
                     isSame = CheckSameAddressCompliant(changeRow, address)
                 Case SystemTypes.WebBased
                     isSame = CheckSameAddressWebBased(changeRow, address)
-                Case SystemTypes.BACnetLocal
+                Case SystemTypes.BACnetLocal, SystemTypes.BACnet
                     isSame = CheckSameAddressBACnet(changeRow, address)
-                Case SystemTypes.BACnetMultiRemote
+                Case SystemTypes.BACnetMultiRemote, SystemTypes.MultiRemote
                     isSame = CheckSameAddressMultiRemote(changeRow, address)
 
             End Select
