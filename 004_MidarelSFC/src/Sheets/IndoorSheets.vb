@@ -95,8 +95,6 @@ Namespace Sheets
                 Dim addUnit As New IndoorSetting
                 Me._zone.Add(addUnit)
                 addUnit.ModelNo = 0
-                ' A new unit has no parent (ParentID 0 below), so it is a parent itself, as the checks and file managers read it.
-                addUnit.IsParent = True
                 addUnit.DemandNo = Me._zone.DemandNo
                 addUnit.SubTotalZoneLevel = Me._zone.SubTotalZoneLevel
                 addUnit.TallyClassification = Me._zone.TallyClassification
