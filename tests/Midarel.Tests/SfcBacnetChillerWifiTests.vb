@@ -101,91 +101,6 @@ Public Class SfcBacnetChillerWifiTests
 
     End Class
 
-    ''' <summary>
-    ''' Fills a new file as a user does: the system rows the type shows, the server row's address, indoor units on the
-    ''' root zone with Operation > 室内機 (three new, the first copied, the second deleted) and two outdoor units, their
-    ''' models from the model dialogs. Message boxes are answered with OK and counted.
-    ''' </summary>
-    Public Class UnitDriver
-        Inherits Driver
-
-        Private WithEvents _answer As New Timer With {.Interval = 50}
-        Private _boxes As Integer
-
-        Private Sub Answer(ByVal sender As Object, ByVal e As EventArgs) Handles _answer.Tick
-            For Each box As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible).ToList()
-                If box.GetType().Name = "MessageBoxForm" Then
-                    _boxes += 1
-                    box.DialogResult = DialogResult.OK
-                ElseIf TypeOf box Is IndoorModelSelectDialog Then
-                    Part(Of FlowLayoutPanel)(box, "pnlIndoorUnit").Controls.OfType(Of RadioButton)().First(Function(radio) radio.Enabled).Checked = True
-                    Part(Of Button)(box, "btnOK").PerformClick()
-                ElseIf TypeOf box Is OutdoorModelSelectDialog Then
-                    Part(Of Button)(box, "btnOK").PerformClick()
-                End If
-            Next
-        End Sub
-
-        ''' <summary>Clicks the window's menu item (e Nothing) or calls its handler of a sheet event or toolbar button.</summary>
-        Private Shared Sub Handle(ByVal handler As String, ByVal e As EventArgs)
-            Dim window = MidarelSFCTests.Driver.Editor()
-            If e Is Nothing Then Part(Of ToolStripMenuItem)(window, handler).PerformClick() Else window.GetType().GetMethod(handler, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(window, {Nothing, e})
-            Application.DoEvents()
-        End Sub
-
-        ''' <summary>The project name, local ID and code language rows where shown; the server row's address (and TCS net count where shown).</summary>
-        Public Sub Fill()
-            _answer.Start()
-            Dim system As Sheet = Part(Of Sheet)(MidarelSFCTests.Driver.Editor(), "shtSystem")
-            For Each row In New Dictionary(Of SystemSettingRows, String) From {{SystemSettingRows.ProjectName, "Tower"}, {SystemSettingRows.LocalID, "4711"}, {SystemSettingRows.CodeFileAndTreeLanguage, "English"}}
-                If Not system.Rows(row.Key).Hidden Then Type("shtSystem", 0, row.Key, row.Value)
-            Next
-            Type("shtServerSetting", ServerSettingColumns.IPAddress, 1, "192.168.10.20")
-            Type("shtServerSetting", ServerSettingColumns.SubnetMask, 1, "255.255.255.0")
-            Type("shtServerSetting", ServerSettingColumns.DefaultGateway, 1, "192.168.10.1")
-            If Not Part(Of Sheet)(MidarelSFCTests.Driver.Editor(), "shtServerSetting").Columns(ServerSettingColumns.TcsNetCount).Hidden Then Type("shtServerSetting", ServerSettingColumns.TcsNetCount, 1, "1")
-        End Sub
-
-        ''' <summary>Types the address into the server row; returns the address server 1 holds and the message boxes shown so far.</summary>
-        Public Function TypeServerAddress(ByVal address As String) As String
-            Type("shtServerSetting", ServerSettingColumns.IPAddress, 1, address)
-            Return MidarelSFCTests.Driver.Editor().Settings.ServerSettings(1).IPAddress.Replace(" ", "") & "|" & _boxes
-        End Function
-
-        ''' <summary>The indoor and outdoor units (addresses, names Room0-2 and Out0-1, models) and the indoor count where shown.</summary>
-        Public Sub AddUnits()
-            Dim window = MidarelSFCTests.Driver.Editor()
-            For i As Integer = 1 To 3
-                Handle("OperationIndoorNewToolStripMenuItem", Nothing)
-            Next
-            Dim indoor As Sheet = Part(Of Sheet)(window, "shtIndoor")
-            indoor.ActivePosition = New Position(IndoorSettingColumns.UnitName, 0)
-            Handle("OperationIndoorCopyToolStripMenuItem", Nothing)
-            indoor.ActivePosition = New Position(IndoorSettingColumns.UnitName, 1)
-            Handle("OperationIndoorDeleteToolStripMenuItem", Nothing)
-            For row As Integer = 0 To indoor.MaxRows - 1
-                Type("shtIndoor", IndoorSettingColumns.ModelNo, row, "1")
-                Type("shtIndoor", IndoorSettingColumns.LineAddress, row, CStr(row + 1))
-                Type("shtIndoor", IndoorSettingColumns.UnitName, row, "Room" & row)
-                indoor.ActivePosition = New Position(IndoorSettingColumns.ModelName, row)
-                Handle("shtIndoor_CellClick", New ClickEventArgs(IndoorSettingColumns.ModelName, row))
-            Next
-            Dim outdoor As Sheet = Part(Of Sheet)(window, "shtOutdoor")
-            Clipboard.SetText("Outdoor 10HP")
-            For row As Integer = 0 To 1
-                Handle("tsbOutdoorNew_Click", EventArgs.Empty)
-                Type("shtOutdoor", OutdoorSettingColumns.LineAddress, row, CStr(row + 1))
-                Type("shtOutdoor", OutdoorSettingColumns.UnitName, row, "Out" & row)
-                outdoor.ActivePosition = New Position(OutdoorSettingColumns.ModelName, row)
-                Handle("shtOutdoor_CellClick", New ClickEventArgs(OutdoorSettingColumns.ModelName, row))
-                outdoor.ActivePosition = New Position(OutdoorSettingColumns.CombinationModel, row)
-                Handle("shtOutdoor_KeyDown", New KeyEventArgs(Keys.Control Or Keys.V))
-            Next
-            If Not Part(Of Sheet)(window, "shtSystem").Rows(SystemSettingRows.MaximumIndoor).Hidden Then Type("shtSystem", 0, SystemSettingRows.MaximumIndoor, "3")
-        End Sub
-
-    End Class
-
     Friend Shared ReadOnly EntryStub As New Lazy(Of String)(
         Function()
             Dim builder = AppDomain.CurrentDomain.DefineDynamicAssembly(New AssemblyName("midarel-entry"), Emit.AssemblyBuilderAccess.Save, Path.GetTempPath())
@@ -217,62 +132,15 @@ Public Class SfcBacnetChillerWifiTests
         End Try
     End Sub
 
-    ''' <summary>A new file of the model through File > New, then use in the program's domain.</summary>
-    Private Shared Sub WithNewFile(ByVal system As Midarel.SystemTypes, ByVal model As Integer, ByVal use As Action(Of UnitDriver))
-        MidarelSFCTests.WithProgram(
-            Sub(program As UnitDriver)
-                Try
-                    program.Choice = system
-                    program.ChoiceModel = model
-                    program.Start()
-                    CType(program, MidarelSFCTests.Driver).CreateNew()
-                    use(program)
-                Finally
-                    program.Quit()
-                End Try
-            End Sub)
-    End Sub
-
-    ''' <summary>The text of the files DEF output writes into folder, in name order.</summary>
-    Private Shared Function DefText(ByVal program As UnitDriver, ByVal folder As String) As String
-        Return String.Join(vbLf, program.OutputDef(folder).Split(","c).Select(Function(name) File.ReadAllText(Path.Combine(folder, name))))
-    End Function
-
-    ' A new file of each type (BACnet interface, bac local, Chiller remote, Multi remote, Wifi control): the shown system
-    ' rows left empty are the checker's message; then those rows, the server address and the units entered with the
-    ' editor's items and dialogs; the saved file keeps the units and opens with its local ID -> DEF output after the
-    ' checks holds the units and values (Chiller remote's files are its system and network files only).
-    <Theory>
-    <InlineData(Midarel.SystemTypes.BACnet, 1, "(?s)\tRoom0\t.*\tRoom1\t.*\tRoom2\t", "")>
-    <InlineData(Midarel.SystemTypes.BACnet, 4, "(?s)\tRoom0\t.*\tRoom1\t.*\tRoom2\t.*address 192\.168\.10\.20", "")>
-    <InlineData(Midarel.SystemTypes.ChillerRemote, 1, "(?s)LocalID=4711.*Address=192\.168\.10\.20/24", "4711")>
-    <InlineData(Midarel.SystemTypes.MultiRemote, 1, "(?s)Address=192\.168\.10\.20/24.*,1,1\r?\n.*,1,2\r?\n.*,1,3\r?\n", "4711")>
-    <InlineData(Midarel.SystemTypes.WifiControl, 1, "(?s),Room0\r?\n\d+,Room1\r?\n\d+,Room2\r?\n.*Tower", "")>
-    Public Sub DefOutputHoldsTheUnitsAddedInTheEditor(ByVal system As Midarel.SystemTypes, ByVal model As Integer, ByVal written As String, ByVal localId As String)
-        Dim folder As String = MidarelITDeviceTests.NewFolder()
-        Dim file As String = Path.Combine(folder, "units.set")
-        WithNewFile(system, model,
-                    Sub(program)
-                        Assert.StartsWith("InadequateInputException", Assert.Throws(Of InvalidOperationException)(Function() program.OutputDef(folder)).Message)
-                        program.Fill()
-                        program.AddUnits()
-                        program.SaveAndClose(file)
-                        Assert.Equal(localId, program.Reopen(file, SystemSettingRows.LocalID))
-                        Assert.Matches(written, DefText(program, folder))
-                    End Sub)
-        Assert.Equal(3, Text.RegularExpressions.Regex.Matches(IO.File.ReadAllText(file), "<UnitName>Room\d</UnitName>").Count)
-        Directory.Delete(folder, True)
-    End Sub
-
     ' BACnet interface: its server row takes an address; server 0's is refused, the typed one retyped without a message.
     ' DEF output refuses the file's one indoor unit that is not there yet (221); with the units and a foreign device
     ' added, interfaces holds the typed address and bacnet_setting.xml the foreign device as its BBMD.
     <Fact>
     Public Sub BACnetInterfacesHoldsTheTypedServerAddress()
         Dim folder As String = MidarelITDeviceTests.NewFolder()
-        WithNewFile(Midarel.SystemTypes.BACnet, 1,
+        SfcIndoorUnitTests.WithNewFile(Midarel.SystemTypes.BACnet, 1,
                     Sub(program)
-                        program.Fill()
+                        program.Fill(1)
                         Assert.Equal("192.168.10.20|1", program.TypeServerAddress("127.0.0.1"))
                         Assert.Equal("192.168.10.20|1", program.TypeServerAddress("192.168.10.20"))
                         Assert.Equal("ApplicationException: There are fewer indoor units than the number set.", Assert.Throws(Of InvalidOperationException)(Function() program.OutputDef(folder)).Message)

@@ -1,0 +1,185 @@
+Imports System.IO
+Imports System.Reflection
+Imports GrapeCity.Win.ElTabelleSheet
+Imports Midarel.SFC
+Imports Xunit
+
+''' <summary>
+''' A new MidarelSFC file of each shipped system type filled as a user does (issues 27, 28): the rows its checks require,
+''' indoor units added, copied and deleted with Operation > 室内機 (Web: into a zone added under the root, every other
+''' type on the root zone), outdoor units, their models from the model dialogs; then save, open and DEF output.
+''' </summary>
+<Collection("controller stand-in")>
+Public Class SfcIndoorUnitTests
+
+    Public Class UnitDriver
+        Inherits SfcBacnetChillerWifiTests.Driver
+
+        Private WithEvents _answer As New Timer With {.Interval = 50}
+        Private _boxes As Integer
+
+        ''' <summary>Message boxes are answered with OK and counted, the model dialogs with their first model (the indoor one: its first model type).</summary>
+        Private Sub Answer(ByVal sender As Object, ByVal e As EventArgs) Handles _answer.Tick
+            For Each box As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible).ToList()
+                If box.GetType().Name = "MessageBoxForm" Then
+                    _boxes += 1
+                    box.DialogResult = DialogResult.OK
+                ElseIf TypeOf box Is IndoorModelSelectDialog Then
+                    Part(Of FlowLayoutPanel)(box, "pnlIndoorUnit").Controls.OfType(Of RadioButton)().First(Function(radio) radio.Enabled).Checked = True
+                    Part(Of Button)(box, "btnOK").PerformClick()
+                ElseIf TypeOf box Is OutdoorModelSelectDialog Then
+                    Part(Of Button)(box, "btnOK").PerformClick()
+                End If
+            Next
+        End Sub
+
+        ''' <summary>Clicks the window's menu item (e Nothing; it must be enabled, as for a user) or calls its handler of a sheet event or toolbar button.</summary>
+        Private Shared Sub Handle(ByVal handler As String, ByVal e As EventArgs)
+            Dim window = MidarelSFCTests.Driver.Editor()
+            If e Is Nothing Then
+                Dim item As ToolStripMenuItem = Part(Of ToolStripMenuItem)(window, handler)
+                Assert.True(item.Enabled, handler)
+                item.PerformClick()
+            Else
+                window.GetType().GetMethod(handler, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(window, {Nothing, e})
+            End If
+            Application.DoEvents()
+        End Sub
+
+        ''' <summary>Types into the cell where a user can (an enabled cell of a shown column).</summary>
+        Private Sub TypeWhereShown(ByVal sheetName As String, ByVal column As Integer, ByVal row As Integer, ByVal text As String)
+            Dim sheet As Sheet = Part(Of Sheet)(MidarelSFCTests.Driver.Editor(), sheetName)
+            If sheet.Columns(column).Hidden OrElse Not sheet(column, row).Enabled Then Return
+            Type(sheetName, column, row, text)
+        End Sub
+
+        ''' <summary>
+        ''' The system rows shown and empty (project name, local ID, code language, default gateway as typed; the others 1),
+        ''' the server row's addresses, one TCS-net line and proxy where shown; a floor, tenant (with its monthly report
+        ''' tenant) and area name.
+        ''' </summary>
+        Public Sub Fill(ByVal serverRow As Integer)
+            _answer.Start()
+            Dim window = MidarelSFCTests.Driver.Editor()
+            Dim system As Sheet = Part(Of Sheet)(window, "shtSystem")
+            Dim typed As New Dictionary(Of Integer, String) From {{SystemSettingRows.ProjectName, "Tower"}, {SystemSettingRows.LocalID, "4711"},
+                {SystemSettingRows.CodeFileAndTreeLanguage, "English"}, {SystemSettingRows.DefaultGatewayAddress, "192.168.10.1"}}
+            For Each row As Integer In Enumerable.Range(0, system.MaxRows).Where(Function(r) Not system.Rows(r).Hidden AndAlso system.Rows(r).Enabled AndAlso system(0, r).Text.Replace("_", "").Trim(" "c, "."c) = "").ToList()
+                Type("shtSystem", 0, row, If(typed.ContainsKey(row), typed(row), "1"))
+            Next
+            For Each cell In {"2=192.168.10.20", "3=255.255.255.0", "4=192.168.10.1", "5=1", "8=proxy"}
+                TypeWhereShown("shtServerSetting", CInt(cell.Split("="c)(0)), serverRow, cell.Split("="c)(1))
+            Next
+            For Each item In {ZoneNameItems.MonthlyReportTenant, ZoneNameItems.Floor, ZoneNameItems.Tenant, ZoneNameItems.Area}
+                Part(Of ComboBox)(window, "cmbZoneName").SelectedIndex = item
+                Handle("OperationZoneNameNewToolStripMenuItem", Nothing)
+                Type("shtZoneNameSetting", 1, 0, item.ToString())
+                If item = ZoneNameItems.Tenant Then Type("shtZoneNameSetting", 3, 0, "MonthlyReportTenant")
+            Next
+        End Sub
+
+        ''' <summary>Types the address into the server row; returns the address server 1 holds and the message boxes shown so far.</summary>
+        Public Function TypeServerAddress(ByVal address As String) As String
+            Type("shtServerSetting", ServerSettingColumns.IPAddress, 1, address)
+            Return MidarelSFCTests.Driver.Editor().Settings.ServerSettings(1).IPAddress.Replace(" ", "") & "|" & _boxes
+        End Function
+
+        ''' <summary>
+        ''' The root zone selected (Web: a zone added under it with the tree's menu, then selected). The indoor units (three new, the first copied, the second
+        ''' deleted; interface 1, address, name Room0-2, floor, tenant, area, model) and two outdoor units (interface 1,
+        ''' address, name Out0-1, model, its name pasted into Combination); the indoor count where shown.
+        ''' </summary>
+        Public Sub AddUnits()
+            Dim window = MidarelSFCTests.Driver.Editor()
+            Dim tree As TreeView = Part(Of TreeView)(window, "ZoneTreeView")
+            tree.SelectedNode = tree.Nodes(0)
+            Handle("ZoneTreeView_AfterSelect", New TreeViewEventArgs(tree.SelectedNode))
+            If window.Settings.SystemType = Midarel.SystemTypes.Web Then
+                Handle("ZoneAppendToolStripMenuItem", Nothing)
+                tree.SelectedNode.EndEdit(False)
+                Handle("ZoneTreeView_AfterSelect", New TreeViewEventArgs(tree.SelectedNode))
+            End If
+            For i As Integer = 1 To 3
+                Handle("OperationIndoorNewToolStripMenuItem", Nothing)
+            Next
+            Dim indoor As Sheet = Part(Of Sheet)(window, "shtIndoor")
+            indoor.ActivePosition = New Position(IndoorSettingColumns.UnitName, 0)
+            Handle("OperationIndoorCopyToolStripMenuItem", Nothing)
+            indoor.ActivePosition = New Position(IndoorSettingColumns.UnitName, 1)
+            Handle("OperationIndoorDeleteToolStripMenuItem", Nothing)
+            For row As Integer = 0 To indoor.MaxRows - 1
+                For Each cell In {IndoorSettingColumns.InterfaceNo, IndoorSettingColumns.ModelNo}
+                    TypeWhereShown("shtIndoor", cell, row, "1")
+                Next
+                Type("shtIndoor", IndoorSettingColumns.LineAddress, row, CStr(row + 1))
+                Type("shtIndoor", IndoorSettingColumns.UnitName, row, "Room" & row)
+                For Each cell In {IndoorSettingColumns.Floor, IndoorSettingColumns.Tenant, IndoorSettingColumns.Area}
+                    TypeWhereShown("shtIndoor", cell, row, cell.ToString())
+                Next
+                indoor.ActivePosition = New Position(IndoorSettingColumns.ModelName, row)
+                Handle("shtIndoor_CellClick", New ClickEventArgs(IndoorSettingColumns.ModelName, row))
+            Next
+            Dim outdoor As Sheet = Part(Of Sheet)(window, "shtOutdoor")
+            Clipboard.SetText("Outdoor 10HP")
+            For row As Integer = 0 To 1
+                Handle("tsbOutdoorNew_Click", EventArgs.Empty)
+                TypeWhereShown("shtOutdoor", OutdoorSettingColumns.InterfaceNo, row, "1")
+                Type("shtOutdoor", OutdoorSettingColumns.LineAddress, row, CStr(row + 1))
+                Type("shtOutdoor", OutdoorSettingColumns.UnitName, row, "Out" & row)
+                outdoor.ActivePosition = New Position(OutdoorSettingColumns.ModelName, row)
+                Handle("shtOutdoor_CellClick", New ClickEventArgs(OutdoorSettingColumns.ModelName, row))
+                outdoor.ActivePosition = New Position(OutdoorSettingColumns.CombinationModel, row)
+                Handle("shtOutdoor_KeyDown", New KeyEventArgs(Keys.Control Or Keys.V))
+            Next
+            If Not Part(Of Sheet)(window, "shtSystem").Rows(SystemSettingRows.MaximumIndoor).Hidden Then Type("shtSystem", 0, SystemSettingRows.MaximumIndoor, "3")
+        End Sub
+
+    End Class
+
+    ''' <summary>A new file of the model through File > New, then use in the program's domain.</summary>
+    Friend Shared Sub WithNewFile(ByVal system As Midarel.SystemTypes, ByVal model As Integer, ByVal use As Action(Of UnitDriver))
+        MidarelSFCTests.WithProgram(
+            Sub(program As UnitDriver)
+                Try
+                    program.Choice = system
+                    program.ChoiceModel = model
+                    program.Start()
+                    CType(program, MidarelSFCTests.Driver).CreateNew()
+                    use(program)
+                Finally
+                    program.Quit()
+                End Try
+            End Sub)
+    End Sub
+
+    ' A new file of each type: the shown system rows left empty are the checker's message; then those rows, the server
+    ' address and the units entered with the editor's items and dialogs; the saved file keeps the units and opens with its
+    ' local ID -> DEF output after the checks holds the units and values.
+    <Theory>
+    <InlineData(Midarel.SystemTypes.MultiLocal, 1, 9, "(?s)\d+,Room0,Cassette 2\.8kW\r\n\d+,Room1,Cassette 2\.8kW\r\n\d+,Room2,Cassette 2\.8kW\r\n.*Out0,Outdoor 10HP\r\nOut1,Outdoor 10HP.*ProjectName=Tower\r\nAddress=192\.168\.10\.20", "")>
+    <InlineData(Midarel.SystemTypes.DualLocal, 1, 9, "(?s)\d+,Room0,Cassette 2\.8kW\r\n\d+,Room1,Cassette 2\.8kW\r\n\d+,Room2,Cassette 2\.8kW\r\n.*Out0,Outdoor 10HP\r\nOut1,Outdoor 10HP", "")>
+    <InlineData(Midarel.SystemTypes.ConventionalLocal, 1, 14, "(?s)\d+,Room0,Cassette 2\.8kW\r\n\d+,Room1,Cassette 2\.8kW\r\n\d+,Room2,Cassette 2\.8kW\r\n.*Out0,Outdoor 10HP\r\nOut1,Outdoor 10HP.*ProjectName=Tower", "")>
+    <InlineData(Midarel.SystemTypes.ConventionalMini, 1, 14, "(?s)\d+,Room0,Cassette 2\.8kW\r\n\d+,Room1,Cassette 2\.8kW\r\n\d+,Room2,Cassette 2\.8kW\r\n.*Out0,Outdoor 10HP\r\nOut1,Outdoor 10HP.*ProjectName=Tower", "")>
+    <InlineData(Midarel.SystemTypes.Web, 1, 0, "(?s)\d+,Room0,Cassette 2\.8kW\r?\n\d+,Room1,Cassette 2\.8kW\r?\n\d+,Room2,Cassette 2\.8kW\r?\n.*Out0,Outdoor 10HP.*ProjectName,Tower\r?\nLevel1,", "")>
+    <InlineData(Midarel.SystemTypes.BACnet, 1, 1, "(?s)\tRoom0\t.*\tRoom1\t.*\tRoom2\t", "")>
+    <InlineData(Midarel.SystemTypes.BACnet, 4, 1, "(?s)\tRoom0\t.*\tRoom1\t.*\tRoom2\t.*address 192\.168\.10\.20", "")>
+    <InlineData(Midarel.SystemTypes.ChillerRemote, 1, 1, "(?s)LocalID=4711.*Address=192\.168\.10\.20/24", "4711")>
+    <InlineData(Midarel.SystemTypes.MultiRemote, 1, 1, "(?s)Address=192\.168\.10\.20/24.*,1,1\r?\n.*,1,2\r?\n.*,1,3\r?\n", "4711")>
+    <InlineData(Midarel.SystemTypes.WifiControl, 1, 1, "(?s),Room0\r?\n\d+,Room1\r?\n\d+,Room2\r?\n.*Tower", "")>
+    Public Sub DefOutputHoldsTheUnitsAddedInTheEditor(ByVal system As Midarel.SystemTypes, ByVal model As Integer, ByVal serverRow As Integer, ByVal written As String, ByVal localId As String)
+        Dim folder As String = MidarelITDeviceTests.NewFolder()
+        Dim file As String = Path.Combine(folder, "units.set")
+        WithNewFile(system, model,
+                    Sub(program)
+                        Assert.StartsWith("InadequateInputException", Assert.Throws(Of InvalidOperationException)(Function() program.OutputDef(folder)).Message)
+                        program.Fill(serverRow)
+                        program.AddUnits()
+                        program.SaveAndClose(file)
+                        Assert.Equal(localId, program.Reopen(file, SystemSettingRows.LocalID))
+                        Assert.Matches(written, String.Join(vbLf, program.OutputDef(folder).Split(","c).Select(Function(name) IO.File.ReadAllText(Path.Combine(folder, name)))))
+                    End Sub)
+        Assert.Equal(3, Text.RegularExpressions.Regex.Matches(IO.File.ReadAllText(file), "<UnitName>Room\d</UnitName>").Count)
+        Directory.Delete(folder, True)
+    End Sub
+
+End Class
