@@ -55,8 +55,8 @@ Public Class SfcIndoorUnitTests
 
         ''' <summary>
         ''' The system rows shown and empty (project name, local ID, code language, default gateway as typed; the others 1),
-        ''' the server row's addresses, one TCS-net line and proxy where shown; a floor, tenant (with its monthly report
-        ''' tenant) and area name.
+        ''' the server row's addresses, proxy and one TCS-net line where shown (not on the Touch screen row 9, which starts
+        ''' with it); a floor, tenant (with its monthly report tenant) and area name.
         ''' </summary>
         Public Sub Fill(ByVal serverRow As Integer)
             _answer.Start()
@@ -67,9 +67,10 @@ Public Class SfcIndoorUnitTests
             For Each row As Integer In Enumerable.Range(0, system.MaxRows).Where(Function(r) Not system.Rows(r).Hidden AndAlso system.Rows(r).Enabled AndAlso system(0, r).Text.Replace("_", "").Trim(" "c, "."c) = "").ToList()
                 Type("shtSystem", 0, row, If(typed.ContainsKey(row), typed(row), "1"))
             Next
-            For Each cell In {"2=192.168.10.20", "3=255.255.255.0", "4=192.168.10.1", "5=1", "8=proxy"}
+            For Each cell In {"2=192.168.10.20", "3=255.255.255.0", "4=192.168.10.1", "8=proxy"}
                 TypeWhereShown("shtServerSetting", CInt(cell.Split("="c)(0)), serverRow, cell.Split("="c)(1))
             Next
+            If serverRow <> 9 Then TypeWhereShown("shtServerSetting", ServerSettingColumns.TcsNetCount, serverRow, "1")
             For Each item In {ZoneNameItems.MonthlyReportTenant, ZoneNameItems.Floor, ZoneNameItems.Tenant, ZoneNameItems.Area}
                 Part(Of ComboBox)(window, "cmbZoneName").SelectedIndex = item
                 Handle("OperationZoneNameNewToolStripMenuItem", Nothing)

@@ -320,7 +320,7 @@ Namespace Sheets
 
                     'TCS Net
                     Select Case Me.Settings.SystemType
-                        Case SystemTypes.IntelligentTouch
+                        Case SystemTypes.IntelligentTouch, SystemTypes.MultiLocal, SystemTypes.DualLocal ' MultiLocal, DualLocal: IntelligentTouch's branch (the controller's nets, at least the one its outdoor units need)
                             Me.Sheets.SetValue(5, count, server.TcsNetCount)
                             Me.SetMinValue(5, count, 1D)
                         Case SystemTypes.CompliantAdvance, SystemTypes.CompliantStandard, _

@@ -407,6 +407,8 @@ Namespace Utility
       End Select
       ' Wifi control's one TCS-net line (the server row's fixed count 1) is interface 1, where WifiControlExcelManager puts every unit.
       If settings.SystemType = SystemTypes.WifiControl Then settings.ServerSettings(0).TcsNetInterface(0).InterfaceNo = 1
+      ' A Touch screen controller starts with the one TCS net its server row's minimum asks for, interface 1 (TouchScreenExcelManager clears both before it reads a workbook).
+      If settings.SystemType = SystemTypes.MultiLocal OrElse settings.SystemType = SystemTypes.DualLocal Then settings.ControllerSetting.TcsNetCount = 1 : settings.ControllerSetting.TcsNetInterface(0).InterfaceNo = 1
     End Sub
 
     ''' <summary>
