@@ -154,8 +154,8 @@ Public Class SfcIndoorUnitTests
     End Sub
 
     ' A new file of each type: the shown system rows left empty are the checker's message; then those rows, the server
-    ' address and the units entered with the editor's items and dialogs; the saved file keeps the units and opens with its
-    ' local ID -> DEF output after the checks holds the units and values.
+    ' address and the units entered with the editor's items and dialogs -> DEF output after the checks holds the units
+    ' and values as the new rows show them (no File write picked); the saved file keeps the units and opens with its local ID.
     <Theory>
     <InlineData(Midarel.SystemTypes.MultiLocal, 1, 9, "(?s)\d+,Room0,Cassette 2\.8kW\r\n\d+,Room1,Cassette 2\.8kW\r\n\d+,Room2,Cassette 2\.8kW\r\n.*Out0,Outdoor 10HP\r\nOut1,Outdoor 10HP.*ProjectName=Tower\r\nAddress=192\.168\.10\.20", "")>
     <InlineData(Midarel.SystemTypes.DualLocal, 1, 9, "(?s)\d+,Room0,Cassette 2\.8kW\r\n\d+,Room1,Cassette 2\.8kW\r\n\d+,Room2,Cassette 2\.8kW\r\n.*Out0,Outdoor 10HP\r\nOut1,Outdoor 10HP", "")>
@@ -175,9 +175,9 @@ Public Class SfcIndoorUnitTests
                         Assert.StartsWith("InadequateInputException", Assert.Throws(Of InvalidOperationException)(Function() program.OutputDef(folder)).Message)
                         program.Fill(serverRow)
                         program.AddUnits()
+                        Assert.Matches(written, String.Join(vbLf, program.OutputDef(folder).Split(","c).Select(Function(name) IO.File.ReadAllText(Path.Combine(folder, name)))))
                         program.SaveAndClose(file)
                         Assert.Equal(localId, program.Reopen(file, SystemSettingRows.LocalID))
-                        Assert.Matches(written, String.Join(vbLf, program.OutputDef(folder).Split(","c).Select(Function(name) IO.File.ReadAllText(Path.Combine(folder, name)))))
                     End Sub)
         Assert.Equal(3, Text.RegularExpressions.Regex.Matches(IO.File.ReadAllText(file), "<UnitName>Room\d</UnitName>").Count)
         Directory.Delete(folder, True)

@@ -116,6 +116,7 @@ Namespace Sheets
                                 Me.Sheets.SetValue(ElementIndex.Server, addRowIndex, 1)
                             End If
                         End If
+                        Me.Sheets.SetValue(ElementIndex.FileWrite, addRowIndex, addUnit.FileWrite)
 
                     Case Else
                         ' The range is set before the server, and ChangeInterfaceItem runs after

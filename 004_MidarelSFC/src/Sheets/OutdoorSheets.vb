@@ -188,8 +188,8 @@ Namespace Sheets
                 Settings.OutdoorSettings.Add(outdoor)
                 Sheets.Rows(Sheets.MaxRows - 1).Tag = outdoor
 
-                ' WEB gets only a server default here; the interface list and file-write flag are
-                ' set for the other types.
+                ' WEB gets a server default and the file-write flag here; the other types also get
+                ' the interface list.
                 Select Case Settings.SystemType
                     Case SystemTypes.WEB
                         If Settings.SystemSetting.IntegrationServer <> Permissions.Permit Then
@@ -199,6 +199,7 @@ Namespace Sheets
                                 Me.Sheets.SetValue(0, uiRowIndex, 1)
                             End If
                         End If
+                        Me.Sheets.SetValue(8, uiRowIndex, outdoor.FileWrite)
 
                     Case Else
                         If Settings.SystemType = SystemTypes.IG Then
@@ -655,6 +656,7 @@ Namespace Sheets
                                 Me.Sheets.SetValue(0, uiRowIndex, 1)
                             End If
                         End If
+                        Me.Sheets.SetValue(8, uiRowIndex, targetDefaultData.FileWrite)
 
                     Case Else
                         If Settings.SystemType = SystemTypes.IG Then
