@@ -14,14 +14,14 @@ Namespace Entity
         Public Sub New()
         End Sub
 
-        ''' <summary>A level setting with all levels present: only the first one used, or none (the root zone is then the indoor level).</summary>
+        ''' <summary>A level setting with all levels present: only the first one used, or none (the root zone is then the indoor level, and the subtotal level 0 that the level dialog's empty list selects).</summary>
         Public Sub New(ByVal firstLevelUsed As Boolean)
             Dim list As New List(Of LevelEntity)
             For i As Integer = 0 To LevelCount - 1
                 list.Add(New LevelEntity With {.Use = firstLevelUsed AndAlso (i = 0), .Name = String.Empty})
             Next
             Me.Levels = list.ToArray()
-            Me.SubTotalLevel = 1
+            Me.SubTotalLevel = If(firstLevelUsed, 1, 0)
         End Sub
 
         Public Property Levels As LevelEntity() = New LevelEntity() {}
