@@ -195,12 +195,14 @@ Public Class SfcDeviceJobTests
     ' Tool > pulse check: the first collection reads the channels of WHM_CH.DEF and the counts of DAILY.whm into
     ' the list as their start; the second, after the counts changed, keeps the start and counts the pulses since.
     ' The history file gets a line of the counts a collection, stop writes the result file; the definition folder
-    ' lies beside them.
+    ' lies beside them. Without WHM_CH.DEF on the controller a collection fails with message 1904.
     <Fact>
     Public Sub PulseCheckCollectsTwiceAndWritesTheResultAndHistory()
-        MidarelITDeviceTests.ResetDisk()
+        MidarelITDeviceTests.DeleteOnDevice("/data/pulse/def/WHM_CH.DEF")
         Dim folder As String = MidarelITDeviceTests.NewFolder()
         Dim result As String = Path.Combine(folder, "result.csv")
+        WithProgram(Sub(program) Assert.StartsWith("The download failed.", program.CheckPulses(Path.Combine(folder, "missing.csv"), "1,1300" & vbLf)))
+        MidarelITDeviceTests.ResetDisk()
         WithProgram(Sub(program) Assert.Equal("1-1:1250/1300/50,1-2:340/400/60", program.CheckPulses(result, "1,1300" & vbLf & "2,400" & vbLf)))
         Assert.Equal("1,2,0.5,340,400,60,170,200,30", IO.File.ReadAllLines(result)(2))
         ' A continued run appends to the history file without a header.
