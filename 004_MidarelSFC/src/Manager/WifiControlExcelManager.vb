@@ -176,7 +176,7 @@ Namespace Manager
                                     indoor = New IndoorSetting()
                                     indoor.InterfaceNo = 1
                                     outdoor.InterfaceNo = 1
-                                    ' No counts the rows from 1, as indoor.def writes it.
+                                    ' No counts the rows from 1, so the messages' startRow + No is the unit's sheet row.
                                     indoor.No = row - startRow + 1
                                     SetColumnSettingNo(setting, row, outdoor, indoor, cellValue)
                                     Exit Select
