@@ -165,7 +165,7 @@ Public Class SfcIndoorUnitTests
     <InlineData(Midarel.SystemTypes.BACnet, 4, 1, "(?s)\n1\tRoom0\t.*\n2\tRoom1\t.*\n3\tRoom2\t.*address 192\.168\.10\.20", "")>
     <InlineData(Midarel.SystemTypes.ChillerRemote, 1, 1, "(?s)LocalID=4711.*Address=192\.168\.10\.20/24", "4711")>
     <InlineData(Midarel.SystemTypes.MultiRemote, 1, 1, "(?s)Address=192\.168\.10\.20/24.*,1,1\r?\n.*,1,2\r?\n.*,1,3\r?\n", "4711")>
-    <InlineData(Midarel.SystemTypes.WifiControl, 1, 1, "(?s)\n1,Room0\r?\n2,Room1\r?\n3,Room2\r?\n.*Tower", "")>
+    <InlineData(Midarel.SystemTypes.WifiControl, 1, 1, "(?s)\n1,Room0\r?\n2,Room1\r?\n3,Room2\r?\n.*address 192\.168\.10\.20\r?\nnetmask 255\.255\.255\.0.*Tower", "")>
     Public Sub DefOutputHoldsTheUnitsAddedInTheEditor(ByVal system As Midarel.SystemTypes, ByVal model As Integer, ByVal serverRow As Integer, ByVal written As String, ByVal localId As String)
         Dim folder As String = MidarelITDeviceTests.NewFolder()
         Dim file As String = Path.Combine(folder, "units.set")

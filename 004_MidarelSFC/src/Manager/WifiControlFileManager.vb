@@ -286,9 +286,9 @@ Namespace Manager
             Dim subnetMask As String = String.Empty
             Dim defaultGateway As String = String.Empty
 
-            ' Non-static addresses leave all three values empty, so the gateway section below is
-            ' skipped.
-            If server.AddressSettingType = SettingMethodType.Static Then
+            ' Manual (手動) is the typed address, whose cells the server sheet enables; Static greys them
+            ' and leaves all three values empty, so the gateway section below is skipped.
+            If server.AddressSettingType = SettingMethodType.Manual Then
                 ipAddress = server.IPAddress
                 subnetMask = server.SubnetMask
                 defaultGateway = server.DefaultGateway
