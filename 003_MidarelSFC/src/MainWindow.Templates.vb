@@ -31,9 +31,9 @@ Partial Public Class MainWindow
         ElseIf item Is ToolTemplateWBCToolStripMenuItem OrElse item Is ToolImportWBCToolStripMenuItem Then
             Return (SystemTypes.Web, ServerTypes.Undefined, 0)
         ElseIf item Is ToolTemplateBACToolStripMenuItem OrElse item Is ToolImportBACToolStripMenuItem Then
-            Return (SystemTypes.BACnet, ServerTypes.Undefined, 0)
+            Return (SystemTypes.BACnet, ServerTypes.BACnet, 0)
         ElseIf item Is ToolTemplateBAC2ToolStripMenuItem OrElse item Is ToolImportBAC2ToolStripMenuItem Then
-            Return (SystemTypes.BACnet, ServerTypes.Undefined, 2)
+            Return (SystemTypes.BACnet, ServerTypes.BACnet, 2)
         ElseIf item Is ToolTemplateBacIfToolStripMenuItem OrElse item Is ToolImportBacIfToolStripMenuItem Then
             Return (SystemTypes.BACnet, ServerTypes.BacNetInterWorksServer, 0)
         ElseIf item Is ToolTemplateBacLocalToolStripMenuItem OrElse item Is ToolImportBacLocalToolStripMenuItem Then

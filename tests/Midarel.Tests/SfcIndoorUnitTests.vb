@@ -162,6 +162,7 @@ Public Class SfcIndoorUnitTests
     <InlineData(Midarel.SystemTypes.ConventionalMini, 1, 14, "(?s)\d+,Room0,Cassette 2\.8kW\r\n\d+,Room1,Cassette 2\.8kW\r\n\d+,Room2,Cassette 2\.8kW\r\n.*Out0,Outdoor 10HP\r\nOut1,Outdoor 10HP.*ProjectName=Tower", "")>
     <InlineData(Midarel.SystemTypes.Web, 1, 0, "(?s)\d+,Room0,Cassette 2\.8kW\r?\n\d+,Room1,Cassette 2\.8kW\r?\n\d+,Room2,Cassette 2\.8kW\r?\n.*Out0,Outdoor 10HP.*ProjectName,Tower\r?\nLevel1,", "")>
     <InlineData(Midarel.SystemTypes.BACnet, 1, 1, "(?s)\n1\tRoom0\t.*\n2\tRoom1\t.*\n3\tRoom2\t", "")>
+    <InlineData(Midarel.SystemTypes.BACnet, 2, 1, "(?s)\n1\tRoom0\t.*\n2\tRoom1\t.*\n3\tRoom2\t.*address 192\.168\.10\.20", "")>
     <InlineData(Midarel.SystemTypes.BACnet, 4, 1, "(?s)\n1\tRoom0\t.*\n2\tRoom1\t.*\n3\tRoom2\t.*address 192\.168\.10\.20", "")>
     <InlineData(Midarel.SystemTypes.ChillerRemote, 1, 1, "(?s)LocalID=4711.*Address=192\.168\.10\.20/24", "4711")>
     <InlineData(Midarel.SystemTypes.MultiRemote, 1, 1, "(?s)Address=192\.168\.10\.20/24.*,1,1\r?\n.*,1,2\r?\n.*,1,3\r?\n", "4711")>

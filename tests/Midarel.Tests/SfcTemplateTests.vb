@@ -88,7 +88,7 @@ Public Class SfcTemplateTests
         Return New Dictionary(Of String, Object) From {
             {"No", no}, {"Parent (TRUE/FALSE)", True}, {"Outdoor unit name", "System 1"}, {"Outdoor model", "Outdoor 8HP"},
             {"Indoor unit name", name}, {"Indoor model", model}, {"Interface No", 1}, {"Line address", 1}, {"Model No", no},
-            {"Parent No", 0}, {"Floor", "1F"}, {"Tenant", "Shop"}, {"Area", "East"}}
+            {"Parent No", 0}, {"Central address", no}, {"Floor", "1F"}, {"Tenant", "Shop"}, {"Area", "East"}}
     End Function
 
     ''' <summary>Works the main window of the program's domain, started as Startup does, with a new workbook path.</summary>
@@ -115,6 +115,7 @@ Public Class SfcTemplateTests
     <InlineData("CM", "203.0.113.20", "INDOOR.DEF", ",Room A,Cassette 2.8kW|,Room B,Cassette 5.6kW")>
     <InlineData("Smart", "203.0.113.20", "INDOOR.DEF", ",Room A,Cassette 2.8kW|,Room B,Cassette 5.6kW")>
     <InlineData("BacIf", "", "exchange_table.txt", "1" & vbTab & "Room A|2" & vbTab & "Room B")>
+    <InlineData("BAC2", "", "exchange_table.txt", "1" & vbTab & "Room A" & vbTab & "1|2" & vbTab & "Room B" & vbTab & "2")>
     <InlineData("MultiRemote", "", "objectlist.ini", "1,0x2001,1,1|2,0x2002,1,1")>
     <InlineData("WifiControl", "", "indoor.def", "1,Room A|2,Room B")>
     Public Sub ExportFillImportThenDefOutputWritesTheRows(ByVal system As String, ByVal header As String, ByVal unitFile As String, ByVal units As String)

@@ -1972,7 +1972,7 @@ NextData:
             Dim formatData As New List(Of String)
             Select Case Settings.ServerType
 
-                Case ServerTypes.Vnet, ServerTypes.BacNetInterWorksServer, ServerTypes.LocalServer ' LocalServer (bac local): the first branch, its server's address, mask and gateway
+                Case ServerTypes.Vnet, ServerTypes.BacNetInterWorksServer, ServerTypes.LocalServer, ServerTypes.BACnet ' LocalServer (bac local) and BACnet (the BACnet models): the first branch, its server's address, mask and gateway
                     formatData.AddRange( _
                         New String() {IPAddress, SubnetMask, DefaultGateway})
 

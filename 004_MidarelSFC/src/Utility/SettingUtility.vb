@@ -168,7 +168,7 @@ Namespace Utility
                    ServerTypes.Compliant_BACnet_USA, _
                    ServerTypes.Corresponding_BACnet_GC, _
                    ServerTypes.Corresponding_BACnet_SELECT, _
-                   ServerTypes.BacNetInterWorksServer, ServerTypes.LocalServer, ServerTypes.Undefined ' BACnet's models: the objects and priorities its file manager writes
+                   ServerTypes.BacNetInterWorksServer, ServerTypes.LocalServer, ServerTypes.BACnet ' BACnet's models: the objects and priorities its file manager writes
               Dim objCoolHeatStatus As ControlObjectEntity
               ' Creates one entry per member of ControlObjects, in the order Enum.GetValues
               ' returns them, which is sorted by value. A new enum member therefore gets an object
