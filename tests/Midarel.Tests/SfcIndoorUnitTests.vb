@@ -156,11 +156,11 @@ Public Class SfcIndoorUnitTests
     ' address and the units entered with the editor's items and dialogs; the saved file keeps the units and opens with its
     ' local ID -> DEF output after the checks holds the units and values.
     <Theory>
-    <InlineData(Midarel.SystemTypes.MultiLocal, 1, 9, "(?s)\d+,Room0,Cassette 2\.8kW\r\n\d+,Room1,Cassette 2\.8kW\r\n\d+,Room2,Cassette 2\.8kW\r\n.*Out0,Outdoor 10HP\r\nOut1,Outdoor 10HP.*ProjectName=Tower\r\nAddress=192\.168\.10\.20", "")>
-    <InlineData(Midarel.SystemTypes.DualLocal, 1, 9, "(?s)\d+,Room0,Cassette 2\.8kW\r\n\d+,Room1,Cassette 2\.8kW\r\n\d+,Room2,Cassette 2\.8kW\r\n.*Out0,Outdoor 10HP\r\nOut1,Outdoor 10HP", "")>
-    <InlineData(Midarel.SystemTypes.ConventionalLocal, 1, 14, "(?s)\d+,Room0,Cassette 2\.8kW\r\n\d+,Room1,Cassette 2\.8kW\r\n\d+,Room2,Cassette 2\.8kW\r\n.*Out0,Outdoor 10HP\r\nOut1,Outdoor 10HP.*ProjectName=Tower", "")>
-    <InlineData(Midarel.SystemTypes.ConventionalMini, 1, 14, "(?s)\d+,Room0,Cassette 2\.8kW\r\n\d+,Room1,Cassette 2\.8kW\r\n\d+,Room2,Cassette 2\.8kW\r\n.*Out0,Outdoor 10HP\r\nOut1,Outdoor 10HP.*ProjectName=Tower", "")>
-    <InlineData(Midarel.SystemTypes.Web, 1, 0, "(?s)\d+,Room0,Cassette 2\.8kW\r?\n\d+,Room1,Cassette 2\.8kW\r?\n\d+,Room2,Cassette 2\.8kW\r?\n.*Out0,Outdoor 10HP.*ProjectName,Tower\r?\nLevel1,", "")>
+    <InlineData(Midarel.SystemTypes.MultiLocal, 1, 9, "(?s)\d+,Room0,Cassette 2\.8kW,1,1,0\r\n\d+,Room1,Cassette 2\.8kW,1,2,0\r\n\d+,Room2,Cassette 2\.8kW,1,3,0\r\n.*Out0,Outdoor 10HP,1,1\r\nOut1,Outdoor 10HP,1,2.*ProjectName=Tower\r\nAddress=192\.168\.10\.20", "")>
+    <InlineData(Midarel.SystemTypes.DualLocal, 1, 9, "(?s)\d+,Room0,Cassette 2\.8kW,1,1,0\r\n\d+,Room1,Cassette 2\.8kW,1,2,0\r\n\d+,Room2,Cassette 2\.8kW,1,3,0\r\n.*Out0,Outdoor 10HP,1,1\r\nOut1,Outdoor 10HP,1,2", "")>
+    <InlineData(Midarel.SystemTypes.ConventionalLocal, 1, 14, "(?s)\d+,Room0,Cassette 2\.8kW,1,1,0\r\n\d+,Room1,Cassette 2\.8kW,1,2,0\r\n\d+,Room2,Cassette 2\.8kW,1,3,0\r\n.*Out0,Outdoor 10HP,1,1\r\nOut1,Outdoor 10HP,1,2.*ProjectName=Tower", "")>
+    <InlineData(Midarel.SystemTypes.ConventionalMini, 1, 14, "(?s)\d+,Room0,Cassette 2\.8kW,1,1,0\r\n\d+,Room1,Cassette 2\.8kW,1,2,0\r\n\d+,Room2,Cassette 2\.8kW,1,3,0\r\n.*Out0,Outdoor 10HP,1,1\r\nOut1,Outdoor 10HP,1,2.*ProjectName=Tower", "")>
+    <InlineData(Midarel.SystemTypes.Web, 1, 0, "(?s)\d+,Room0,Cassette 2\.8kW,1,1,0\r?\n\d+,Room1,Cassette 2\.8kW,1,2,0\r?\n\d+,Room2,Cassette 2\.8kW,1,3,0\r?\n.*Out0,Outdoor 10HP,1,1.*ProjectName,Tower\r?\nLevel1,", "")>
     <InlineData(Midarel.SystemTypes.BACnet, 1, 1, "(?s)\n1\tRoom0\t.*\n2\tRoom1\t.*\n3\tRoom2\t", "")>
     <InlineData(Midarel.SystemTypes.BACnet, 2, 1, "(?s)\n1\tRoom0\t.*\n2\tRoom1\t.*\n3\tRoom2\t.*address 192\.168\.10\.20", "")>
     <InlineData(Midarel.SystemTypes.BACnet, 4, 1, "(?s)\n1\tRoom0\t.*\n2\tRoom1\t.*\n3\tRoom2\t.*address 192\.168\.10\.20", "")>

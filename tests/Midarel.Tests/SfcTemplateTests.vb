@@ -110,10 +110,10 @@ Public Class SfcTemplateTests
     ' editor with them on their interface, for each Excel manager; with the cells and rows its checker requires filled, DEF output
     ' writes them into the system's unit file.
     <Theory>
-    <InlineData("TSC1", "", "INDOOR.DEF", ",Room A,Cassette 2.8kW|,Room B,Cassette 5.6kW")>
-    <InlineData("TSC1TypeCt", "", "INDOOR.DEF", ",Room A,Cassette 2.8kW|,Room B,Cassette 5.6kW")>
-    <InlineData("CM", "203.0.113.20", "INDOOR.DEF", ",Room A,Cassette 2.8kW|,Room B,Cassette 5.6kW")>
-    <InlineData("Smart", "203.0.113.20", "INDOOR.DEF", ",Room A,Cassette 2.8kW|,Room B,Cassette 5.6kW")>
+    <InlineData("TSC1", "", "INDOOR.DEF", ",Room A,Cassette 2.8kW,1,1,1|,Room B,Cassette 5.6kW,1,1,2")>
+    <InlineData("TSC1TypeCt", "", "INDOOR.DEF", ",Room A,Cassette 2.8kW,1,1,1|,Room B,Cassette 5.6kW,1,1,2")>
+    <InlineData("CM", "203.0.113.20", "INDOOR.DEF", ",Room A,Cassette 2.8kW,1,1,1|,Room B,Cassette 5.6kW,1,1,2")>
+    <InlineData("Smart", "203.0.113.20", "INDOOR.DEF", ",Room A,Cassette 2.8kW,1,1,1|,Room B,Cassette 5.6kW,1,1,2")>
     <InlineData("BacIf", "", "exchange_table.txt", "1" & vbTab & "Room A|2" & vbTab & "Room B")>
     <InlineData("BAC2", "", "exchange_table.txt", "1" & vbTab & "Room A" & vbTab & "1|2" & vbTab & "Room B" & vbTab & "2")>
     <InlineData("MultiRemote", "", "objectlist.ini", "1,0x2001,1,1|2,0x2002,1,1")>
