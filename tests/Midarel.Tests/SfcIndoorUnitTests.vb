@@ -157,16 +157,17 @@ Public Class SfcIndoorUnitTests
     ' address and the units entered with the editor's items and dialogs -> DEF output after the checks holds the units
     ' and values as the new rows show them (no File write picked); the saved file keeps the units and opens with its local ID.
     <Theory>
-    <InlineData(Midarel.SystemTypes.MultiLocal, 1, 9, "(?s)\d+,Room0,Cassette 2\.8kW\r\n\d+,Room1,Cassette 2\.8kW\r\n\d+,Room2,Cassette 2\.8kW\r\n.*Out0,Outdoor 10HP\r\nOut1,Outdoor 10HP.*ProjectName=Tower\r\nAddress=192\.168\.10\.20", "")>
-    <InlineData(Midarel.SystemTypes.DualLocal, 1, 9, "(?s)\d+,Room0,Cassette 2\.8kW\r\n\d+,Room1,Cassette 2\.8kW\r\n\d+,Room2,Cassette 2\.8kW\r\n.*Out0,Outdoor 10HP\r\nOut1,Outdoor 10HP", "")>
-    <InlineData(Midarel.SystemTypes.ConventionalLocal, 1, 14, "(?s)\d+,Room0,Cassette 2\.8kW\r\n\d+,Room1,Cassette 2\.8kW\r\n\d+,Room2,Cassette 2\.8kW\r\n.*Out0,Outdoor 10HP\r\nOut1,Outdoor 10HP.*ProjectName=Tower", "")>
-    <InlineData(Midarel.SystemTypes.ConventionalMini, 1, 14, "(?s)\d+,Room0,Cassette 2\.8kW\r\n\d+,Room1,Cassette 2\.8kW\r\n\d+,Room2,Cassette 2\.8kW\r\n.*Out0,Outdoor 10HP\r\nOut1,Outdoor 10HP.*ProjectName=Tower", "")>
-    <InlineData(Midarel.SystemTypes.Web, 1, 0, "(?s)\d+,Room0,Cassette 2\.8kW\r?\n\d+,Room1,Cassette 2\.8kW\r?\n\d+,Room2,Cassette 2\.8kW\r?\n.*Out0,Outdoor 10HP.*ProjectName,Tower\r?\nLevel1,", "")>
-    <InlineData(Midarel.SystemTypes.BACnet, 1, 1, "(?s)\tRoom0\t.*\tRoom1\t.*\tRoom2\t", "")>
-    <InlineData(Midarel.SystemTypes.BACnet, 4, 1, "(?s)\tRoom0\t.*\tRoom1\t.*\tRoom2\t.*address 192\.168\.10\.20", "")>
+    <InlineData(Midarel.SystemTypes.MultiLocal, 1, 9, "(?s)\d+,Room0,Cassette 2\.8kW,1,1,0\r\n\d+,Room1,Cassette 2\.8kW,1,2,0\r\n\d+,Room2,Cassette 2\.8kW,1,3,0\r\n.*Out0,Outdoor 10HP,1,1\r\nOut1,Outdoor 10HP,1,2.*ProjectName=Tower\r\nAddress=192\.168\.10\.20", "")>
+    <InlineData(Midarel.SystemTypes.DualLocal, 1, 9, "(?s)\d+,Room0,Cassette 2\.8kW,1,1,0\r\n\d+,Room1,Cassette 2\.8kW,1,2,0\r\n\d+,Room2,Cassette 2\.8kW,1,3,0\r\n.*Out0,Outdoor 10HP,1,1\r\nOut1,Outdoor 10HP,1,2", "")>
+    <InlineData(Midarel.SystemTypes.ConventionalLocal, 1, 14, "(?s)\d+,Room0,Cassette 2\.8kW,1,1,0\r\n\d+,Room1,Cassette 2\.8kW,1,2,0\r\n\d+,Room2,Cassette 2\.8kW,1,3,0\r\n.*Out0,Outdoor 10HP,1,1\r\nOut1,Outdoor 10HP,1,2.*ProjectName=Tower", "")>
+    <InlineData(Midarel.SystemTypes.ConventionalMini, 1, 14, "(?s)\d+,Room0,Cassette 2\.8kW,1,1,0\r\n\d+,Room1,Cassette 2\.8kW,1,2,0\r\n\d+,Room2,Cassette 2\.8kW,1,3,0\r\n.*Out0,Outdoor 10HP,1,1\r\nOut1,Outdoor 10HP,1,2.*ProjectName=Tower", "")>
+    <InlineData(Midarel.SystemTypes.Web, 1, 0, "(?s)\d+,Room0,Cassette 2\.8kW,1,1,0\r?\n\d+,Room1,Cassette 2\.8kW,1,2,0\r?\n\d+,Room2,Cassette 2\.8kW,1,3,0\r?\n.*Out0,Outdoor 10HP,1,1.*ProjectName,Tower\r?\nLevel1,", "")>
+    <InlineData(Midarel.SystemTypes.BACnet, 1, 1, "(?s)\n1\tRoom0\t.*\n2\tRoom1\t.*\n3\tRoom2\t", "")>
+    <InlineData(Midarel.SystemTypes.BACnet, 2, 1, "(?s)\n1\tRoom0\t.*\n2\tRoom1\t.*\n3\tRoom2\t.*address 192\.168\.10\.20", "")>
+    <InlineData(Midarel.SystemTypes.BACnet, 4, 1, "(?s)\n1\tRoom0\t.*\n2\tRoom1\t.*\n3\tRoom2\t.*address 192\.168\.10\.20", "")>
     <InlineData(Midarel.SystemTypes.ChillerRemote, 1, 1, "(?s)LocalID=4711.*Address=192\.168\.10\.20/24", "4711")>
     <InlineData(Midarel.SystemTypes.MultiRemote, 1, 1, "(?s)Address=192\.168\.10\.20/24.*,1,1\r?\n.*,1,2\r?\n.*,1,3\r?\n", "4711")>
-    <InlineData(Midarel.SystemTypes.WifiControl, 1, 1, "(?s),Room0\r?\n\d+,Room1\r?\n\d+,Room2\r?\n.*Tower", "")>
+    <InlineData(Midarel.SystemTypes.WifiControl, 1, 1, "(?s)\n1,Room0\r?\n2,Room1\r?\n3,Room2\r?\n.*address 192\.168\.10\.20\r?\nnetmask 255\.255\.255\.0.*Tower", "")>
     Public Sub DefOutputHoldsTheUnitsAddedInTheEditor(ByVal system As Midarel.SystemTypes, ByVal model As Integer, ByVal serverRow As Integer, ByVal written As String, ByVal localId As String)
         Dim folder As String = MidarelITDeviceTests.NewFolder()
         Dim file As String = Path.Combine(folder, "units.set")
