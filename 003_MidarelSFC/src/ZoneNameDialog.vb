@@ -30,13 +30,13 @@ Public Class ZoneNameDialog
     End Property
 
     ''' <summary>
-    ''' Only a user close is cancelled and turned into a hide. Other close reasons, such as
-    ''' application exit, still close the form. Me.Close() from the Close menu also counts as a user
-    ''' close, so it hides too.
+    ''' Only a user close of the window shown modelessly is cancelled and turned into a hide. Other
+    ''' close reasons, such as application exit, still close the form. Shown modally (ShowDialog), the
+    ''' close goes through: it ends ShowDialog and keeps the form for the next showing.
     ''' </summary>
     Private Sub ZoneNameDialog_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Try
-            If e.CloseReason = CloseReason.UserClosing Then
+            If e.CloseReason = CloseReason.UserClosing AndAlso Not Me.Modal Then
                 e.Cancel = True
                 Me.Hide()
             End If
