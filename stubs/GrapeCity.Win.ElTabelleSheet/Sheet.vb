@@ -502,6 +502,8 @@ Public Class Sheet
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
     Public Property ActivePosition As Position
         Get
+            ' The cell the grid shows as current (its first cell once rows are shown) is the active one until another is made so.
+            If _active.IsEmpty AndAlso _grid.CurrentCell IsNot Nothing Then _active = New Position(_grid.CurrentCell.ColumnIndex, _grid.CurrentCell.RowIndex)
             If _active.IsEmpty OrElse _active.Row >= _rows.Count OrElse _active.Column >= _columns.Count Then Return Position.Empty
             Return _active
         End Get
