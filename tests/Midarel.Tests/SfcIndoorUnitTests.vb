@@ -17,6 +17,7 @@ Public Class SfcIndoorUnitTests
 
         Private WithEvents _answer As New Timer With {.Interval = 50}
         Private _boxes As Integer
+        Private _count As String
 
         ''' <summary>Message boxes are answered with OK and counted, the model dialogs with their first model (the indoor one: its first model type).</summary>
         Private Sub Answer(ByVal sender As Object, ByVal e As EventArgs) Handles _answer.Tick
@@ -28,6 +29,9 @@ Public Class SfcIndoorUnitTests
                     Part(Of FlowLayoutPanel)(box, "pnlIndoorUnit").Controls.OfType(Of RadioButton)().First(Function(radio) radio.Enabled).Checked = True
                     Part(Of Button)(box, "btnOK").PerformClick()
                 ElseIf TypeOf box Is OutdoorModelSelectDialog Then
+                    Part(Of Button)(box, "btnOK").PerformClick()
+                ElseIf TypeOf box Is UnitCopyDialog Then
+                    Part(Of NumericUpDown)(box, "nudUnitCount").Text = _count
                     Part(Of Button)(box, "btnOK").PerformClick()
                 End If
             Next
@@ -134,6 +138,22 @@ Public Class SfcIndoorUnitTests
             If Not Part(Of Sheet)(window, "shtSystem").Rows(SystemSettingRows.MaximumIndoor).Hidden Then Type("shtSystem", 0, SystemSettingRows.MaximumIndoor, "3")
         End Sub
 
+        ''' <summary>
+        ''' The Indoor tab shown, its first row current and no cell clicked: 下へ, then マルチコピー with the count typed in
+        ''' its dialog and OK, the maximum indoor count raised to the units; returns the message boxes shown meanwhile.
+        ''' </summary>
+        Public Function DownAndMultiCopy(ByVal count As String) As Integer
+            Dim window = MidarelSFCTests.Driver.Editor()
+            Dim boxes As Integer = _boxes
+            Part(Of TabControl)(window, "tabSetting").SelectedTab = Part(Of TabPage)(window, "IndoorTabPage")
+            Application.DoEvents()
+            Handle("OperationIndoorDownToolStripMenuItem", Nothing)
+            _count = count
+            Handle("OperationIndoorMultiCopyToolStripMenuItem", Nothing)
+            Type("shtSystem", 0, SystemSettingRows.MaximumIndoor, CStr(Part(Of Sheet)(window, "shtIndoor").MaxRows))
+            Return _boxes - boxes
+        End Function
+
     End Class
 
     ''' <summary>A new file of the model through File > New, then use in the program's domain.</summary>
@@ -179,6 +199,26 @@ Public Class SfcIndoorUnitTests
                         Assert.Matches(written, String.Join(vbLf, program.OutputDef(folder).Split(","c).Select(Function(name) IO.File.ReadAllText(Path.Combine(folder, name)))))
                     End Sub)
         Assert.Equal(3, Text.RegularExpressions.Regex.Matches(IO.File.ReadAllText(file), "<UnitName>Room\d</UnitName>").Count)
+        Directory.Delete(folder, True)
+    End Sub
+
+    ' A file of three units opened again, the Indoor tab shown with no cell clicked (issue 37): 下へ moves the first unit
+    ' below the second, マルチコピー with a typed count of 2 copies the moved unit twice (names counted on from Room0),
+    ' without a message; DEF output holds the copies after the three.
+    <Fact>
+    Public Sub DownAndMultiCopyWorkOnTheRowShownCurrent()
+        Dim folder As String = MidarelITDeviceTests.NewFolder()
+        Dim file As String = Path.Combine(folder, "units.set")
+        WithNewFile(Midarel.SystemTypes.MultiLocal, 1,
+                    Sub(program)
+                        program.Fill(9)
+                        program.AddUnits()
+                        program.SaveAndClose(file)
+                        program.Reopen(file, SystemSettingRows.LocalID)
+                        Assert.Equal(0, program.DownAndMultiCopy("2"))
+                        program.OutputDef(folder)
+                        Assert.Matches("^1,Room0,.*\r\n2,Room1,.*\r\n3,Room2,.*\r\n4,Room1,.*\r\n5,Room2,", IO.File.ReadAllText(Path.Combine(folder, "INDOOR.DEF")))
+                    End Sub)
         Directory.Delete(folder, True)
     End Sub
 

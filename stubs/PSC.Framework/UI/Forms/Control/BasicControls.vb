@@ -207,6 +207,20 @@ Namespace UI.Forms.Control
         ''' <summary>Regular expression one typed character must match ("[0-9]"); empty = any.</summary>
         Public Property PossiblePattern As String = String.Empty
 
+        Public Sub New()
+            ' Mono docks the text box over the spin buttons, where its right-aligned text is hidden: in front, it fills what they leave.
+            Controls.OfType(Of TextBox)().First().BringToFront()
+        End Sub
+
+        ''' <summary>
+        ''' Mono leaves ChangingText set when the text shown is already the value's, so the next typed text was not taken
+        ''' as the user's edit and Value stayed the old one; cleared here, as the framework's box does once its text is set.
+        ''' </summary>
+        Protected Overrides Sub UpdateEditText()
+            MyBase.UpdateEditText()
+            ChangingText = False
+        End Sub
+
         Protected Overrides Sub OnKeyPress(e As KeyPressEventArgs)
             If Not Char.IsControl(e.KeyChar) AndAlso Not String.IsNullOrEmpty(PossiblePattern) _
                     AndAlso Not Regex.IsMatch(e.KeyChar.ToString(), PossiblePattern) Then
