@@ -938,11 +938,12 @@ Public Class TenantSettingDialog
     Private Sub UpdateDemandList()
 
         'コンボボックスの更新と選択。
-        With Me.cmbDemandList.BindingContext(Me.EditSettings.DemandCollection.Demands)
-            ' Suspending and then resuming binding makes the combo read the list again after items
-            ' are added, removed or renamed.
+        With DirectCast(Me.cmbDemandList.BindingContext(Me.EditSettings.DemandCollection.Demands), CurrencyManager)
+            ' Refresh makes the combo read the list again after items are added, removed or renamed
+            ' (suspending and then resuming binding alone does not under Mono).
             .SuspendBinding()
             .ResumeBinding()
+            .Refresh()
         End With
     End Sub
 #End Region

@@ -23,7 +23,7 @@ Namespace Entity
 
         Public Property No As Integer
         Public Property Name As String = String.Empty
-        Public Property TallyClassification As Integer
+        Public Property TallyClassification As Integer = 1
     End Class
 
     ''' <summary>
