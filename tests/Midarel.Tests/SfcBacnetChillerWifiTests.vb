@@ -156,6 +156,26 @@ Public Class SfcBacnetChillerWifiTests
         Directory.Delete(folder, True)
     End Sub
 
+    ' ControlCommunication > object / priority on a BACnet interface file (issue 37): AI_06's COV turned off in the object
+    ' sheet and the thermostat controller's priority set to 3 reach DEF output's control_object.xml.
+    <Fact>
+    Public Sub BACnetObjectAndPriorityEditsReachDefOutput()
+        Dim folder As String = MidarelITDeviceTests.NewFolder()
+        SfcIndoorUnitTests.WithNewFile(Midarel.SystemTypes.BACnet, 1,
+                    Sub(program)
+                        program.Fill(1)
+                        program.AddUnits()
+                        program.Type("ControlObjectSheet", 4, 3, "Disabled")
+                        program.Type("ControlPrioritySheet", 1, 1, "3")
+                        program.OutputDef(folder)
+                    End Sub)
+        Dim written As String = File.ReadAllText(Path.Combine(folder, "control_object.xml"))
+        Assert.Contains("<object name=""AI_05"" cov=""14"" />", written)
+        Assert.Contains("<object name=""AI_06"" cov=""15"" />", written)
+        Assert.Contains("<priority name=""ThermostatController"" value=""3"" />", written)
+        Directory.Delete(folder, True)
+    End Sub
+
     ' BACnet upload: the DEF files go to /data/setting on the controller stand-in (Data/Script.xml, mapping
     ' "upload_bacnet"); a file the mapping does not name stays behind.
     <Fact>

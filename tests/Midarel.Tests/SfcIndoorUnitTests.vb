@@ -18,8 +18,13 @@ Public Class SfcIndoorUnitTests
         Private WithEvents _answer As New Timer With {.Interval = 50}
         Private _boxes As Integer
         Private _count As String
+        Private _tenants As Queue(Of String)
 
-        ''' <summary>Message boxes are answered with OK and counted, the model dialogs with their first model (the indoor one: its first model type).</summary>
+        ''' <summary>
+        ''' Message boxes are answered with OK and counted, the model dialogs with their first model (the indoor one: its first
+        ''' model type), the copy dialog with the count typed, the tenant name dialog with the next tenant; the tenant dialog's
+        ''' work is posted, so that this timer answers the dialogs it opens.
+        ''' </summary>
         Private Sub Answer(ByVal sender As Object, ByVal e As EventArgs) Handles _answer.Tick
             For Each box As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible).ToList()
                 If box.GetType().Name = "MessageBoxForm" Then
@@ -33,8 +38,37 @@ Public Class SfcIndoorUnitTests
                 ElseIf TypeOf box Is UnitCopyDialog Then
                     Part(Of NumericUpDown)(box, "nudUnitCount").Text = _count
                     Part(Of Button)(box, "btnOK").PerformClick()
+                ElseIf TypeOf box Is DemandNameSettingDialog Then
+                    Part(Of TextBox)(box, "DemandNameTextBox").Text = _tenants.Dequeue()
+                    Part(Of Button)(box, "OkActionButton").PerformClick()
+                ElseIf TypeOf box Is TenantSettingDialog AndAlso _tenants IsNot Nothing AndAlso box.Tag Is Nothing Then
+                    box.Tag = _tenants
+                    box.BeginInvoke(New Action(Sub() AssignLastTenant(box)))
                 End If
             Next
+        End Sub
+
+        ''' <summary>
+        ''' In the tenant dialog: the tenants added with Tree > 新規追加, the last one (selected) given to the first zone below
+        ''' the root by a click on its label, then File > 保存 and 閉じる.
+        ''' </summary>
+        Private Sub AssignLastTenant(ByVal dialog As Form)
+            For Each name As String In _tenants.ToList()
+                Part(Of ToolStripMenuItem)(dialog, "TreeAppendToolStripMenuItem").PerformClick()
+            Next
+            Dim tree As TreeView = Part(Of TreeView)(dialog, "ZoneTreeView")
+            tree.Nodes(0).Expand()
+            Dim zone As TreeNode = tree.Nodes(0).Nodes(0)
+            dialog.GetType().GetMethod("ZoneTreeView_NodeMouseClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(dialog,
+                {tree, New TreeNodeMouseClickEventArgs(zone, MouseButtons.Left, 1, zone.Bounds.X + 1, zone.Bounds.Y + zone.Bounds.Height \ 2)})
+            Part(Of ToolStripMenuItem)(dialog, "FileSaveToolStripMenuItem").PerformClick()
+            Part(Of ToolStripMenuItem)(dialog, "FileExitToolStripMenuItem").PerformClick()
+        End Sub
+
+        ''' <summary>Operation > 請求先別空調機振り分け with the tenants added and the last one given to the first zone.</summary>
+        Public Sub AssignTenants(ByVal ParamArray names As String())
+            _tenants = New Queue(Of String)(names)
+            Handle("OperationFilteringToolStripMenuItem", Nothing)
         End Sub
 
         ''' <summary>Clicks the window's menu item (e Nothing; it must be enabled, as for a user) or calls its handler of a sheet event or toolbar button.</summary>
@@ -199,6 +233,26 @@ Public Class SfcIndoorUnitTests
                         Assert.Matches(written, String.Join(vbLf, program.OutputDef(folder).Split(","c).Select(Function(name) IO.File.ReadAllText(Path.Combine(folder, name)))))
                     End Sub)
         Assert.Equal(3, Text.RegularExpressions.Regex.Matches(IO.File.ReadAllText(file), "<UnitName>Room\d</UnitName>").Count)
+        Directory.Delete(folder, True)
+    End Sub
+
+    ' Web: two tenants added in the tenant dialog are listed at once, the second given to the zone of the three units
+    ' (issue 37); saved and opened again, DEF output's OWNER.CSV lists the tenants and OWNER_INDOOR.CSV the units with it.
+    <Fact>
+    Public Sub TenantAssignmentReachesDefOutput()
+        Dim folder As String = MidarelITDeviceTests.NewFolder()
+        Dim file As String = Path.Combine(folder, "units.set")
+        WithNewFile(Midarel.SystemTypes.Web, 1,
+                    Sub(program)
+                        program.Fill(0)
+                        program.AddUnits()
+                        program.AssignTenants("Alpha", "Beta")
+                        program.SaveAndClose(file)
+                        program.Reopen(file, SystemSettingRows.LocalID)
+                        program.OutputDef(folder)
+                    End Sub)
+        Assert.Equal("1,Alpha" & vbCrLf & "2,Beta" & vbCrLf, IO.File.ReadAllText(Path.Combine(folder, "OWNER.CSV")))
+        Assert.Matches("^1,2\r\n2,2\r\n3,2\r\n$", IO.File.ReadAllText(Path.Combine(folder, "OWNER_INDOOR.CSV")))
         Directory.Delete(folder, True)
     End Sub
 
