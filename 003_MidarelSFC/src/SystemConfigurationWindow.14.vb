@@ -274,6 +274,10 @@ Partial Public Class SystemConfigurationWindow
         Me.ChangeControlCommunicationSheets()
         ' Set before ChangeControlIndoorSheets, and not reset anywhere in Startup.
         Me._isChangeControlIndoor = True
+        ' Each ControlIndoor sheet's kind (Demand to General, 1 to 6, in the order of ControlIndoorSheets), which ControlIndoorSheets reads from its Tag.
+        For index As Integer = 0 To Me.ControlIndoorSheets.Length - 1
+            Me.ControlIndoorSheets(index).Tag = CType(index + 1, ControlSheetTypes)
+        Next
         Me.ChangeControlIndoorSheets()
 
         Me._treeDialog = New ZoneNameDialog()

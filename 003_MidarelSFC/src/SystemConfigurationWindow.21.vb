@@ -52,13 +52,13 @@ Partial Public Class SystemConfigurationWindow
         ' System types not listed here, such as BACnetCompliant and VRF_only, get only the
         ' common channel updates above.
         Select Case Me.Settings.SystemType
-            Case SystemTypes.TouchScreen, SystemTypes.TouchScreen_Old
+            Case SystemTypes.TouchScreen, SystemTypes.TouchScreen_Old, SystemTypes.MultiLocal, SystemTypes.DualLocal
                 Me.ChangeChannelItemTouchScreen()
                 Exit Select
-            Case SystemTypes.Compliant, SystemTypes.CompliantK1, SystemTypes.CompliantK2, SystemTypes.CompliantK3
+            Case SystemTypes.Compliant, SystemTypes.CompliantK1, SystemTypes.CompliantK2, SystemTypes.CompliantK3, SystemTypes.ConventionalLocal, SystemTypes.ConventionalMini, SystemTypes.ConventionalMonoBlock, SystemTypes.ConventionalLyt
                 Me.ChangeChannelItemCompliant()
                 Exit Select
-            Case SystemTypes.WebBased
+            Case SystemTypes.WebBased, SystemTypes.Web
                 Me.ChangeChannelItemWebBased()
                 Exit Select
             Case SystemTypes.BACnet

@@ -13,7 +13,7 @@ Partial Public Class SystemConfigurationWindow
         ' from _selectedGatawayNo.
         cmbServer.Items.Clear()
         Select Case Settings.SystemType
-            Case Midarel.SystemTypes.Intelligent, Midarel.SystemTypes.Controller
+            Case Midarel.SystemTypes.Intelligent, Midarel.SystemTypes.Controller, Midarel.SystemTypes.MultiLocal, Midarel.SystemTypes.DualLocal
                 If Settings.CountryType = CountryTypes.Japan AndAlso Settings.SystemType = SystemTypes.Intelligent Then
                     '' コンボボックスにGW名をセット
                     For i As Integer = 0 To Settings.SystemSetting.GatewayCount - 1
@@ -33,7 +33,7 @@ Partial Public Class SystemConfigurationWindow
             Case Midarel.SystemTypes.CompliantSmall, _
                 Midarel.SystemTypes.CompliantMiddle, _
                 Midarel.SystemTypes.CompliantLarge, _
-                Midarel.SystemTypes.CompliantMaster
+                Midarel.SystemTypes.CompliantMaster, Midarel.SystemTypes.ConventionalLocal, Midarel.SystemTypes.ConventionalMini, Midarel.SystemTypes.ConventionalMonoBlock, Midarel.SystemTypes.ConventionalLyt
                 ' Compliant systems have a single server, so the selector is fixed on it and the
                 ' stored gateway is reset to 0.
                 cmbServer.Items.Add(MessageManager.GetMessage(255))
@@ -44,7 +44,7 @@ Partial Public Class SystemConfigurationWindow
                 ' 伝送の場合には、接続台数の表示を行わない
                 ServerFlowLayoutPanel.Visible = False
 
-            Case Midarel.SystemTypes.WebBased
+            Case Midarel.SystemTypes.WebBased, Midarel.SystemTypes.Web
                 If Settings.SystemSetting.IntegrationServer <> Midarel.Permissions.Enable Then
                     cmbServer.Items.Add(Settings.WebServerSetting.MasterName)
                     _selectedGatawayNo = 0
@@ -321,7 +321,7 @@ Partial Public Class SystemConfigurationWindow
         Dim serversetting As Midarel.Entity.ServerSetting = Nothing
         Dim isZoneController As Boolean
         Select Case Settings.SystemType
-            Case Midarel.SystemTypes.Intelligent, Midarel.SystemTypes.Controller
+            Case Midarel.SystemTypes.Intelligent, Midarel.SystemTypes.Controller, Midarel.SystemTypes.MultiLocal, Midarel.SystemTypes.DualLocal
                 If Settings.CountryType = CountryTypes.Japan AndAlso Settings.SystemType = SystemTypes.Intelligent Then
                     serversetting = Settings.IntelligentServerSettings(cmbServer.SelectedIndex)
                 Else
@@ -333,7 +333,7 @@ Partial Public Class SystemConfigurationWindow
             Case Midarel.SystemTypes.CompliantSmall, _
                 Midarel.SystemTypes.CompliantMiddle, _
                 Midarel.SystemTypes.CompliantLarge, _
-                Midarel.SystemTypes.CompliantMaster
+                Midarel.SystemTypes.CompliantMaster, Midarel.SystemTypes.ConventionalLocal, Midarel.SystemTypes.ConventionalMini, Midarel.SystemTypes.ConventionalMonoBlock, Midarel.SystemTypes.ConventionalLyt
                 serversetting = Settings.CompliantSetting
 
             ' Only this branch uses the computed gateway index. The other types read one fixed
@@ -373,7 +373,7 @@ Partial Public Class SystemConfigurationWindow
              Midarel.SystemTypes.CompliantSmall
                 serversettingList.Add(Settings.CompliantSetting)
 
-            Case Midarel.SystemTypes.WebBased
+            Case Midarel.SystemTypes.WebBased, Midarel.SystemTypes.Web
                 If Settings.SystemSetting.IntegrationServer = Permissions.Disable Then
                     serversettingList.Add(Settings.WebServerSetting)
                 Else
@@ -544,7 +544,7 @@ Partial Public Class SystemConfigurationWindow
 
             ' US systems and Controller systems take their inputs from ControllerSetting; all
             ' others take them from each gateway's server setting.
-            If Settings.CountryType = CountryTypes.US OrElse Settings.SystemType = SystemTypes.Controller Then
+            If Settings.CountryType = CountryTypes.US OrElse Settings.SystemType = SystemTypes.Controller OrElse Settings.SystemType = SystemTypes.MultiLocal OrElse Settings.SystemType = SystemTypes.DualLocal Then
                 ' ビルトインコントローラ
                 For n = 0 To Settings.ControllerSetting.DigitalIOCount - 1
                     For o = 0 To Settings.ControllerSetting.DigitalIOInterface(n).Channels.Length - 1

@@ -225,11 +225,11 @@ Partial Public Class SystemConfigurationWindow
                 Else
                     server = Me.Settings.IntelligentServerSettings(Me._selectedGatawayNo)
                 End If
-            Case SystemTypes.SystemH
+            Case SystemTypes.SystemH, SystemTypes.MultiLocal, SystemTypes.DualLocal ' MultiLocal, DualLocal: the controller's pulses, which their file manager writes
                 server = Me.Settings.ControllerSetting
-            Case SystemTypes.ME, SystemTypes.MEBACnet, SystemTypes.ME_J, SystemTypes.MEBACnet_J
+            Case SystemTypes.ME, SystemTypes.MEBACnet, SystemTypes.ME_J, SystemTypes.MEBACnet_J, SystemTypes.ConventionalLocal, SystemTypes.ConventionalMini, SystemTypes.ConventionalMonoBlock, SystemTypes.ConventionalLyt
                 server = Me.Settings.CompliantSetting
-            Case SystemTypes.H_LINK
+            Case SystemTypes.H_LINK, SystemTypes.Web ' Web: the selected server's pulses, which its file manager writes
                 server = Me.Settings.ServerSettings(Me._selectedGatawayNo)
         End Select
 

@@ -480,57 +480,64 @@ Public Enum TemperatureUnits
     Automatic
 End Enum
 
+''' <summary>
+''' The function of an I/O channel. The code names one function differently from file to file (the
+''' sheets, the file managers, the control links): those names share one value, as the same
+''' SourceType keyword, sheet column or control link kind ties them (door lock, fire alarm, power
+''' meter, demand, the failure line tscfailt, the link kinds, no function). The other values stay as
+''' they were, since the sheet layouts store them.
+''' </summary>
 Public Enum IOFunctions
-    FaultSignalOutput
-    RemoteCtrlOrStatusMonitoring
-    OnOffPulse
-    PulseOut
-    Status
-    Alarm
-    DemandControl
-    Pulse
-    DigitalInput
-    Demand
-    ElectricPowerMeter
-    AutoLockInput
-    FireAlarmInput
-    FireAlarm
-    ElectricEnergy
-    DoorLock
-    PowerMeter
-    None
-    Unuse
-    Echo
-    Pluse
-    Door
-    Fire
-    FilterTerm
-    PulseMeter
-    DemandNo
-    Null
-    DemandOutput
-    ElectricalBreakdown
-    MonitoringPanel
-    PrivatePowerGeneration
-    Passage
-    PowerOutage
-    Security
-    General
-    PowerMeterChannel
-    ControlDemand
-    ElectricLock
-    Lock
-    Alrm
-    Pls
-    DIO
-    [Nothing]
-    IndoorPowerMeter
-    FaultInputOutput
-    NewControlSwitch
-    NotUsed
-    NotifyALM
-    RemoteControl
-    Reserve
+    FaultSignalOutput = 0
+    RemoteCtrlOrStatusMonitoring = 1
+    OnOffPulse = 2
+    PulseOut = 3
+    Status = 4
+    Alarm = FilterTerm
+    DemandControl = Demand
+    Pulse = PowerMeter
+    DigitalInput = 8
+    Demand = 9
+    ElectricPowerMeter = PowerMeter
+    AutoLockInput = ElectricLock
+    FireAlarmInput = FireAlarm
+    FireAlarm = 13
+    ElectricEnergy = PowerMeter
+    DoorLock = ElectricLock
+    PowerMeter = 16
+    None = 17
+    Unuse = 18
+    Echo = 19
+    Pluse = PowerMeter
+    Door = ElectricLock
+    Fire = FireAlarm
+    FilterTerm = 23
+    PulseMeter = PowerMeter
+    DemandNo = Demand
+    Null = None
+    DemandOutput = Demand
+    ElectricalBreakdown = PowerOutage
+    MonitoringPanel = Security
+    PrivatePowerGeneration = 30
+    Passage = General
+    PowerOutage = 32
+    Security = 33
+    General = 34
+    PowerMeterChannel = 35
+    ControlDemand = Demand
+    ElectricLock = 37
+    Lock = ElectricLock
+    Alrm = FireAlarm
+    Pls = PowerMeter
+    DIO = 41
+    [Nothing] = 42
+    IndoorPowerMeter = PowerMeter
+    FaultInputOutput = 44
+    NewControlSwitch = 45
+    NotUsed = 46
+    NotifyALM = 47
+    RemoteControl = 48
+    Reserve = 49
 End Enum
 
 Public Enum EnergyMonitorings
@@ -542,13 +549,14 @@ End Enum
 
 ''' <summary>
 ''' Whether a function may be used. The code names "enabled" Enable, Enieble, Available, Granted
-''' and Writeable, and "disabled" Disable and Denied: those names share one value. The other
+''' and Writeable, and "disabled" Disable, Denied, Inaccessible and Forbidden (the indoor and outdoor
+''' sheets' name for a disabled integration server): those names share one value. The other
 ''' values stay as they were, since the sheet layouts store them.
 ''' </summary>
 Public Enum Permissions
     OFF = 0
-    Inaccessible = 1
-    Forbidden = 2
+    Inaccessible = Disable
+    Forbidden = Disable
     Enieble = Enable
     Gatway = 4
     Web = 5
@@ -611,31 +619,37 @@ Public Enum SettingModeType
     Manual
 End Enum
 
+''' <summary>
+''' The kind of interface in a channel's unique number (Settings.GetInterfaceUniqueNo). The sheets,
+''' the checks, the imports and the file managers name one kind differently: the digital I/O boards
+''' of a server, the controller's built-in I/O, the I/O kits and the pulse boards each share one
+''' value, so that a unit's stored channel number names the same channel everywhere.
+''' </summary>
 Public Enum IFFunctions
-    Dio
-    DigitalIoInterface
-    IOKitIoInterface
-    ControllerIoInterface
-    ControllerPulseInterface
-    DigitalIO
-    PulseInput
-    PulseInterface
-    ContactInputFunction
-    BuiltInContactInput
-    PluseCount
-    Controller
-    IOKit
-    IODevice
-    Pulse
-    Relay
-    TouchScreen
-    Indoor
-    IoGroup
-    DigitaalIO
-    Build_InIO
-    Ext_dedicatedIO
-    Pulse3Intput
-    Power
+    Dio = DigitalIO
+    DigitalIoInterface = Build_InIO
+    IOKitIoInterface = 2
+    ControllerIoInterface = DigitalIO
+    ControllerPulseInterface = PulseInterface
+    DigitalIO = 5
+    PulseInput = PulseInterface
+    PulseInterface = 7
+    ContactInputFunction = DigitalIO
+    BuiltInContactInput = Build_InIO
+    PluseCount = PulseInterface
+    Controller = Build_InIO
+    IOKit = IOKitIoInterface
+    IODevice = DigitalIO
+    Pulse = PulseInterface
+    Relay = 15
+    TouchScreen = Build_InIO
+    Indoor = IOKitIoInterface
+    IoGroup = DigitalIO
+    DigitaalIO = DigitalIO
+    Build_InIO = 20
+    Ext_dedicatedIO = IOKitIoInterface
+    Pulse3Intput = PulseInterface
+    Power = PulseInterface
 End Enum
 
 Public Enum FormatAreas
@@ -757,12 +771,16 @@ Public Enum IOKitChannelCountTypes
     HAVE_NO_DI
 End Enum
 
+''' <summary>
+''' The input of a control link setting of a unit: a contact channel (Contact, Digital, IO) or a
+''' control link (Link, ControlLink); the names of one input share one value.
+''' </summary>
 Public Enum ControlInputTypes
-    Contact
-    Digital
-    Link
-    ControlLink
-    IO
+    Contact = 0
+    Digital = Contact
+    Link = 2
+    ControlLink = Link
+    IO = Contact
 End Enum
 
 Public Enum SignalLogics

@@ -72,7 +72,7 @@ Namespace Sheets
                     Case SystemTypes.TouchScreen, SystemTypes.TouchScreen4point0, SystemTypes.MultiLocal, SystemTypes.DualLocal
                         Call ChangeRelayHiddenTouchScreen()
                     Case SystemTypes.CompliantLocal, SystemTypes.CompliantMultiRemote, SystemTypes.CompliantOutdoorRemote,
-                        SystemTypes.Compliant485Steel
+                        SystemTypes.Compliant485Steel, SystemTypes.ConventionalLocal, SystemTypes.ConventionalMini, SystemTypes.ConventionalMonoBlock, SystemTypes.ConventionalLyt
                         Call ChangeRelayHiddenCompliant()
                     Case SystemTypes.WebBased, SystemTypes.Web
                         Call ChangeRelayHiddenWebBased()
@@ -131,7 +131,7 @@ Namespace Sheets
                     Case SystemTypes.TouchScreen, SystemTypes.TouchScreen4point0, SystemTypes.MultiLocal, SystemTypes.DualLocal
                         Call NumberingAddressDataTouchScreen()
                     Case SystemTypes.CompliantMultiRemote, SystemTypes.CompliantOutdoorRemote,
-                             SystemTypes.CompliantLocal, SystemTypes.Compliant485Steel
+                             SystemTypes.CompliantLocal, SystemTypes.Compliant485Steel, SystemTypes.ConventionalLocal, SystemTypes.ConventionalMini, SystemTypes.ConventionalMonoBlock, SystemTypes.ConventionalLyt
                         Call NumberingAddressDataCompliant()
                     Case SystemTypes.WebBased, SystemTypes.Web
                         Call NumberingAddressDataWebBased()

@@ -200,7 +200,8 @@ Namespace Sheets
                 Case ControlSheetTypes.Demand
                     sheetType = IOFunctions.DemandOutput
                 Case ControlSheetTypes.FireAlarm
-                    sheetType = IOFunctions.Alarm
+                    ' The fire alarm links store FireAlarm; Alarm is the failure line (tscfailt) of the file managers.
+                    sheetType = IOFunctions.FireAlarm
                 Case ControlSheetTypes.PowerOutage
                     sheetType = IOFunctions.ElectricalBreakdown
                 Case ControlSheetTypes.Security

@@ -99,16 +99,16 @@ Namespace Sheets
 				' 54 up belong to different sources depending on selectedIndex.
 				Select Case Settings.SystemType
 
-					Case Midarel.SystemTypes.Professional, Midarel.SystemTypes.Standard
+					Case Midarel.SystemTypes.Professional, Midarel.SystemTypes.Standard, Midarel.SystemTypes.MultiLocal, Midarel.SystemTypes.DualLocal
 						Me.ChangeInterfaceHiddenTouchScreen(selectedIndex)
 
 					Case Midarel.SystemTypes.CompliantFirstClass,
 							 Midarel.SystemTypes.CompliantStandardType,
 							 Midarel.SystemTypes.CompliantProfessionalNB,
-							 Midarel.SystemTypes.CompliantProfessionalMultiUnit
+							 Midarel.SystemTypes.CompliantProfessionalMultiUnit, Midarel.SystemTypes.ConventionalLocal, Midarel.SystemTypes.ConventionalMini, Midarel.SystemTypes.ConventionalMonoBlock, Midarel.SystemTypes.ConventionalLyt
 						Me.ChangeInterfaceHiddenCompliant()
 
-					Case Midarel.SystemTypes.WebBased
+					Case Midarel.SystemTypes.WebBased, Midarel.SystemTypes.Web
 						Me.ChangeInterfaceHiddenWebBased(selectedIndex)
 
 					Case Midarel.SystemTypes.BacNet
@@ -214,7 +214,7 @@ Namespace Sheets
 
 				End If
 
-				If Settings.SystemType = SystemTypes.Standard Then
+				If Settings.SystemType = SystemTypes.Standard OrElse Settings.SystemType = SystemTypes.MultiLocal OrElse Settings.SystemType = SystemTypes.DualLocal Then ' MultiLocal, DualLocal: Standard's branch (the controller's digital I/O, which their file manager writes)
 
 					' 仅标准型控制器具有数字I/O
 
@@ -370,16 +370,16 @@ Namespace Sheets
 
 				Select Case Settings.SystemType
 
-					Case Midarel.SystemTypes.Professional, Midarel.SystemTypes.Standard
+					Case Midarel.SystemTypes.Professional, Midarel.SystemTypes.Standard, Midarel.SystemTypes.MultiLocal, Midarel.SystemTypes.DualLocal
 						Me.SetHeaderTouchScreen(selectedIndex)
 
 					Case Midarel.SystemTypes.CompliantFirstClass,
 							 Midarel.SystemTypes.CompliantStandardType,
 							 Midarel.SystemTypes.CompliantProfessionalNB,
-							 Midarel.SystemTypes.CompliantProfessionalMultiUnit
+							 Midarel.SystemTypes.CompliantProfessionalMultiUnit, Midarel.SystemTypes.ConventionalLocal, Midarel.SystemTypes.ConventionalMini, Midarel.SystemTypes.ConventionalMonoBlock, Midarel.SystemTypes.ConventionalLyt
 						Me.SetHeaderCompliant()
 
-					Case Midarel.SystemTypes.WebBased
+					Case Midarel.SystemTypes.WebBased, Midarel.SystemTypes.Web
 						Me.SetHeaderWebBased(selectedIndex)
 
 					Case Midarel.SystemTypes.BacNet
@@ -484,7 +484,7 @@ Namespace Sheets
 
 				Next
 
-				If Settings.SystemType = SystemTypes.Standard Then	' 仅标准型控制器具有数字I/O
+				If Settings.SystemType = SystemTypes.Standard OrElse Settings.SystemType = SystemTypes.MultiLocal OrElse Settings.SystemType = SystemTypes.DualLocal Then	' 仅标准型控制器具有数字I/O (MultiLocal, DualLocal: the controller's digital I/O, which their file manager writes)
 
 					For zz As Integer = 0 To Settings.ControllerSetting.DigitalIOCount - 1
 
@@ -603,16 +603,16 @@ Namespace Sheets
 			' SetValue must run afterwards for the names to show.
 			Select Case Settings.SystemType
 
-				Case Midarel.SystemTypes.Professional, Midarel.SystemTypes.Standard
+				Case Midarel.SystemTypes.Professional, Midarel.SystemTypes.Standard, Midarel.SystemTypes.MultiLocal, Midarel.SystemTypes.DualLocal
 					Me.SetNameTouchScreen()
 
 				Case Midarel.SystemTypes.CompliantFirstClass,
 						 Midarel.SystemTypes.CompliantStandardType,
 						 Midarel.SystemTypes.CompliantProfessionalNB,
-						 Midarel.SystemTypes.CompliantProfessionalMultiUnit
+						 Midarel.SystemTypes.CompliantProfessionalMultiUnit, Midarel.SystemTypes.ConventionalLocal, Midarel.SystemTypes.ConventionalMini, Midarel.SystemTypes.ConventionalMonoBlock, Midarel.SystemTypes.ConventionalLyt
 					Me.SetNameCompliant()
 
-				Case Midarel.SystemTypes.WebBased
+				Case Midarel.SystemTypes.WebBased, Midarel.SystemTypes.Web
 					Me.SetNameWebBased()
 
 				Case Midarel.SystemTypes.BacNet
@@ -702,7 +702,7 @@ Namespace Sheets
 
 				End If
 
-				If Settings.SystemType = SystemTypes.Standard Then
+				If Settings.SystemType = SystemTypes.Standard OrElse Settings.SystemType = SystemTypes.MultiLocal OrElse Settings.SystemType = SystemTypes.DualLocal Then ' MultiLocal, DualLocal: Standard's branch (the controller's digital I/O, which their file manager writes)
 
 					' 仅标准型控制器具有数字I/O
 
@@ -835,16 +835,16 @@ Namespace Sheets
 
 				Select Case Settings.SystemType
 
-					Case Midarel.SystemTypes.Professional, Midarel.SystemTypes.Standard
+					Case Midarel.SystemTypes.Professional, Midarel.SystemTypes.Standard, Midarel.SystemTypes.MultiLocal, Midarel.SystemTypes.DualLocal
 						Me.SetValueTouchScreen(selectedIndex)
 
 					Case Midarel.SystemTypes.CompliantFirstClass,
 							 Midarel.SystemTypes.CompliantStandardType,
 							 Midarel.SystemTypes.CompliantProfessionalNB,
-							 Midarel.SystemTypes.CompliantProfessionalMultiUnit
+							 Midarel.SystemTypes.CompliantProfessionalMultiUnit, Midarel.SystemTypes.ConventionalLocal, Midarel.SystemTypes.ConventionalMini, Midarel.SystemTypes.ConventionalMonoBlock, Midarel.SystemTypes.ConventionalLyt
 						Me.SetValueCompliant()
 
-					Case Midarel.SystemTypes.WebBased
+					Case Midarel.SystemTypes.WebBased, Midarel.SystemTypes.Web
 						Me.SetValueWebBased(selectedIndex)
 
 					Case Midarel.SystemTypes.BacNet
@@ -964,7 +964,7 @@ Namespace Sheets
 
 				Next
 
-				If Settings.SystemType = SystemTypes.Standard Then
+				If Settings.SystemType = SystemTypes.Standard OrElse Settings.SystemType = SystemTypes.MultiLocal OrElse Settings.SystemType = SystemTypes.DualLocal Then ' MultiLocal, DualLocal: Standard's branch (the controller's digital I/O, which their file manager writes)
 
 					' 仅标准型控制器具有数字I/O
 
@@ -1287,14 +1287,14 @@ Namespace Sheets
 							' in EU only the controller is searched.
 							servers.AddRange(Settings.IntelligentServerSettings)
 						End If
-					Case Midarel.SystemTypes.Standard
+					Case Midarel.SystemTypes.Standard, Midarel.SystemTypes.MultiLocal, Midarel.SystemTypes.DualLocal
 						servers.Add(Settings.ControllerSetting)
 					Case Midarel.SystemTypes.CompliantFirstClass,
 							 Midarel.SystemTypes.CompliantStandardType,
 							 Midarel.SystemTypes.CompliantProfessionalNB,
-							 Midarel.SystemTypes.CompliantProfessionalMultiUnit
+							 Midarel.SystemTypes.CompliantProfessionalMultiUnit, Midarel.SystemTypes.ConventionalLocal, Midarel.SystemTypes.ConventionalMini, Midarel.SystemTypes.ConventionalMonoBlock, Midarel.SystemTypes.ConventionalLyt
 						servers.Add(Settings.CompliantSetting)
-					Case Midarel.SystemTypes.WebBased
+					Case Midarel.SystemTypes.WebBased, Midarel.SystemTypes.Web
 						' With the integration server disabled, only the web server is searched;
 						' otherwise only the gateway servers.
 						If Settings.SystemSetting.IntegrationServer = Permissions.Disable Then

@@ -1039,9 +1039,9 @@ Namespace Sheets
                     If Me.Settings.CountryType <> CountryTypes.JPN Then
                         servers.AddRange(Me.Settings.IntelligentServerSettings)
                     End If
-                Case SystemTypes.Controller
+                Case SystemTypes.Controller, SystemTypes.MultiLocal, SystemTypes.DualLocal
                     servers.Add(Me.Settings.ControllerSetting)
-                Case SystemTypes.CompliantModel, SystemTypes.SmartWeb, SystemTypes.KNX, SystemTypes.P1P2
+                Case SystemTypes.CompliantModel, SystemTypes.SmartWeb, SystemTypes.KNX, SystemTypes.P1P2, SystemTypes.ConventionalLocal, SystemTypes.ConventionalMini, SystemTypes.ConventionalMonoBlock, SystemTypes.ConventionalLyt
                     servers.Add(Me.Settings.CompliantSetting)
                 Case SystemTypes.Web
                     If Me.Settings.SystemSetting.IntegrationServer = Permissions.Inaccessible Then
@@ -1153,9 +1153,9 @@ Namespace Sheets
                     If Me.Settings.CountryType <> CountryTypes.JPN Then
                         servers.AddRange(Me.Settings.IntelligentServerSettings)
                     End If
-                Case SystemTypes.Controller
+                Case SystemTypes.Controller, SystemTypes.MultiLocal, SystemTypes.DualLocal
                     servers.Add(Me.Settings.ControllerSetting)
-                Case SystemTypes.CompliantModel, SystemTypes.SmartWeb, SystemTypes.KNX, SystemTypes.P1P2
+                Case SystemTypes.CompliantModel, SystemTypes.SmartWeb, SystemTypes.KNX, SystemTypes.P1P2, SystemTypes.ConventionalLocal, SystemTypes.ConventionalMini, SystemTypes.ConventionalMonoBlock, SystemTypes.ConventionalLyt
                     servers.Add(Me.Settings.CompliantSetting)
                 Case SystemTypes.Web
                     If Me.Settings.SystemSetting.IntegrationServer = Permissions.Inaccessible Then
@@ -1311,9 +1311,9 @@ Namespace Sheets
                     If Me.Settings.CountryType <> CountryTypes.JPN Then
                         servers.AddRange(Me.Settings.IntelligentServerSettings)
                     End If
-                Case SystemTypes.Controller
+                Case SystemTypes.Controller, SystemTypes.MultiLocal, SystemTypes.DualLocal
                     servers.Add(Me.Settings.ControllerSetting)
-                Case SystemTypes.CompliantModel, SystemTypes.SmartWeb, SystemTypes.KNX, SystemTypes.P1P2
+                Case SystemTypes.CompliantModel, SystemTypes.SmartWeb, SystemTypes.KNX, SystemTypes.P1P2, SystemTypes.ConventionalLocal, SystemTypes.ConventionalMini, SystemTypes.ConventionalMonoBlock, SystemTypes.ConventionalLyt
                     servers.Add(Me.Settings.CompliantSetting)
                 Case SystemTypes.Web
                     If Me.Settings.SystemSetting.IntegrationServer = Permissions.Inaccessible Then

@@ -1751,7 +1751,7 @@ Namespace Sheets
                 Case SystemTypes.CSC, SystemTypes.MultiLocal, SystemTypes.DualLocal ' MultiLocal, DualLocal: CSC's branch (the controller, which their file manager writes)
                     servers.Add(Settings.ControllerSetting)
 
-                Case SystemTypes.CSM, SystemTypes.CSML, SystemTypes.Simple, SystemTypes.Simplel
+                Case SystemTypes.CSM, SystemTypes.CSML, SystemTypes.Simple, SystemTypes.Simplel, SystemTypes.ConventionalLocal, SystemTypes.ConventionalMini, SystemTypes.ConventionalMonoBlock, SystemTypes.ConventionalLyt
                     servers.Add(Settings.CompliantSetting)
 
                 Case SystemTypes.WEB

@@ -137,11 +137,11 @@ Namespace Sheets
                 ' Touch10 case, leaves all rows hidden.
                 Me.HiddenAll()
                 Select Case Settings.SystemType
-                    Case SystemTypes.SmartWebBMS
+                    Case SystemTypes.SmartWebBMS, SystemTypes.Web
                         Me.ChangeInterfaceHiddenWebBased(selectedIndex)
-                    Case SystemTypes.Touch10, SystemTypes.Touch15
+                    Case SystemTypes.Touch10, SystemTypes.Touch15, SystemTypes.MultiLocal, SystemTypes.DualLocal
                         Me.ChangeInterfaceHiddenTouchScreen(selectedIndex)
-                    Case SystemTypes.C_WHS, SystemTypes.C_WMS, SystemTypes.C_WLS, SystemTypes.C_WGS
+                    Case SystemTypes.C_WHS, SystemTypes.C_WMS, SystemTypes.C_WLS, SystemTypes.C_WGS, SystemTypes.ConventionalLocal, SystemTypes.ConventionalMini, SystemTypes.ConventionalMonoBlock, SystemTypes.ConventionalLyt
                         Me.ChangeInterfaceHiddenCompliant()
                 End Select
             Finally
@@ -154,11 +154,11 @@ Namespace Sheets
                 Me.BeginOperation()
 
                 Select Case Settings.SystemType
-                    Case SystemTypes.SmartWebBMS
+                    Case SystemTypes.SmartWebBMS, SystemTypes.Web
                         Me.SetHeaderWebBased(selectedIndex)
-                    Case SystemTypes.Touch10, SystemTypes.Touch15
+                    Case SystemTypes.Touch10, SystemTypes.Touch15, SystemTypes.MultiLocal, SystemTypes.DualLocal
                         Me.SetHeaderTouchScreen(selectedIndex)
-                    Case SystemTypes.C_WHS, SystemTypes.C_WMS, SystemTypes.C_WLS, SystemTypes.C_WGS
+                    Case SystemTypes.C_WHS, SystemTypes.C_WMS, SystemTypes.C_WLS, SystemTypes.C_WGS, SystemTypes.ConventionalLocal, SystemTypes.ConventionalMini, SystemTypes.ConventionalMonoBlock, SystemTypes.ConventionalLyt
                         Me.SetHeaderCompliant()
                 End Select
             Finally
@@ -172,11 +172,11 @@ Namespace Sheets
         ''' </summary>
         Public Sub SetName()
             Select Case Settings.SystemType
-                Case SystemTypes.SmartWebBMS
+                Case SystemTypes.SmartWebBMS, SystemTypes.Web
                     Me.SetNameWebBased()
-                Case SystemTypes.Touch10, SystemTypes.Touch15
+                Case SystemTypes.Touch10, SystemTypes.Touch15, SystemTypes.MultiLocal, SystemTypes.DualLocal
                     Me.SetNameTouchScreen()
-                Case SystemTypes.C_WHS, SystemTypes.C_WMS, SystemTypes.C_WLS, SystemTypes.C_WGS
+                Case SystemTypes.C_WHS, SystemTypes.C_WMS, SystemTypes.C_WLS, SystemTypes.C_WGS, SystemTypes.ConventionalLocal, SystemTypes.ConventionalMini, SystemTypes.ConventionalMonoBlock, SystemTypes.ConventionalLyt
                     Me.SetNameCompliant()
             End Select
         End Sub
@@ -192,11 +192,11 @@ Namespace Sheets
                 Me.BeginOperation()
 
                 Select Case Settings.SystemType
-                    Case SystemTypes.SmartWebBMS
+                    Case SystemTypes.SmartWebBMS, SystemTypes.Web
                         Me.SetValueWebBased(selectedIndex)
-                    Case SystemTypes.Touch10, SystemTypes.Touch15
+                    Case SystemTypes.Touch10, SystemTypes.Touch15, SystemTypes.MultiLocal, SystemTypes.DualLocal
                         Me.SetValueTouchScreen(selectedIndex)
-                    Case SystemTypes.C_WHS, SystemTypes.C_WMS, SystemTypes.C_WLS, SystemTypes.C_WGS
+                    Case SystemTypes.C_WHS, SystemTypes.C_WMS, SystemTypes.C_WLS, SystemTypes.C_WGS, SystemTypes.ConventionalLocal, SystemTypes.ConventionalMini, SystemTypes.ConventionalMonoBlock, SystemTypes.ConventionalLyt
                         Me.SetValueCompliant()
                 End Select
             Finally

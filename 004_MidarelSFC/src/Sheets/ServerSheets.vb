@@ -497,11 +497,12 @@ Namespace Sheets
                 Me.sheets.Rows(i).Hidden = hidden
             Next
 
-            ' The base list hides 0, 1, 7, 8 and 9. Outside Japan column 6 is added, and for
-            ' the BACnet interface (InterWorks) server column 5 is added.
+            ' The base list hides 0, 1, 7, 8 and 9. For a country outside Japan column 6 is added (a
+            ' model that gives no country keeps it), and for the BACnet interface (InterWorks) server
+            ' column 5 is added.
             Me.SetHiddenColumns(BACnetHiddenCols)
             'Ver.2.1.0.1 BN-04
-            If Me.Settings.CountryType <> CountryTypes.Japan Then
+            If Me.Settings.CountryType <> CountryTypes.Japan AndAlso Me.Settings.CountryType <> CountryTypes.Unknown Then
                 Me.SetHiddenColumns(BACnetHiddenColsAddForNoneJapan)
             End If
             'Ver.2.6.1.0 add

@@ -20,7 +20,6 @@ Namespace Entity
             Me.SystemType = systemType
             Me.ControllerSetting = New ServerSetting(0, systemType)
             Me.CompliantSetting = New ServerSetting(0, systemType)
-            Me.WebServerSetting = New WebServerSetting(0, systemType)
             Me.BACnetServerSetting = New BACnetServerSetting(0, systemType)
             Me.ControllerBuildInSetting = New ControllerBuildInSetting(systemType)
             Me.LevelSetting = New LevelSetting(systemType = SystemTypes.Web)
@@ -70,13 +69,27 @@ Namespace Entity
 
         Public Property IntelligentServerSettings As New ServerSettingCollection
 
-        Public Property GatawayServerSettings As New GatawayServerSettingCollection
+        ''' <summary>The gateways: the servers after server 0 (rows 1 to 8 of the server sheet).</summary>
+        <XmlIgnore()>
+        Public ReadOnly Property GatawayServerSettings As ServerSettingCollection
+            Get
+                Dim gateways As New ServerSettingCollection
+                gateways.AddRange(Me.ServerSettings.Skip(1))
+                Return gateways
+            End Get
+        End Property
 
         Public Property ControllerSetting As New ServerSetting
 
         Public Property CompliantSetting As New ServerSetting
 
-        Public Property WebServerSetting As New WebServerSetting
+        ''' <summary>The web server: server 0, the first row of the server sheet.</summary>
+        <XmlIgnore()>
+        Public ReadOnly Property WebServerSetting As ServerSetting
+            Get
+                Return Me.ServerSettings.FirstOrDefault()
+            End Get
+        End Property
 
         Public Property BACnetServerSetting As New BACnetServerSetting
 
@@ -130,11 +143,27 @@ Namespace Entity
 
         ''' <summary>
         ''' All channels with their unique numbers: the servers' digital I/O and pulse interfaces,
-        ''' the controller's built-in I/O and pulse, then the I/O kits.
+        ''' the controller's built-in I/O (one number per board, as the sheets give it) and pulse, then
+        ''' the I/O kits. A Web system numbers the channels of its web server, or of its gateways,
+        ''' (server * 4 + interface) * 8 + channel + 1, as its sheets do.
         ''' </summary>
         Private Iterator Function GetAllChannels() As IEnumerable(Of KeyValuePair(Of Integer, Channel))
+            If Me.SystemType = SystemTypes.Web Then
+                Dim webServers As New List(Of ServerSetting)(If(Me.SystemSetting.IntegrationServer = Permissions.Disable, Me.ServerSettings.Take(1), Me.GatawayServerSettings))
+                For s As Integer = 0 To webServers.Count - 1
+                    For Each interfaces As RelayInterface() In {webServers(s).DigitalIOInterface, webServers(s).PulseInterface}
+                        For i As Integer = 0 To interfaces.Length - 1
+                            For c As Integer = 0 To interfaces(i).Channels.Length - 1
+                                Yield New KeyValuePair(Of Integer, Channel)((s * 4 + i) * 8 + c + 1, interfaces(i).Channels(c))
+                            Next
+                        Next
+                    Next
+                Next
+                Return
+            End If
             Dim servers As New List(Of ServerSetting)
             If Me.ControllerSetting IsNot Nothing Then servers.Add(Me.ControllerSetting)
+            If Me.CompliantSetting IsNot Nothing Then servers.Add(Me.CompliantSetting)
             servers.AddRange(Me.ServerSettings)
             For Each server As ServerSetting In servers
                 For Each item In EnumerateChannels(server.No, server.DigitalIOInterface, IFFunctions.DigitalIO)
@@ -145,8 +174,10 @@ Namespace Entity
                 Next
             Next
             If Me.ControllerBuildInSetting IsNot Nothing Then
-                For Each item In EnumerateChannels(0, Me.ControllerBuildInSetting.IOInterface, IFFunctions.ControllerIoInterface)
-                    Yield item
+                For Each relay As RelayInterface In Me.ControllerBuildInSetting.IOInterface
+                    For Each builtIn As Channel In relay.Channels
+                        Yield New KeyValuePair(Of Integer, Channel)(Me.GetInterfaceUniqueNo(0, 0, relay.InterfaceNo - 1, IFFunctions.Build_InIO), builtIn)
+                    Next
                 Next
                 For Each item In EnumerateChannels(0, Me.ControllerBuildInSetting.PulseInterface, IFFunctions.ControllerPulseInterface)
                     Yield item
