@@ -159,6 +159,10 @@ Partial Public Class SystemConfigurationWindow
         interfaces.SetValue()
         ' The interface rows of the system type are shown from the start, as a server edit does.
         Me.ChangeInterfaceVisible()
+        ' The Interface Setting tab's server combo is filled from the start, as a system edit does, and the selected server's
+        ' channels go into its rows (a type whose combo lists no server, BACnet, keeps server 1).
+        Me.SetServerCombobox()
+        digital.SetValue(Me._selectedGatawayNo)
 
         Me.ChangeServerItem()
 

@@ -485,7 +485,8 @@ End Enum
 ''' sheets, the file managers, the control links): those names share one value, as the same
 ''' SourceType keyword, sheet column or control link kind ties them (door lock, fire alarm, power
 ''' meter, demand, the failure line tscfailt, the link kinds, no function). The other values stay as
-''' they were, since the sheet layouts store them.
+''' they were, since the sheet layouts store them; the names that join another follow, so that a
+''' saved file names each value by its first name.
 ''' </summary>
 Public Enum IOFunctions
     FaultSignalOutput = 0
@@ -493,51 +494,51 @@ Public Enum IOFunctions
     OnOffPulse = 2
     PulseOut = 3
     Status = 4
-    Alarm = FilterTerm
-    DemandControl = Demand
-    Pulse = PowerMeter
     DigitalInput = 8
     Demand = 9
-    ElectricPowerMeter = PowerMeter
-    AutoLockInput = ElectricLock
-    FireAlarmInput = FireAlarm
     FireAlarm = 13
-    ElectricEnergy = PowerMeter
-    DoorLock = ElectricLock
     PowerMeter = 16
     None = 17
     Unuse = 18
     Echo = 19
-    Pluse = PowerMeter
-    Door = ElectricLock
-    Fire = FireAlarm
     FilterTerm = 23
-    PulseMeter = PowerMeter
-    DemandNo = Demand
-    Null = None
-    DemandOutput = Demand
-    ElectricalBreakdown = PowerOutage
-    MonitoringPanel = Security
     PrivatePowerGeneration = 30
-    Passage = General
     PowerOutage = 32
     Security = 33
     General = 34
     PowerMeterChannel = 35
-    ControlDemand = Demand
     ElectricLock = 37
-    Lock = ElectricLock
-    Alrm = FireAlarm
-    Pls = PowerMeter
     DIO = 41
-    [Nothing] = 42
-    IndoorPowerMeter = PowerMeter
     FaultInputOutput = 44
     NewControlSwitch = 45
     NotUsed = 46
     NotifyALM = 47
     RemoteControl = 48
     Reserve = 49
+    Alarm = FilterTerm
+    DemandControl = Demand
+    Pulse = PowerMeter
+    ElectricPowerMeter = PowerMeter
+    AutoLockInput = ElectricLock
+    FireAlarmInput = FireAlarm
+    ElectricEnergy = PowerMeter
+    DoorLock = ElectricLock
+    Pluse = PowerMeter
+    Door = ElectricLock
+    Fire = FireAlarm
+    PulseMeter = PowerMeter
+    DemandNo = Demand
+    Null = None
+    DemandOutput = Demand
+    ElectricalBreakdown = PowerOutage
+    MonitoringPanel = Security
+    Passage = General
+    ControlDemand = Demand
+    Lock = ElectricLock
+    Alrm = FireAlarm
+    Pls = PowerMeter
+    IndoorPowerMeter = PowerMeter
+    [Nothing] = None
 End Enum
 
 Public Enum EnergyMonitorings

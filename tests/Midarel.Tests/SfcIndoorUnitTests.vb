@@ -134,6 +134,63 @@ Public Class SfcIndoorUnitTests
             If Not Part(Of Sheet)(window, "shtSystem").Rows(SystemSettingRows.MaximumIndoor).Hidden Then Type("shtSystem", 0, SystemSettingRows.MaximumIndoor, "3")
         End Sub
 
+        ''' <summary>Brings the tab page and the pages holding it to the front, as a user's clicks on their tabs do.</summary>
+        Private Shared Sub ShowTab(ByVal pageName As String)
+            Dim window = MidarelSFCTests.Driver.Editor()
+            Dim pages As New Stack(Of TabPage)({Part(Of TabPage)(window, pageName)})
+            While pages.Peek().Parent.Parent IsNot window
+                pages.Push(CType(pages.Peek().Parent.Parent, TabPage))
+            End While
+            For Each page In pages
+                CType(page.Parent, TabControl).SelectedTab = page
+            Next
+            Application.DoEvents()
+        End Sub
+
+        ''' <summary>
+        ''' The server row's Digital I/O 2 and Pulse 1 (where shown), the Interface Setting tab opened: door lock on the input
+        ''' row, fire alarm on the next, a power meter with its constant on the first pulse channel (where shown); then the first
+        ''' unit's door lock, fire alarm and power meter cells set to the channel each offers (where enabled).
+        ''' </summary>
+        Public Sub LinkChannels(ByVal serverRow As Integer, ByVal inputRow As Integer, ByVal inputFunction As String, ByVal otherInputRow As Integer)
+            Dim window = MidarelSFCTests.Driver.Editor()
+            TypeWhereShown("shtServerSetting", ServerSettingColumns.DigitalIOCount, serverRow, "2")
+            TypeWhereShown("shtServerSetting", ServerSettingColumns.PulseCount, serverRow, "1")
+            ShowTab("InterfaceSettingTabPage")
+            Type("shtInterfaceSettingDio", 0, inputRow, inputFunction)
+            Type("shtInterfaceSettingDio", 0, otherInputRow, "Fire alarm")
+            If Not Part(Of Sheet)(window, "shtInterfaceSettingPulse").Rows(0).Hidden Then
+                Type("shtInterfaceSettingPulse", 0, 0, "Power meter")
+                Type("shtInterfaceSettingPulse", 1, 0, "0.5")
+            End If
+            Dim indoor As Sheet = Part(Of Sheet)(window, "shtIndoor")
+            For Each column In {IndoorSettingColumns.DoorLockChannel, IndoorSettingColumns.FireAlarmChannel, IndoorSettingColumns.PowerMeterChannel}
+                If Not indoor(column, 0).Enabled Then Continue For
+                Dim offered = CType(indoor(column, 0).Editor, Editors.SuperiorComboEditor).Items.Cast(Of Editors.ComboItem)().Last()
+                Type("shtIndoor", column, 0, offered.Content.ToString())
+            Next
+        End Sub
+
+        ''' <summary>
+        ''' ControlCommunication > link: a fire alarm and a power outage link added (server 1, signals 1 and 2); then on the
+        ''' ControlIndoor tabs of their kinds the first unit linked to each with the setup button.
+        ''' </summary>
+        Public Sub LinkControlSignals()
+            Dim links As Sheet = Part(Of Sheet)(MidarelSFCTests.Driver.Editor(), "ControlLinkSheet")
+            For Each link In {"Fire alarm", "Power outage"}
+                Click("ControlLinkAddButton")
+                Dim row As Integer = links.MaxRows - 1
+                For Each cell In {"1=1", "2=" & (row + 1), "6=" & link, "7=" & link}
+                    Type("ControlLinkSheet", CInt(cell.Split("="c)(0)), row, cell.Split("="c)(1))
+                Next
+            Next
+            For Each kind In {"FireAlarm", "PowerOutage"}
+                ShowTab("Control" & kind & "TabPage")
+                Part(Of Sheet)(MidarelSFCTests.Driver.Editor(), "Control" & kind & "Sheet").ActivePosition = New Position(5, 0)
+                Click("ControlSetupActionButton")
+            Next
+        End Sub
+
     End Class
 
     ''' <summary>A new file of the model through File > New, then use in the program's domain.</summary>
@@ -156,11 +213,11 @@ Public Class SfcIndoorUnitTests
     ' address and the units entered with the editor's items and dialogs; the saved file keeps the units and opens with its
     ' local ID -> DEF output after the checks holds the units and values.
     <Theory>
-    <InlineData(Midarel.SystemTypes.MultiLocal, 1, 9, "(?s)\d+,Room0,Cassette 2\.8kW\r\n\d+,Room1,Cassette 2\.8kW\r\n\d+,Room2,Cassette 2\.8kW\r\n.*Out0,Outdoor 10HP\r\nOut1,Outdoor 10HP.*ProjectName=Tower\r\nAddress=192\.168\.10\.20", "")>
-    <InlineData(Midarel.SystemTypes.DualLocal, 1, 9, "(?s)\d+,Room0,Cassette 2\.8kW\r\n\d+,Room1,Cassette 2\.8kW\r\n\d+,Room2,Cassette 2\.8kW\r\n.*Out0,Outdoor 10HP\r\nOut1,Outdoor 10HP", "")>
-    <InlineData(Midarel.SystemTypes.ConventionalLocal, 1, 14, "(?s)\d+,Room0,Cassette 2\.8kW\r\n\d+,Room1,Cassette 2\.8kW\r\n\d+,Room2,Cassette 2\.8kW\r\n.*Out0,Outdoor 10HP\r\nOut1,Outdoor 10HP.*ProjectName=Tower", "")>
-    <InlineData(Midarel.SystemTypes.ConventionalMini, 1, 14, "(?s)\d+,Room0,Cassette 2\.8kW\r\n\d+,Room1,Cassette 2\.8kW\r\n\d+,Room2,Cassette 2\.8kW\r\n.*Out0,Outdoor 10HP\r\nOut1,Outdoor 10HP.*ProjectName=Tower", "")>
-    <InlineData(Midarel.SystemTypes.Web, 1, 0, "(?s)\d+,Room0,Cassette 2\.8kW\r?\n\d+,Room1,Cassette 2\.8kW\r?\n\d+,Room2,Cassette 2\.8kW\r?\n.*Out0,Outdoor 10HP.*ProjectName,Tower\r?\nLevel1,", "")>
+    <InlineData(Midarel.SystemTypes.MultiLocal, 1, 9, "(?s)\d+,Room0,Cassette 2\.8kW,0,0,0\r\n\d+,Room1,Cassette 2\.8kW,0,0,0\r\n\d+,Room2,Cassette 2\.8kW,0,0,0\r\n.*Out0,Outdoor 10HP,0\r\nOut1,Outdoor 10HP.*ProjectName=Tower\r\nAddress=192\.168\.10\.20", "")>
+    <InlineData(Midarel.SystemTypes.DualLocal, 1, 9, "(?s)\d+,Room0,Cassette 2\.8kW,0,0,0\r\n\d+,Room1,Cassette 2\.8kW,0,0,0\r\n\d+,Room2,Cassette 2\.8kW,0,0,0\r\n.*Out0,Outdoor 10HP,0\r\nOut1,Outdoor 10HP", "")>
+    <InlineData(Midarel.SystemTypes.ConventionalLocal, 1, 14, "(?s)\d+,Room0,Cassette 2\.8kW,0,0,0\r\n\d+,Room1,Cassette 2\.8kW,0,0,0\r\n\d+,Room2,Cassette 2\.8kW,0,0,0\r\n.*Out0,Outdoor 10HP,0\r\nOut1,Outdoor 10HP.*ProjectName=Tower", "")>
+    <InlineData(Midarel.SystemTypes.ConventionalMini, 1, 14, "(?s)\d+,Room0,Cassette 2\.8kW,0,0,0\r\n\d+,Room1,Cassette 2\.8kW,0,0,0\r\n\d+,Room2,Cassette 2\.8kW,0,0,0\r\n.*Out0,Outdoor 10HP,0\r\nOut1,Outdoor 10HP.*ProjectName=Tower", "")>
+    <InlineData(Midarel.SystemTypes.Web, 1, 0, "(?s)\d+,Room0,Cassette 2\.8kW,0,0,0\r?\n\d+,Room1,Cassette 2\.8kW,0,0,0\r?\n\d+,Room2,Cassette 2\.8kW,0,0,0\r?\n.*Out0,Outdoor 10HP.*ProjectName,Tower\r?\nLevel1,", "")>
     <InlineData(Midarel.SystemTypes.BACnet, 1, 1, "(?s)\tRoom0\t.*\tRoom1\t.*\tRoom2\t", "")>
     <InlineData(Midarel.SystemTypes.BACnet, 4, 1, "(?s)\tRoom0\t.*\tRoom1\t.*\tRoom2\t.*address 192\.168\.10\.20", "")>
     <InlineData(Midarel.SystemTypes.ChillerRemote, 1, 1, "(?s)LocalID=4711.*Address=192\.168\.10\.20/24", "4711")>
@@ -180,6 +237,50 @@ Public Class SfcIndoorUnitTests
                     End Sub)
         Assert.Equal(3, Text.RegularExpressions.Regex.Matches(IO.File.ReadAllText(file), "<UnitName>Room\d</UnitName>").Count)
         Directory.Delete(folder, True)
+    End Sub
+
+    ' A new file of each family: the server row's Digital I/O 2 and Pulse 1, door lock and fire alarm on an input of each
+    ' box, a power meter on the first pulse channel, the first unit's cells set to them; saved and opened -> the interface
+    ' files hold the channels and the unit file the unit's channels.
+    <Theory>
+    <InlineData(Midarel.SystemTypes.MultiLocal, 9, 54, 78, "(?s)INDOOR\.DEF:\n1,Room0,Cassette 2\.8kW,1,1,1\r\n.*INTERFACE_FIRE\.DEF:\n1,110,0\r?\n.*INTERFACE_LOCK\.DEF:\n1,110,0\r?\n.*INTERFACE_POWER\.DEF:\n1,WHE-1-1_1,0\.5\r?\n")>
+    <InlineData(Midarel.SystemTypes.ConventionalLocal, 14, 0, 12, "(?s)INDOOR\.DEF:\n1,Room0,Cassette 2\.8kW,1,1,1\r\n.*INTERFACE_FIRE\.DEF:\n1,112,1\r?\n.*INTERFACE_LOCK\.DEF:\n1,111,1\r?\n.*INTERFACE_POWER\.DEF:\n1,111,1\r?\n.*SETTING\.DEF:.*Contacts\r\nContact 1\r\n")>
+    <InlineData(Midarel.SystemTypes.Web, 0, 0, 12, "(?s)INDOOR\.CSV:\n1,Room0,Cassette 2\.8kW,1,1,1\r\n.*INTERFACE_DIO_INPUT\.CSV:\n1,1,1,DIO-1-1_IN-1\r\n2,2,1,DIO-1-2_IN-1\r\n\n.*INTERFACE_PULSE\.CSV:\n1,1,1,WHE-1-1_1,0\.5\r\n\n")>
+    Public Sub ChannelsGivenAFunctionAndTheirUnitsReachDefOutput(ByVal system As Midarel.SystemTypes, ByVal serverRow As Integer, ByVal inputRow As Integer, ByVal otherInputRow As Integer, ByVal written As String)
+        Dim folder As String = MidarelITDeviceTests.NewFolder()
+        Dim file As String = Path.Combine(MidarelITDeviceTests.NewFolder(), "channels.set")
+        WithNewFile(system, 1,
+                    Sub(program)
+                        program.Fill(serverRow)
+                        program.AddUnits()
+                        program.LinkChannels(serverRow, inputRow, "Electric lock", otherInputRow)
+                        program.SaveAndClose(file)
+                        program.Reopen(file, 0)
+                        Assert.Matches(written, String.Join(vbLf, program.OutputDef(folder).Split(","c).Select(Function(name) name & ":" & vbLf & IO.File.ReadAllText(Path.Combine(folder, name)))))
+                    End Sub)
+        Directory.Delete(folder, True)
+        Directory.Delete(Path.GetDirectoryName(file), True)
+    End Sub
+
+    ' BACnet interface: a fire alarm and a power outage link, the first unit linked to each on the ControlIndoor tabs; saved
+    ' and opened -> the unit keeps both links and control_link.xml holds the two links.
+    <Fact>
+    Public Sub UnitLinkedToControlSignalsReachesTheOutput()
+        Dim folder As String = MidarelITDeviceTests.NewFolder()
+        Dim file As String = Path.Combine(MidarelITDeviceTests.NewFolder(), "links.set")
+        WithNewFile(Midarel.SystemTypes.BACnet, 1,
+                    Sub(program)
+                        program.Fill(1)
+                        program.AddUnits()
+                        program.LinkControlSignals()
+                        program.SaveAndClose(file)
+                        program.Reopen(file, 0)
+                        program.OutputDef(folder)
+                    End Sub)
+        Assert.Matches("(?s)<UnitName>Room0</UnitName>.*<FireAlarm>\s*<ControlInputEntity>\s*<InputType>Link</InputType>\s*<Level>1</Level>.*<LinkNo>1</LinkNo>.*<PowerOutage>\s*<ControlInputEntity>\s*<InputType>Link</InputType>\s*<Level>1</Level>.*<LinkNo>2</LinkNo>.*<UnitName>Room1</UnitName>", IO.File.ReadAllText(file))
+        Assert.Matches("(?s)function=""FireAlarm"" server=""1"" signal=""1"".*function=""PowerOutage"" server=""1"" signal=""2""", IO.File.ReadAllText(Path.Combine(folder, "control_link.xml")))
+        Directory.Delete(folder, True)
+        Directory.Delete(Path.GetDirectoryName(file), True)
     End Sub
 
 End Class

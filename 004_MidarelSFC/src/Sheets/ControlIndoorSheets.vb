@@ -223,7 +223,7 @@ Namespace Sheets
             Select Case Settings.SystemType
                 ' This system type takes its IO from the second server entry. All other types use
                 ' the first.
-                Case SystemTypes.SmartFacilityⅡDsp
+                Case SystemTypes.SmartFacilityⅡDsp, SystemTypes.BACnet ' BACnet: its gateway's contact inputs, which its file manager writes
                     server = Settings.ServerSettings(1)
                 Case Else
                     server = Settings.ServerSettings(0)

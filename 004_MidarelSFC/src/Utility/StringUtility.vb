@@ -421,9 +421,10 @@ Namespace Utility
         Public Shared Function GetMatchEnum(ByVal targetName As String, ByVal targetTypes As Type) As Object
 
             '指定されたEnumの数だけ回る
-            For Each eachEnum As Integer In [Enum].GetValues(targetTypes)
-                If targetName.Equals([Enum].GetName(targetTypes, eachEnum), StringComparison.InvariantCultureIgnoreCase) = True Then
-                    Return [Enum].ToObject(targetTypes, eachEnum)
+            ' Every name is compared, so each of the names that share one value matches it.
+            For Each eachName As String In [Enum].GetNames(targetTypes)
+                If targetName.Equals(eachName, StringComparison.InvariantCultureIgnoreCase) = True Then
+                    Return [Enum].Parse(targetTypes, eachName)
                 End If
             Next
 

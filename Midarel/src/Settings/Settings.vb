@@ -69,12 +69,12 @@ Namespace Entity
 
         Public Property IntelligentServerSettings As New ServerSettingCollection
 
-        ''' <summary>The gateways: the servers after server 0 (rows 1 to 8 of the server sheet).</summary>
+        ''' <summary>The gateways in use: servers 1 to the gateway count (rows 1 to 8 of the server sheet).</summary>
         <XmlIgnore()>
         Public ReadOnly Property GatawayServerSettings As ServerSettingCollection
             Get
                 Dim gateways As New ServerSettingCollection
-                gateways.AddRange(Me.ServerSettings.Skip(1))
+                gateways.AddRange(Me.ServerSettings.Skip(1).Take(Me.SystemSetting.GatewayCount))
                 Return gateways
             End Get
         End Property
