@@ -172,15 +172,16 @@ Public Class SfcIndoorUnitTests
         End Sub
 
         ''' <summary>
-        ''' ControlCommunication > link: a fire alarm and a power outage link added (server 1, signals 1 and 2); then on the
-        ''' ControlIndoor tabs of their kinds the first unit linked to each with the setup button.
+        ''' ControlCommunication > link: a fire alarm and a power outage link added (server 1, signals 1 and 2) and a second
+        ''' fire alarm link (server 2, signal 3), so that the fire alarm tab has two columns; then on the ControlIndoor tabs of
+        ''' their kinds the first unit linked to the first column with the setup button.
         ''' </summary>
         Public Sub LinkControlSignals()
             Dim links As Sheet = Part(Of Sheet)(MidarelSFCTests.Driver.Editor(), "ControlLinkSheet")
-            For Each link In {"Fire alarm", "Power outage"}
+            For Each link In {"Fire alarm", "Power outage", "Fire alarm"}
                 Click("ControlLinkAddButton")
                 Dim row As Integer = links.MaxRows - 1
-                For Each cell In {"1=1", "2=" & (row + 1), "6=" & link, "7=" & link}
+                For Each cell In {"1=" & (row \ 2 + 1), "2=" & (row + 1), "6=" & link, "7=" & link}
                     Type("ControlLinkSheet", CInt(cell.Split("="c)(0)), row, cell.Split("="c)(1))
                 Next
             Next
@@ -278,7 +279,7 @@ Public Class SfcIndoorUnitTests
                         program.OutputDef(folder)
                     End Sub)
         Assert.Matches("(?s)<UnitName>Room0</UnitName>.*<FireAlarm>\s*<ControlInputEntity>\s*<InputType>Link</InputType>\s*<Level>1</Level>.*<LinkNo>1</LinkNo>.*<PowerOutage>\s*<ControlInputEntity>\s*<InputType>Link</InputType>\s*<Level>1</Level>.*<LinkNo>2</LinkNo>.*<UnitName>Room1</UnitName>", IO.File.ReadAllText(file))
-        Assert.Matches("(?s)function=""FireAlarm"" server=""1"" signal=""1"".*function=""PowerOutage"" server=""1"" signal=""2""", IO.File.ReadAllText(Path.Combine(folder, "control_link.xml")))
+        Assert.Matches("(?s)function=""FireAlarm"" server=""1"" signal=""1"".*function=""FireAlarm"" server=""2"" signal=""3"".*function=""PowerOutage"" server=""1"" signal=""2""", IO.File.ReadAllText(Path.Combine(folder, "control_link.xml")))
         Directory.Delete(folder, True)
         Directory.Delete(Path.GetDirectoryName(file), True)
     End Sub

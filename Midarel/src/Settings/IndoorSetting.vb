@@ -196,6 +196,8 @@ Namespace Entity
     ''' One input (contact channel or control link) that acts on an indoor unit.
     ''' </summary>
     Public Class ControlInputEntity
+        Implements IComparable
+
         Public Property InputType As ControlInputTypes = ControlInputTypes.Contact
         Public Property Level As Integer
         Public Property ServerNo As Integer
@@ -215,6 +217,14 @@ Namespace Entity
                 Return other.LinkNo = Me.LinkNo
             End If
             Return other.ServerNo = Me.ServerNo AndAlso other.InterfaceIndexNo = Me.InterfaceIndexNo AndAlso other.ChannelNo = Me.ChannelNo
+        End Function
+
+        ''' <summary>Contact channels before links, each in the order of their channel or link; the same input compares equal.</summary>
+        Public Function CompareTo(ByVal obj As Object) As Integer Implements IComparable.CompareTo
+            Dim other As ControlInputEntity = DirectCast(obj, ControlInputEntity)
+            If other.InputType <> Me.InputType Then Return Me.InputType.CompareTo(other.InputType)
+            If Me.InputType = ControlInputTypes.Link Then Return Me.LinkNo.CompareTo(other.LinkNo)
+            Return (Me.ServerNo, Me.InterfaceIndexNo, Me.ChannelNo).CompareTo((other.ServerNo, other.InterfaceIndexNo, other.ChannelNo))
         End Function
     End Class
 
