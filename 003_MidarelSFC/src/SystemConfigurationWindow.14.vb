@@ -159,6 +159,10 @@ Partial Public Class SystemConfigurationWindow
         interfaces.SetValue()
         ' The interface rows of the system type are shown from the start, as a server edit does.
         Me.ChangeInterfaceVisible()
+        ' The Interface Setting tab's server combo is filled from the start, as a system edit does, and the selected server's
+        ' channels go into its rows (a type whose combo lists no server, BACnet, keeps server 1).
+        Me.SetServerCombobox()
+        digital.SetValue(Me._selectedGatawayNo)
 
         Me.ChangeServerItem()
 
@@ -274,6 +278,10 @@ Partial Public Class SystemConfigurationWindow
         Me.ChangeControlCommunicationSheets()
         ' Set before ChangeControlIndoorSheets, and not reset anywhere in Startup.
         Me._isChangeControlIndoor = True
+        ' Each ControlIndoor sheet's kind (Demand to General, 1 to 6, in the order of ControlIndoorSheets), which ControlIndoorSheets reads from its Tag.
+        For index As Integer = 0 To Me.ControlIndoorSheets.Length - 1
+            Me.ControlIndoorSheets(index).Tag = CType(index + 1, ControlSheetTypes)
+        Next
         Me.ChangeControlIndoorSheets()
 
         Me._treeDialog = New ZoneNameDialog()
