@@ -273,7 +273,7 @@ Public Class SfcIndoorUnitTests
     <InlineData(Midarel.SystemTypes.DualLocal, 1, 9, "(?s)\d+,Room0,Cassette 2\.8kW,1,1,0,0,0,0\r\n\d+,Room1,Cassette 2\.8kW,1,2,0,0,0,0\r\n\d+,Room2,Cassette 2\.8kW,1,3,0,0,0,0\r\n.*Out0,Outdoor 10HP,1,1,0\r\nOut1,Outdoor 10HP,1,2,0", "")>
     <InlineData(Midarel.SystemTypes.ConventionalLocal, 1, 14, "(?s)\d+,Room0,Cassette 2\.8kW,1,1,0,0,0,0\r\n\d+,Room1,Cassette 2\.8kW,1,2,0,0,0,0\r\n\d+,Room2,Cassette 2\.8kW,1,3,0,0,0,0\r\n.*Out0,Outdoor 10HP,1,1,0\r\nOut1,Outdoor 10HP,1,2,0.*ProjectName=Tower", "")>
     <InlineData(Midarel.SystemTypes.ConventionalMini, 1, 14, "(?s)\d+,Room0,Cassette 2\.8kW,1,1,0,0,0,0\r\n\d+,Room1,Cassette 2\.8kW,1,2,0,0,0,0\r\n\d+,Room2,Cassette 2\.8kW,1,3,0,0,0,0\r\n.*Out0,Outdoor 10HP,1,1,0\r\nOut1,Outdoor 10HP,1,2,0.*ProjectName=Tower", "")>
-    <InlineData(Midarel.SystemTypes.Web, 1, 0, "(?s)\d+,Room0,Cassette 2\.8kW,1,1,0,0,0,0\r?\n\d+,Room1,Cassette 2\.8kW,1,2,0,0,0,0\r?\n\d+,Room2,Cassette 2\.8kW,1,3,0,0,0,0\r?\n.*Out0,Outdoor 10HP,1,1,0.*ProjectName,Tower\r?\nLevel1,", "")>
+    <InlineData(Midarel.SystemTypes.Web, 1, 0, "(?s)^1,Room0,Cassette 2\.8kW,1,1,0,0,0,0\r?\n2,Room1,Cassette 2\.8kW,1,2,0,0,0,0\r?\n3,Room2,Cassette 2\.8kW,1,3,0,0,0,0\r?\n.*Out0,Outdoor 10HP,1,1,0.*ProjectName,Tower\r?\nLevel1,", "")>
     <InlineData(Midarel.SystemTypes.BACnet, 1, 1, "(?s)\n1\tRoom0\t.*\n2\tRoom1\t.*\n3\tRoom2\t", "")>
     <InlineData(Midarel.SystemTypes.BACnet, 2, 1, "(?s)\n1\tRoom0\t.*\n2\tRoom1\t.*\n3\tRoom2\t.*address 192\.168\.10\.20", "")>
     <InlineData(Midarel.SystemTypes.BACnet, 4, 1, "(?s)\n1\tRoom0\t.*\n2\tRoom1\t.*\n3\tRoom2\t.*address 192\.168\.10\.20", "")>
