@@ -174,7 +174,7 @@ Public Class SfcIndoorUnitTests
         End Sub
 
         ''' <summary>
-        ''' The Indoor tab shown, its first row current and no cell clicked: 下へ, then マルチコピー with the count typed in
+        ''' The Indoor tab shown, its first row current and no cell clicked: 下へ and 上へ, then マルチコピー with the count typed in
         ''' its dialog and OK, the maximum indoor count raised to the units; returns the message boxes shown meanwhile.
         ''' </summary>
         Public Function DownAndMultiCopy(ByVal count As String) As Integer
@@ -183,6 +183,7 @@ Public Class SfcIndoorUnitTests
             Part(Of TabControl)(window, "tabSetting").SelectedTab = Part(Of TabPage)(window, "IndoorTabPage")
             Application.DoEvents()
             Handle("OperationIndoorDownToolStripMenuItem", Nothing)
+            Handle("OperationIndoorUpToolStripMenuItem", Nothing)
             _count = count
             Handle("OperationIndoorMultiCopyToolStripMenuItem", Nothing)
             Type("shtSystem", 0, SystemSettingRows.MaximumIndoor, CStr(Part(Of Sheet)(window, "shtIndoor").MaxRows))
@@ -317,8 +318,8 @@ Public Class SfcIndoorUnitTests
     End Sub
 
     ' A file of three units opened again, the Indoor tab shown with no cell clicked (issue 37): 下へ moves the first unit
-    ' below the second, マルチコピー with a typed count of 2 copies the moved unit twice (names counted on from Room0),
-    ' without a message; DEF output holds the copies after the three.
+    ' below the second and 上へ back, マルチコピー with a typed count of 2 copies the moved unit twice (names counted on
+    ' from Room0), without a message; DEF output holds the three in their order and the copies after them.
     <Fact>
     Public Sub DownAndMultiCopyWorkOnTheRowShownCurrent()
         Dim folder As String = MidarelITDeviceTests.NewFolder()
