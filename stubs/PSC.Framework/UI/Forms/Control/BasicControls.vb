@@ -27,6 +27,19 @@ Namespace UI.Forms.Control
 
     Public Class BasicComboBox
         Inherits ComboBox
+
+        ''' <summary>
+        ''' The item height the designers set (12) is the framework's in its owner-drawn modes only; drawn normally, the
+        ''' font gives it, as in Windows Forms. Mono takes it as it is and draws no text in the shorter drop-down items.
+        ''' </summary>
+        Public Shadows Property ItemHeight As Integer
+            Get
+                Return MyBase.ItemHeight
+            End Get
+            Set(ByVal value As Integer)
+                If DrawMode <> DrawMode.Normal Then MyBase.ItemHeight = value
+            End Set
+        End Property
     End Class
 
     Public Class BasicGroupBox
