@@ -361,7 +361,7 @@ Public Class SfcIndoorUnitTests
     End Sub
 
     ' BACnet interface: a fire alarm and a power outage link, the first unit linked to each on the ControlIndoor tabs; saved
-    ' and opened -> the unit keeps both links and control_link.xml holds the two links.
+    ' and opened -> the unit keeps both links, control_link.xml holds the links and control_indoor.xml the unit under each.
     <Fact>
     Public Sub UnitLinkedToControlSignalsReachesTheOutput()
         Dim folder As String = MidarelITDeviceTests.NewFolder()
@@ -377,6 +377,7 @@ Public Class SfcIndoorUnitTests
                     End Sub)
         Assert.Matches("(?s)<UnitName>Room0</UnitName>.*<FireAlarm>\s*<ControlInputEntity>\s*<InputType>Link</InputType>\s*<Level>1</Level>.*<LinkNo>1</LinkNo>.*<PowerOutage>\s*<ControlInputEntity>\s*<InputType>Link</InputType>\s*<Level>1</Level>.*<LinkNo>2</LinkNo>.*<UnitName>Room1</UnitName>", IO.File.ReadAllText(file))
         Assert.Matches("(?s)function=""FireAlarm"" server=""1"" signal=""1"".*function=""FireAlarm"" server=""2"" signal=""3"".*function=""PowerOutage"" server=""1"" signal=""2""", IO.File.ReadAllText(Path.Combine(folder, "control_link.xml")))
+        Assert.Matches("(?s)<interlock kind=""FireAlarm"" device=""1"" object=""1"">\s*<unit no=""1"" />\s*</interlock>\s*<interlock kind=""PowerOutage"" device=""1"" object=""2"">\s*<unit no=""1"" />\s*</interlock>", IO.File.ReadAllText(Path.Combine(folder, "control_indoor.xml")))
         Directory.Delete(folder, True)
         Directory.Delete(Path.GetDirectoryName(file), True)
     End Sub
