@@ -228,11 +228,18 @@ Public Class SfcIndoorUnitTests
         End Sub
 
         ''' <summary>
-        ''' ControlCommunication > link: a fire alarm and a power outage link added (server 1, signals 1 and 2) and a second
-        ''' fire alarm link (server 2, signal 3), so that the fire alarm tab has two columns; then on the ControlIndoor tabs of
-        ''' their kinds the first unit linked to the first column with the setup button.
+        ''' The gateway's Digital I/O 1 with its first channel a security input, contact A (Interface Setting tab); ControlCommunication >
+        ''' link: a fire alarm and a power outage link added (server 1, signals 1 and 2) and a second fire alarm link (server 2,
+        ''' signal 3), so that the fire alarm tab has two columns; then on the ControlIndoor tabs of their kinds the first unit
+        ''' linked to the first column with the setup button.
         ''' </summary>
         Public Sub LinkControlSignals()
+            Type("shtServerSetting", ServerSettingColumns.DigitalIOCount, 1, "1")
+            ShowTab("InterfaceSettingTabPage")
+            Dim dio As Sheet = Part(Of Sheet)(MidarelSFCTests.Driver.Editor(), "shtInterfaceSettingDio")
+            Dim first As Integer = Enumerable.Range(0, dio.MaxRows).First(Function(row) Not dio.Rows(row).Hidden)
+            Type("shtInterfaceSettingDio", 0, first, "Security")
+            Type("shtInterfaceSettingDio", 1, first, "Contact A (NO)")
             Dim links As Sheet = Part(Of Sheet)(MidarelSFCTests.Driver.Editor(), "ControlLinkSheet")
             For Each link In {"Fire alarm", "Power outage", "Fire alarm"}
                 Click("ControlLinkAddButton")
@@ -241,7 +248,7 @@ Public Class SfcIndoorUnitTests
                     Type("ControlLinkSheet", CInt(cell.Split("="c)(0)), row, cell.Split("="c)(1))
                 Next
             Next
-            For Each kind In {"FireAlarm", "PowerOutage"}
+            For Each kind In {"FireAlarm", "PowerOutage", "Security"}
                 ShowTab("Control" & kind & "TabPage")
                 Part(Of Sheet)(MidarelSFCTests.Driver.Editor(), "Control" & kind & "Sheet").ActivePosition = New Position(5, 0)
                 Click("ControlSetupActionButton")
@@ -360,8 +367,9 @@ Public Class SfcIndoorUnitTests
         Directory.Delete(Path.GetDirectoryName(file), True)
     End Sub
 
-    ' BACnet interface: a fire alarm and a power outage link, the first unit linked to each on the ControlIndoor tabs; saved
-    ' and opened -> the unit keeps both links, control_link.xml holds the links and control_indoor.xml the unit under each.
+    ' BACnet interface: a security input on the gateway's first digital I/O channel, a fire alarm and a power outage link,
+    ' the first unit linked to each on the ControlIndoor tabs; saved and opened -> the unit keeps both links, control_dio.xml
+    ' holds the channel, control_link.xml the links and control_indoor.xml the unit under each input.
     <Fact>
     Public Sub UnitLinkedToControlSignalsReachesTheOutput()
         Dim folder As String = MidarelITDeviceTests.NewFolder()
@@ -377,7 +385,8 @@ Public Class SfcIndoorUnitTests
                     End Sub)
         Assert.Matches("(?s)<UnitName>Room0</UnitName>.*<FireAlarm>\s*<ControlInputEntity>\s*<InputType>Link</InputType>\s*<Level>1</Level>.*<LinkNo>1</LinkNo>.*<PowerOutage>\s*<ControlInputEntity>\s*<InputType>Link</InputType>\s*<Level>1</Level>.*<LinkNo>2</LinkNo>.*<UnitName>Room1</UnitName>", IO.File.ReadAllText(file))
         Assert.Matches("(?s)function=""FireAlarm"" server=""1"" signal=""1"".*function=""FireAlarm"" server=""2"" signal=""3"".*function=""PowerOutage"" server=""1"" signal=""2""", IO.File.ReadAllText(Path.Combine(folder, "control_link.xml")))
-        Assert.Matches("(?s)<interlock kind=""FireAlarm"" device=""1"" object=""1"">\s*<unit no=""1"" />\s*</interlock>\s*<interlock kind=""PowerOutage"" device=""1"" object=""2"">\s*<unit no=""1"" />\s*</interlock>", IO.File.ReadAllText(Path.Combine(folder, "control_indoor.xml")))
+        Assert.Matches("(?s)<interlock kind=""FireAlarm"" device=""1"" object=""1"">\s*<unit no=""1"" />\s*</interlock>\s*<interlock kind=""PowerOutage"" device=""1"" object=""2"">\s*<unit no=""1"" />\s*</interlock>\s*<interlock kind=""Security"" device=""1"" object=""1"">\s*<unit no=""1"" />", IO.File.ReadAllText(Path.Combine(folder, "control_indoor.xml")))
+        Assert.Contains("<dio function=""Security"" interface=""1"" channels=""1:NO;"" />", IO.File.ReadAllText(Path.Combine(folder, "control_dio.xml")))
         Directory.Delete(folder, True)
         Directory.Delete(Path.GetDirectoryName(file), True)
     End Sub
