@@ -6,8 +6,6 @@ Namespace Entity
     ''' One server (controller, gateway, ...) of the system with its network address and its
     ''' interface boards. The *Count properties say how many of the interface arrays are in use.
     ''' </summary>
-    <XmlInclude(GetType(WebServerSetting))>
-    <XmlInclude(GetType(GatawayServerSetting))>
     <XmlInclude(GetType(BACnetServerSetting))>
     Public Class ServerSetting
 
@@ -89,41 +87,6 @@ Namespace Entity
                 Return Me.Count
             End Get
         End Property
-    End Class
-
-    ''' <summary>Gateway servers of a settings file; Length is the number of servers.</summary>
-    Public Class GatawayServerSettingCollection
-        Inherits List(Of GatawayServerSetting)
-
-        Public ReadOnly Property Length As Integer
-            Get
-                Return Me.Count
-            End Get
-        End Property
-    End Class
-
-    ''' <summary>The web server of the system.</summary>
-    Public Class WebServerSetting
-        Inherits ServerSetting
-
-        Public Sub New()
-        End Sub
-
-        Public Sub New(ByVal no As Integer, ByVal systemType As SystemTypes)
-            MyBase.New(no, systemType)
-        End Sub
-    End Class
-
-    ''' <summary>A gateway server (its digital I/O carries the contact inputs).</summary>
-    Public Class GatawayServerSetting
-        Inherits ServerSetting
-
-        Public Sub New()
-        End Sub
-
-        Public Sub New(ByVal no As Integer, ByVal systemType As SystemTypes)
-            MyBase.New(no, systemType)
-        End Sub
     End Class
 
     ''' <summary>The BACnet server of the system.</summary>
