@@ -14,7 +14,7 @@
 #   CONTROLLER_FTP_PORT     21          FTP control port (the programs give no port: 21)
 #   CONTROLLER_PASV_PORTS   30000-30009 FTP passive data ports
 #   CONTROLLER_TELNET_PORT  23          Telnet port (the programs give no port: 23)
-#   CONTROLLER_USER         controller  FTP account (a local user, created if missing, home = disk)
+#   CONTROLLER_USER         controller  FTP account (a local user, created if missing, home = /)
 #   CONTROLLER_PASSWORD     controller  its password, also the Telnet password
 #   CONTROLLER_TELNET_USER  (empty)     empty: Telnet asks "Password : " only (script "login <pass>
 #                                       <prompt>"); a name: "login: " first ("login <user> <pass> <prompt>")
@@ -101,10 +101,10 @@ cp -r "$here/disk" "$work/disk"
 mkdir -p "$work/empty"
 chmod 755 "$work" "$work/empty"
 
-# The FTP account: a local user whose home is the disk (vsftpd's PAM service wants a shell
-# listed in /etc/shells).
+# The FTP account: a local user whose home is "/", which always exists (local_root gives each
+# instance its disk; vsftpd's PAM service wants a shell listed in /etc/shells).
 if ! id "$user" >/dev/null 2>&1; then
-    useradd --no-create-home --home-dir "$work/disk" --shell /bin/sh "$user" || exit 1
+    useradd --no-create-home --home-dir / --shell /bin/sh "$user" || exit 1
 fi
 echo "$user:$password" | chpasswd || exit 1
 chown -R "$user:" "$work/disk"

@@ -277,11 +277,11 @@ Public Class SfcIndoorUnitTests
     ' address and the units entered with the editor's items and dialogs -> DEF output after the checks holds the units
     ' and values as the new rows show them (no File write picked); the saved file keeps the units and opens with its local ID.
     <Theory>
-    <InlineData(Midarel.SystemTypes.MultiLocal, 1, 9, "(?s)\d+,Room0,Cassette 2\.8kW,1,1,0,0,0,0\r\n\d+,Room1,Cassette 2\.8kW,1,2,0,0,0,0\r\n\d+,Room2,Cassette 2\.8kW,1,3,0,0,0,0\r\n.*Out0,Outdoor 10HP,1,1,0\r\nOut1,Outdoor 10HP,1,2,0.*ProjectName=Tower\r\nAddress=192\.168\.10\.20", "")>
+    <InlineData(Midarel.SystemTypes.MultiLocal, 1, 9, "(?s)\d+,Room0,Cassette 2\.8kW,1,1,0,0,0,0\r\n\d+,Room1,Cassette 2\.8kW,1,2,0,0,0,0\r\n\d+,Room2,Cassette 2\.8kW,1,3,0,0,0,0\r\n.*Out0,Outdoor 10HP,1,1,0\r\nOut1,Outdoor 10HP,1,2,0.*ProjectName=Tower\r\nAddress=192\.168\.10\.20\r\nLevel1=Floor\r\n", "")>
     <InlineData(Midarel.SystemTypes.DualLocal, 1, 9, "(?s)\d+,Room0,Cassette 2\.8kW,1,1,0,0,0,0\r\n\d+,Room1,Cassette 2\.8kW,1,2,0,0,0,0\r\n\d+,Room2,Cassette 2\.8kW,1,3,0,0,0,0\r\n.*Out0,Outdoor 10HP,1,1,0\r\nOut1,Outdoor 10HP,1,2,0", "")>
-    <InlineData(Midarel.SystemTypes.ConventionalLocal, 1, 14, "(?s)\d+,Room0,Cassette 2\.8kW,1,1,0,0,0,0\r\n\d+,Room1,Cassette 2\.8kW,1,2,0,0,0,0\r\n\d+,Room2,Cassette 2\.8kW,1,3,0,0,0,0\r\n.*Out0,Outdoor 10HP,1,1,0\r\nOut1,Outdoor 10HP,1,2,0.*ProjectName=Tower", "")>
+    <InlineData(Midarel.SystemTypes.ConventionalLocal, 1, 14, "(?s)\d+,Room0,Cassette 2\.8kW,1,1,0,0,0,0\r\n\d+,Room1,Cassette 2\.8kW,1,2,0,0,0,0\r\n\d+,Room2,Cassette 2\.8kW,1,3,0,0,0,0\r\n.*Out0,Outdoor 10HP,1,1,0\r\nOut1,Outdoor 10HP,1,2,0.*ProjectName=Tower\r\nLevel1=Floor\r\n", "")>
     <InlineData(Midarel.SystemTypes.ConventionalMini, 1, 14, "(?s)\d+,Room0,Cassette 2\.8kW,1,1,0,0,0,0\r\n\d+,Room1,Cassette 2\.8kW,1,2,0,0,0,0\r\n\d+,Room2,Cassette 2\.8kW,1,3,0,0,0,0\r\n.*Out0,Outdoor 10HP,1,1,0\r\nOut1,Outdoor 10HP,1,2,0.*ProjectName=Tower", "")>
-    <InlineData(Midarel.SystemTypes.Web, 1, 0, "(?s)^1,Room0,Cassette 2\.8kW,1,1,0,0,0,0\r?\n2,Room1,Cassette 2\.8kW,1,2,0,0,0,0\r?\n3,Room2,Cassette 2\.8kW,1,3,0,0,0,0\r?\n.*Out0,Outdoor 10HP,1,1,0.*ProjectName,Tower\r?\nLevel1,", "")>
+    <InlineData(Midarel.SystemTypes.Web, 1, 0, "(?s)^1,Room0,Cassette 2\.8kW,1,1,0,0,0,0\r?\n2,Room1,Cassette 2\.8kW,1,2,0,0,0,0\r?\n3,Room2,Cassette 2\.8kW,1,3,0,0,0,0\r?\n.*Out0,Outdoor 10HP,1,1,0.*ProjectName,Tower\r?\nLevel1,Floor\r?\n", "")>
     <InlineData(Midarel.SystemTypes.BACnet, 1, 1, "(?s)\n1\tRoom0\t.*\n2\tRoom1\t.*\n3\tRoom2\t", "")>
     <InlineData(Midarel.SystemTypes.BACnet, 2, 1, "(?s)\n1\tRoom0\t.*\n2\tRoom1\t.*\n3\tRoom2\t.*address 192\.168\.10\.20", "")>
     <InlineData(Midarel.SystemTypes.BACnet, 4, 1, "(?s)\n1\tRoom0\t.*\n2\tRoom1\t.*\n3\tRoom2\t.*address 192\.168\.10\.20", "")>
@@ -350,7 +350,7 @@ Public Class SfcIndoorUnitTests
     <Theory>
     <InlineData(Midarel.SystemTypes.MultiLocal, 9, 54, 78, "(?s)INDOOR\.DEF:\n1,Room0,Cassette 2\.8kW,1,1,0,1,1,1\r\n.*INTERFACE_FIRE\.DEF:\n1,110,0\r?\n.*INTERFACE_LOCK\.DEF:\n1,110,0\r?\n.*INTERFACE_POWER\.DEF:\n1,WHE-1-1_1,0\.5\r?\n")>
     <InlineData(Midarel.SystemTypes.ConventionalLocal, 14, 0, 12, "(?s)INDOOR\.DEF:\n1,Room0,Cassette 2\.8kW,1,1,0,1,1,1\r\n.*INTERFACE_FIRE\.DEF:\n1,112,1\r?\n.*INTERFACE_LOCK\.DEF:\n1,111,1\r?\n.*INTERFACE_POWER\.DEF:\n1,111,1\r?\n.*SETTING\.DEF:.*Contacts\r\nContact 1\r\n")>
-    <InlineData(Midarel.SystemTypes.Web, 0, 0, 12, "(?s)INDOOR\.CSV:\n1,Room0,Cassette 2\.8kW,1,1,0,1,1,1\r\n.*INTERFACE_DIO_INPUT\.CSV:\n1,1,1,DIO-1-1_IN-1\r\n2,2,1,DIO-1-2_IN-1\r\n\n.*INTERFACE_PULSE\.CSV:\n1,1,1,WHE-1-1_1,0\.5\r\n\n")>
+    <InlineData(Midarel.SystemTypes.Web, 0, 0, 12, "(?s)INDOOR\.CSV:\n1,Room0,Cassette 2\.8kW,1,1,0,1,2,1\r\n.*INTERFACE_DIO_INPUT\.CSV:\n1,1,1,DIO-1-1_IN-1\r\n2,2,1,DIO-1-2_IN-1\r\n\n.*INTERFACE_PULSE\.CSV:\n1,1,1,WHE-1-1_1,0\.5\r\n\n")>
     Public Sub ChannelsGivenAFunctionAndTheirUnitsReachDefOutput(ByVal system As Midarel.SystemTypes, ByVal serverRow As Integer, ByVal inputRow As Integer, ByVal otherInputRow As Integer, ByVal written As String)
         Dim folder As String = MidarelITDeviceTests.NewFolder()
         Dim file As String = Path.Combine(MidarelITDeviceTests.NewFolder(), "channels.set")

@@ -60,7 +60,7 @@ Public Class SfcTemplateTests
 
     End Class
 
-    ''' <summary>Fills the body rows of the exported workbook by hand, each value under the label of its column, and the second header cell (B3) when header is given.</summary>
+    ''' <summary>Fills the body rows of the exported workbook by hand, each value under the label of its column, and the header cell under "IP address" when header is given.</summary>
     Private Shared Sub Fill(ByVal file As String, ByVal header As String, ParamArray rows As Dictionary(Of String, Object)())
         Dim book As HSSFWorkbook
         Using stream As New FileStream(file, FileMode.Open)
@@ -68,7 +68,7 @@ Public Class SfcTemplateTests
         End Using
         Dim sheet As ISheet = book.GetSheet("Address")
         Dim labels As IRow = sheet.GetRow(4)
-        If header <> "" Then NPOI.SS.Util.CellUtil.GetCell(NPOI.SS.Util.CellUtil.GetRow(2, sheet), 1).SetCellValue(header)
+        If header <> "" Then NPOI.SS.Util.CellUtil.GetCell(NPOI.SS.Util.CellUtil.GetRow(2, sheet), sheet.GetRow(1).Cells.First(Function(c) c.ToString() = "IP address").ColumnIndex).SetCellValue(header)
         For r As Integer = 0 To rows.Length - 1
             Dim row As IRow = sheet.CreateRow(5 + r)
             For Each label As ICell In labels.Cells
@@ -108,13 +108,13 @@ Public Class SfcTemplateTests
 
     ' テンプレート出力 > a system -> two units filled in by hand -> インポート > the same system opens the
     ' editor with them on their interface, for each Excel manager; with the cells and rows its checker requires filled, DEF output
-    ' writes them into the system's unit file.
+    ' writes them into the system's unit file (BACnet: interfaces the workbook's IP address, or the one typed in the server row).
     <Theory>
     <InlineData("TSC1", "", "INDOOR.DEF", ",Room A,Cassette 2.8kW,1,1,1|,Room B,Cassette 5.6kW,1,1,2")>
     <InlineData("TSC1TypeCt", "", "INDOOR.DEF", ",Room A,Cassette 2.8kW,1,1,1|,Room B,Cassette 5.6kW,1,1,2")>
     <InlineData("CM", "203.0.113.20", "INDOOR.DEF", ",Room A,Cassette 2.8kW,1,1,1|,Room B,Cassette 5.6kW,1,1,2")>
     <InlineData("Smart", "203.0.113.20", "INDOOR.DEF", ",Room A,Cassette 2.8kW,1,1,1|,Room B,Cassette 5.6kW,1,1,2")>
-    <InlineData("BacIf", "", "exchange_table.txt", "1" & vbTab & "Room A|2" & vbTab & "Room B")>
+    <InlineData("BacIf", "203.0.113.7", "exchange_table.txt", "1" & vbTab & "Room A|2" & vbTab & "Room B")>
     <InlineData("BAC2", "", "exchange_table.txt", "1" & vbTab & "Room A" & vbTab & "1|2" & vbTab & "Room B" & vbTab & "2")>
     <InlineData("MultiRemote", "", "objectlist.ini", "1,0x2001,1,1|2,0x2002,1,1")>
     <InlineData("WifiControl", "", "indoor.def", "1,Room A|2,Room B")>
@@ -131,12 +131,13 @@ Public Class SfcTemplateTests
                 If system = "MultiRemote" Then program.Type("shtSystem", 0, Midarel.SFC.SystemSettingRows.LocalID, "T1")
                 If system = "WifiControl" Then program.Type("shtSystem", 0, Midarel.SFC.SystemSettingRows.CodeFileAndTreeLanguage, "English")
                 If unitFile <> "INDOOR.DEF" Then
-                    program.Type("shtServerSetting", 2, 1, "203.0.113.10")
+                    If header = "" Then program.Type("shtServerSetting", 2, 1, "203.0.113.10")
                     program.Type("shtServerSetting", 3, 1, "255.255.255.0")
                 End If
                 Assert.Contains(unitFile, program.OutputDef(folder))
             End Sub))
         Dim written As String = File.ReadAllText(Path.Combine(folder, unitFile))
+        If unitFile = "exchange_table.txt" Then Assert.StartsWith("address " & If(header = "", "203.0.113.10", header) & vbLf, File.ReadAllText(Path.Combine(folder, "interfaces")))
         Directory.Delete(folder, True)
         For Each line As String In units.Split("|"c)
             Assert.Contains(line, written)

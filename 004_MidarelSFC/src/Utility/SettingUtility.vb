@@ -287,6 +287,12 @@ Namespace Utility
         Case SystemTypes.MultiRemote
           ' One gateway: server 1, the server row the sheet shows and new units take.
           settings.SystemSetting.GatewayCount = 1
+        Case SystemTypes.MultiLocal, SystemTypes.DualLocal, SystemTypes.ConventionalLocal, SystemTypes.ConventionalMini, _
+          SystemTypes.ConventionalMonoBlock, SystemTypes.ConventionalLyt, SystemTypes.Web, SystemTypes.WifiControl
+          ' The Type* rule: Japan gets Japanese code files, every other country English; the level
+          ' names (DefineManager.SetDefine) are read by it, a CT touch screen's by the display language.
+          settings.SystemSetting.CodeFileLanguage = If(settings.CountryType = CountryTypes.JAPAN, "ja", "en")
+          settings.SystemSetting.DisplayLanguage = settings.SystemSetting.CodeFileLanguage
         Case Else
 
       End Select

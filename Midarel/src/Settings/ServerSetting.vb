@@ -6,7 +6,6 @@ Namespace Entity
     ''' One server (controller, gateway, ...) of the system with its network address and its
     ''' interface boards. The *Count properties say how many of the interface arrays are in use.
     ''' </summary>
-    <XmlInclude(GetType(BACnetServerSetting))>
     Public Class ServerSetting
 
         ''' <summary>TCS-net lines of a server.</summary>
@@ -87,18 +86,6 @@ Namespace Entity
                 Return Me.Count
             End Get
         End Property
-    End Class
-
-    ''' <summary>The BACnet server of the system.</summary>
-    Public Class BACnetServerSetting
-        Inherits ServerSetting
-
-        Public Sub New()
-        End Sub
-
-        Public Sub New(ByVal no As Integer, ByVal systemType As SystemTypes)
-            MyBase.New(no, systemType)
-        End Sub
     End Class
 
     ''' <summary>

@@ -20,7 +20,6 @@ Namespace Entity
             Me.SystemType = systemType
             Me.ControllerSetting = New ServerSetting(0, systemType)
             Me.CompliantSetting = New ServerSetting(0, systemType)
-            Me.BACnetServerSetting = New BACnetServerSetting(0, systemType)
             Me.ControllerBuildInSetting = New ControllerBuildInSetting(systemType)
             Me.LevelSetting = New LevelSetting(systemType = SystemTypes.Web)
             Me.ZoneSetting.Name = String.Empty
@@ -91,7 +90,13 @@ Namespace Entity
             End Get
         End Property
 
-        Public Property BACnetServerSetting As New BACnetServerSetting
+        ''' <summary>The BACnet server: server 1, the gateway row of the server sheet whose interfaces DEF output writes.</summary>
+        <XmlIgnore()>
+        Public ReadOnly Property BACnetServerSetting As ServerSetting
+            Get
+                Return Me.ServerSettings(1)
+            End Get
+        End Property
 
         Public Property ControllerBuildInSetting As New ControllerBuildInSetting
 
@@ -129,14 +134,15 @@ Namespace Entity
         ''' <summary>
         ''' Serial number (1-based) of the given channel among all channels of the controller's
         ''' digital I/O, I/O kits and pulse interfaces that have the given function; 0 if the unique
-        ''' number names no such channel.
+        ''' number names no such channel. A Web system counts every channel in use of the channel's
+        ''' kind, as its interface files (INTERFACE_DIO_INPUT.CSV, INTERFACE_PULSE.CSV) number their lines.
         ''' </summary>
         Public Function GetChannelSerialNo(ByVal uniqueNo As Integer, ByVal func As IOFunctions) As Integer
             Dim serial As Integer = 0
-            For Each entry As KeyValuePair(Of Integer, Channel) In Me.GetAllChannels()
-                If entry.Value.IOFunction <> func Then Continue For
+            For Each entry As KeyValuePair(Of Integer, Channel) In Me.GetAllChannels(func)
+                If entry.Value.IOFunction <> func AndAlso (Me.SystemType <> SystemTypes.Web OrElse entry.Value.IOFunction = IOFunctions.None) Then Continue For
                 serial += 1
-                If entry.Key = uniqueNo Then Return serial
+                If entry.Key = uniqueNo AndAlso entry.Value.IOFunction = func Then Return serial
             Next
             Return 0
         End Function
@@ -145,17 +151,17 @@ Namespace Entity
         ''' All channels with their unique numbers: the servers' digital I/O and pulse interfaces,
         ''' the controller's built-in I/O (one number per board, as the sheets give it) and pulse, then
         ''' the I/O kits. A Web system numbers the channels of its web server, or of its gateways,
-        ''' (server * 4 + interface) * 8 + channel + 1, as its sheets do.
+        ''' (server * 4 + interface) * 8 + channel + 1, as its sheets do, and gives the interfaces in use
+        ''' of the function's kind: pulse for the power meter, digital I/O for the others.
         ''' </summary>
-        Private Iterator Function GetAllChannels() As IEnumerable(Of KeyValuePair(Of Integer, Channel))
+        Private Iterator Function GetAllChannels(ByVal func As IOFunctions) As IEnumerable(Of KeyValuePair(Of Integer, Channel))
             If Me.SystemType = SystemTypes.Web Then
                 Dim webServers As New List(Of ServerSetting)(If(Me.SystemSetting.IntegrationServer = Permissions.Disable, Me.ServerSettings.Take(1), Me.GatawayServerSettings))
                 For s As Integer = 0 To webServers.Count - 1
-                    For Each interfaces As RelayInterface() In {webServers(s).DigitalIOInterface, webServers(s).PulseInterface}
-                        For i As Integer = 0 To interfaces.Length - 1
-                            For c As Integer = 0 To interfaces(i).Channels.Length - 1
-                                Yield New KeyValuePair(Of Integer, Channel)((s * 4 + i) * 8 + c + 1, interfaces(i).Channels(c))
-                            Next
+                    Dim interfaces As RelayInterface() = If(func = IOFunctions.PowerMeter, webServers(s).PulseInterface.Take(webServers(s).PulseCount), webServers(s).DigitalIOInterface.Take(webServers(s).DigitalIOCount)).ToArray()
+                    For i As Integer = 0 To interfaces.Length - 1
+                        For c As Integer = 0 To interfaces(i).Channels.Length - 1
+                            Yield New KeyValuePair(Of Integer, Channel)((s * 4 + i) * 8 + c + 1, interfaces(i).Channels(c))
                         Next
                     Next
                 Next
