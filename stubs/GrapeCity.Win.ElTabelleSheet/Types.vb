@@ -151,10 +151,12 @@ Public Class Range
     End Function
 End Class
 
+''' <summary>A sort's order. Its first value is Ascending: the designers' CType(0, SortOrder) marks the rows in the order they were
+''' loaded, which the indoor sheet's Up and Down take for the zone order.</summary>
 Public Enum SortOrder
-    None = 0
-    Ascending = 1
-    Descending = 2
+    Ascending = 0
+    Descending = 1
+    None = 2
 End Enum
 
 ''' <summary>One key of a row sort.</summary>

@@ -174,7 +174,7 @@ Public Class SfcIndoorUnitTests
         End Sub
 
         ''' <summary>
-        ''' The Indoor tab shown, its first row current and no cell clicked: 下へ and 上へ, then マルチコピー with the count typed in
+        ''' The Indoor tab shown, its first row current and no cell clicked: 下へ twice and 上へ, then マルチコピー with the count typed in
         ''' its dialog and OK, the maximum indoor count raised to the units; returns the message boxes shown meanwhile.
         ''' </summary>
         Public Function DownAndMultiCopy(ByVal count As String) As Integer
@@ -182,6 +182,7 @@ Public Class SfcIndoorUnitTests
             Dim boxes As Integer = _boxes
             Part(Of TabControl)(window, "tabSetting").SelectedTab = Part(Of TabPage)(window, "IndoorTabPage")
             Application.DoEvents()
+            Handle("OperationIndoorDownToolStripMenuItem", Nothing)
             Handle("OperationIndoorDownToolStripMenuItem", Nothing)
             Handle("OperationIndoorUpToolStripMenuItem", Nothing)
             _count = count
@@ -324,9 +325,9 @@ Public Class SfcIndoorUnitTests
         Directory.Delete(folder, True)
     End Sub
 
-    ' A file of three units opened again, the Indoor tab shown with no cell clicked (issue 37): 下へ moves the first unit
-    ' below the second and 上へ back, マルチコピー with a typed count of 2 copies the moved unit twice (names counted on
-    ' from Room0), without a message; DEF output holds the three in their order and the copies after them.
+    ' A file of three units opened again, the Indoor tab shown with no cell clicked (issues 37, 41): 下へ twice moves the
+    ' first unit to the bottom and 上へ back above the third, マルチコピー with a typed count of 2 copies the moved unit twice
+    ' (names counted on from Room0), without a message; DEF output holds the three in their new order and the copies after them.
     <Fact>
     Public Sub DownAndMultiCopyWorkOnTheRowShownCurrent()
         Dim folder As String = MidarelITDeviceTests.NewFolder()
@@ -339,7 +340,7 @@ Public Class SfcIndoorUnitTests
                         program.Reopen(file, SystemSettingRows.LocalID)
                         Assert.Equal(0, program.DownAndMultiCopy("2"))
                         program.OutputDef(folder)
-                        Assert.Matches("^1,Room0,.*\r\n2,Room1,.*\r\n3,Room2,.*\r\n4,Room1,.*\r\n5,Room2,", IO.File.ReadAllText(Path.Combine(folder, "INDOOR.DEF")))
+                        Assert.Matches("^1,Room1,.*\r\n2,Room0,.*\r\n3,Room2,.*\r\n4,Room1,.*\r\n5,Room2,", IO.File.ReadAllText(Path.Combine(folder, "INDOOR.DEF")))
                     End Sub)
         Directory.Delete(folder, True)
     End Sub
