@@ -1109,10 +1109,14 @@ Public Class Sheet
         If _grid.SelectedCells.Count > 1 Then RaiseEvent BlockSelected(Me, New BlockSelectedEventArgs())
     End Sub
 
+    ''' <summary>Mono raises the grid's CellClick on mouse down, before the click selects the cell: the sheet's click follows once it has.</summary>
     Private Sub Grid_CellClick(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles _grid.CellClick
         If e.RowIndex < 0 OrElse e.ColumnIndex < 0 Then Return
-        RaiseEvent CellClick(Me, New ClickEventArgs(e.ColumnIndex, e.RowIndex))
-        RaiseEvent CellNotify(Me, New CellNotifyEventArgs(CellNotifyEvents.Click, New Position(e.ColumnIndex, e.RowIndex), EventArgs.Empty))
+        _grid.BeginInvoke(New Action(
+            Sub()
+                RaiseEvent CellClick(Me, New ClickEventArgs(e.ColumnIndex, e.RowIndex))
+                RaiseEvent CellNotify(Me, New CellNotifyEventArgs(CellNotifyEvents.Click, New Position(e.ColumnIndex, e.RowIndex), EventArgs.Empty))
+            End Sub))
     End Sub
 
     Private Sub Grid_CellDoubleClick(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles _grid.CellDoubleClick
