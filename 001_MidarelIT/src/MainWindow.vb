@@ -671,7 +671,7 @@ Public Class MainWindow
             ByVal e As System.Windows.Forms.KeyEventArgs _
      ) Handles IpAddressNetworkBox.KeyDown
         Try
-            If ((e.KeyCode And Keys.Enter) = Keys.Enter) _
+            If (e.KeyCode = Keys.Enter) _
              AndAlso PingButton.Enabled Then
 
                 PingButton.PerformClick()
@@ -770,36 +770,37 @@ Public Class MainWindow
         Dim max As Integer = 4
         Dim success As Integer = 0
         For count As Integer = 1 To max
-            Dim p As System.Net.NetworkInformation.Ping = New System.Net.NetworkInformation.Ping()
-            Dim reply As System.Net.NetworkInformation.PingReply = p.Send(targetAddress)
-            If reply.Status = System.Net.NetworkInformation.IPStatus.Success Then
-                result.AppendLine(String.Format(Me.MessageManager.GetMessage(202),
-                 reply.Address, reply.RoundtripTime, reply.Options.Ttl))
-                success += 1
-                Threading.Thread.Sleep(500)
-            Else
-                Dim statusName As String
-                ' A status value outside IPStatus is reported as Unknown.
-                If System.Enum.IsDefined(GetType(System.Net.NetworkInformation.IPStatus), reply.Status) Then
-                    statusName = reply.Status.ToString()
+            Using p As System.Net.NetworkInformation.Ping = New System.Net.NetworkInformation.Ping()
+                Dim reply As System.Net.NetworkInformation.PingReply = p.Send(targetAddress)
+                If reply.Status = System.Net.NetworkInformation.IPStatus.Success Then
+                    result.AppendLine(String.Format(Me.MessageManager.GetMessage(202),
+                     reply.Address, reply.RoundtripTime, reply.Options.Ttl))
+                    success += 1
+                    Threading.Thread.Sleep(500)
                 Else
-                    statusName = System.Net.NetworkInformation.IPStatus.Unknown.ToString()
+                    Dim statusName As String
+                    ' A status value outside IPStatus is reported as Unknown.
+                    If System.Enum.IsDefined(GetType(System.Net.NetworkInformation.IPStatus), reply.Status) Then
+                        statusName = reply.Status.ToString()
+                    Else
+                        statusName = System.Net.NetworkInformation.IPStatus.Unknown.ToString()
+                    End If
+                    ' Splits the status name at capital letters and adds a full stop, for example
+                    ' "TimedOut" becomes "Timed Out.".
+                    If Not String.IsNullOrEmpty(statusName) Then
+                        For index As Integer = 1 To statusName.Length - 1
+                            If Char.IsUpper(statusName.Chars(index)) Then
+                                statusName = statusName.Insert(index, " ")
+                                ' Skips the inserted space so the letter that just moved right is not
+                                ' tested again.
+                                index += 1
+                            End If
+                        Next
+                        statusName += "."
+                        result.AppendLine(statusName)
+                    End If
                 End If
-                ' Splits the status name at capital letters and adds a full stop, for example
-                ' "TimedOut" becomes "Timed Out.".
-                If Not String.IsNullOrEmpty(statusName) Then
-                    For index As Integer = 1 To statusName.Length - 1
-                        If Char.IsUpper(statusName.Chars(index)) Then
-                            statusName = statusName.Insert(index, " ")
-                            ' Skips the inserted space so the letter that just moved right is not
-                            ' tested again.
-                            index += 1
-                        End If
-                    Next
-                    statusName += "."
-                    result.AppendLine(statusName)
-                End If
-            End If
+            End Using
         Next
 
         result.AppendLine(String.Format(Me.MessageManager.GetMessage(203), targetAddress))
