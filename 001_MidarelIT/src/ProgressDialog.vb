@@ -107,6 +107,9 @@ Public Class ProgressDialog
                     ' After the operator cancels, the error that ends the process closes the
                     ' window with no error message.
                     If (_canceled) Then
+                        If (_remainingWatch IsNot Nothing) Then
+                            _remainingWatch.Stop()
+                        End If
                         Me.Close()
                         Exit Sub
                     End If
@@ -251,7 +254,7 @@ Public Class ProgressDialog
 
     Public Sub ActionExecuting(ByVal sender As System.Object, ByVal e As ActionCancelEventArgs)
         Try
-            If (e IsNot Nothing AndAlso e.Action IsNot Nothing AndAlso e.Action.Identifier.Equals("check_upgrade_version", StringComparison.OrdinalIgnoreCase)) Then
+            If (e IsNot Nothing AndAlso e.Action IsNot Nothing AndAlso String.Equals(e.Action.Identifier, "check_upgrade_version", StringComparison.OrdinalIgnoreCase)) Then
                 _restartable = False
                 ' The timer is paused while the modal question is open. Answering No cancels the
                 ' action.
