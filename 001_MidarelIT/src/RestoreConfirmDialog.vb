@@ -63,7 +63,11 @@ Public Class RestoreConfirmDialog
                     ' checkbox stays disabled as Initialize left it.
                     If Me.IsSecretMode AndAlso _
                         _systemType = SystemTypes.SystemB Then
-                        TrendCheckBox.Enabled = HasTrendFile(path)
+                        Dim hasTrend As Boolean = HasTrendFile(path)
+                        TrendCheckBox.Enabled = hasTrend
+                        If Not hasTrend Then
+                            TrendCheckBox.Checked = False
+                        End If
                     End If
 
                     FolderTextBox.Text = dialog.SelectedPath
