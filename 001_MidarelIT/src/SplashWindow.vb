@@ -22,7 +22,9 @@ Public Class SplashWindow
         If File.Exists(fileName) Then
             ' The background image is optional. Without the file, the form keeps its default
             ' background.
-            Me.BackgroundImage = Image.FromFile(fileName)
+            Using loaded As Image = Image.FromFile(fileName)
+                Me.BackgroundImage = New Bitmap(loaded)
+            End Using
         End If
 
         ' Adds a line break after every period, so "A. B" becomes "A." then " B" on the next line.
