@@ -310,7 +310,8 @@ Public Class DartSftpClient
         If searchPattern.Equals("*", System.StringComparison.OrdinalIgnoreCase) OrElse searchPattern.Equals("**", System.StringComparison.OrdinalIgnoreCase) Then
             searchPattern = String.Empty
         ElseIf searchPattern.StartsWith("*", System.StringComparison.OrdinalIgnoreCase) Then
-            searchPattern = searchPattern.Substring(1, searchPattern.Length - 1)
+            ' A wildcard such as "*.xml" matches the end of the name: "\.xml$".
+            searchPattern = System.Text.RegularExpressions.Regex.Escape(searchPattern.Substring(1)).Replace("\*", ".*").Replace("\?", ".") & "$"
         End If
 
         '  SearchPattern で正規表現を作成します。
@@ -388,7 +389,7 @@ Public Class DartSftpClient
                 stream = New System.IO.MemoryStream()
                 ' Any occurrence of Path inside Name is removed before joining, so the path is not
                 ' doubled. Path "/data/" with Name "/data/a.xml" gives "/data/a.xml".
-                remoteFileName = entry.Path & entry.Name.Replace(entry.Path, String.Empty)
+                remoteFileName = entry.Path & If(String.IsNullOrEmpty(entry.Path), entry.Name, entry.Name.Replace(entry.Path, String.Empty))
                 files.Add(Me.Get(remoteFileName, stream))
             End If
         Next
@@ -458,7 +459,7 @@ Public Class DartSftpClient
 
                 End If
 
-                localFileName = directory & entry.Name.Replace(entry.Path, String.Empty)
+                localFileName = directory & If(String.IsNullOrEmpty(entry.Path), entry.Name, entry.Name.Replace(entry.Path, String.Empty))
 
                 ' Checked again on the full file name, because the name itself can contain
                 ' separators or "..".
@@ -477,7 +478,7 @@ Public Class DartSftpClient
 
                 End If
 
-                remoteFileName = entry.Path & entry.Name.Replace(entry.Path, String.Empty)
+                remoteFileName = entry.Path & If(String.IsNullOrEmpty(entry.Path), entry.Name, entry.Name.Replace(entry.Path, String.Empty))
                 files.Add(Me.Get(remoteFileName, localFileName))
 
             End If
@@ -513,25 +514,28 @@ Public Class DartSftpClient
         End If
 
         ' The download goes through a temporary file, which is copied into the stream and then
-        ' deleted.
+        ' deleted, also when the download fails.
         Dim remoteTempFileName As String = System.IO.Path.GetTempFileName
-        Dim result As Dart.Ssh.CopyResult = _baseClient.Get(remoteFileName, remoteTempFileName, Dart.Ssh.CopyMode.Normal)
+        Try
+            Dim result As Dart.Ssh.CopyResult = _baseClient.Get(remoteFileName, remoteTempFileName, Dart.Ssh.CopyMode.Normal)
 
-        Dim buffer(1023) As Byte
+            Dim buffer(1023) As Byte
 
-        Using tempStream As New System.IO.FileStream(remoteTempFileName, System.IO.FileMode.Open, System.IO.FileAccess.Read)
+            Using tempStream As New System.IO.FileStream(remoteTempFileName, System.IO.FileMode.Open, System.IO.FileAccess.Read)
 
-            ' Copies in 1 KB chunks until the end of the temporary file.
-            While tempStream.Position < tempStream.Length
+                ' Copies in 1 KB chunks until the end of the temporary file.
+                While tempStream.Position < tempStream.Length
 
-                Dim size As Integer = tempStream.Read(buffer, 0, buffer.Length)
-                localStream.Write(buffer, 0, size)
+                    Dim size As Integer = tempStream.Read(buffer, 0, buffer.Length)
+                    localStream.Write(buffer, 0, size)
 
-            End While
+                End While
 
-        End Using
+            End Using
 
-        System.IO.File.Delete(remoteTempFileName)
+        Finally
+            System.IO.File.Delete(remoteTempFileName)
+        End Try
 
         Return _
             New Ftp.FtpFile(localStream, remoteFileName)
@@ -638,7 +642,7 @@ Public Class DartSftpClient
             remoteFileName = file.Name
 
             If subDirectories = True Then
-                remoteFileName = local.Name & "\" & remoteFileName
+                remoteFileName = local.Name & "/" & remoteFileName
             End If
 
             remoteFileName = remoteRoot & remoteFileName
@@ -754,7 +758,7 @@ Public Class DartSftpClient
 
                 If entry.Name = ".." Then Continue For
 
-                remoteFileName = entry.Path & entry.Name.Replace(entry.Path, String.Empty)
+                remoteFileName = entry.Path & If(String.IsNullOrEmpty(entry.Path), entry.Name, entry.Name.Replace(entry.Path, String.Empty))
 
                 ' When the listing gives no path, the name is taken relative to remoteRoot.
                 If String.IsNullOrEmpty(entry.Path) = True Then
