@@ -57,8 +57,8 @@ Namespace Connects
 
 		Public ReadOnly Property Stream() As SegmentedStream Implements IRemoteLoginClient.Stream
 			Get
-				' Built once around the session stream present at first access. A later Login does
-				' not rebuild it.
+				' Built at first access around the session stream present then. Login clears it, so
+				' it is rebuilt around the new session stream.
 				If _segmentedStream Is Nothing Then
 					_segmentedStream = New SegmentedStream(_sessionStream)
 				End If
@@ -91,6 +91,7 @@ Namespace Connects
 			End If
 			_baseClient.Authenticate(username, password)
 			_sessionStream = _baseClient.StartShell()
+			_segmentedStream = Nothing
 			' The first prompt gets a fifth of ConnectTimeout, e.g. 30000 becomes 6000. After that
 			' the read timeout is the full ConnectTimeout, not ReceiveTimeout, until
 			' ReceiveTimeout is set again.
@@ -112,7 +113,9 @@ Namespace Connects
 
 		Public Sub Close() Implements IRemoteLoginClient.Close
 			' The shell stream is disposed before the connection under it is closed.
-			_sessionStream.Dispose()
+			If _sessionStream IsNot Nothing Then
+				_sessionStream.Dispose()
+			End If
 			_baseClient.Close()
 		End Sub
 	End Class
