@@ -749,10 +749,10 @@ Namespace Controller
 
             ' ログファイルの出力
             Dim manager = New ManufactureManager()
-            ' A second manager opens the archive by the same name pattern and password in the work
-            ' directory. It adds the list of skipped folders and the list of empty folders.
-            manager.WorkDirectory = _workDirectory
-            manager.ZipFileName = String.Format("{0}.zip", DateTime.Now.ToString(CStr(tokens(3)).Split("/"c)(0)))
+            ' A second manager opens the archive just written, with the same password. It adds
+            ' the list of skipped folders and the list of empty folders.
+            manager.WorkDirectory = Path.GetDirectoryName(_recentFileName)
+            manager.ZipFileName = Path.GetFileName(_recentFileName)
             manager.Password = CStr(tokens(3)).Split("/"c)(1)
             manager.Server = server
             ' ログファイル作成
@@ -1089,7 +1089,7 @@ Namespace Controller
             Select Case server.SystemType
                 Case SystemTypes.tfm_Linux_server, SystemTypes.tfm_Linux_client
                     ' ディレクトリがファイルだと、エラーとなる場合がある
-                    ftp.SetDirectory(Path.GetDirectoryName(targetPath) & "/")
+                    ftp.SetDirectory(Path.GetDirectoryName(targetPath).Replace(Path.DirectorySeparatorChar, "/"c).TrimEnd("/"c) & "/")
             End Select
             ' RMD is sent last, after everything in the folder has been removed.
             ftp.Invoke(FtpCommand.RemoveDirectory, directory)
@@ -1697,7 +1697,9 @@ Namespace Controller
                 If Zip.Read("version.txt") > 0 Then
                     Dim dataModel As SystemModelDefault = CType(server.GetParameter("SystemDefault"), SystemModelDefault)
                     Dim soft As ServerEntity = New ServerEntity()
-                    Dim version As Integer = (New VersionStream(Zip.BaseStream, dataModel.GetTemplateFullPath())).Read(soft)
+                    Using sm As VersionStream = New VersionStream(Zip.BaseStream, dataModel.GetTemplateFullPath())
+                        Dim version As Integer = sm.Read(soft)
+                    End Using
                     VersionValidator.Validate(server, soft, True)
                 End If
             End Using
@@ -1997,7 +1999,11 @@ Namespace Controller
                         writer.Flush()
                     ElseIf tokens(2).StartsWith(software_Start, StringComparison.InvariantCultureIgnoreCase) Then
                         ' '17:10:46:461,MSG2028,Software Start,OdCs3 VER1.03.01 Program start up'
-                        Dim m = tokens(3).Replace("VER ", String.Empty)
+                        Dim m = tokens(3)
+                        Dim vi = m.IndexOf("VER", StringComparison.Ordinal)
+                        If vi > -1 Then
+                            m = m.Substring(vi + 3).TrimStart()
+                        End If
                         Dim si = m.IndexOf(" ", StringComparison.InvariantCultureIgnoreCase)
                         If si > -1 Then
                             m = m.Substring(0, si)
@@ -2327,6 +2333,9 @@ Namespace Controller
                                                          End Function)
 
 
+            If lfile Is Nothing Then
+                Return
+            End If
             Dim lines As List(Of String) = New List(Of String)()
             Using reader As StreamReader = New StreamReader(lfile.LocalStream)
                 While Not reader.EndOfStream AndAlso lines.Count <= 3
@@ -2582,6 +2591,7 @@ Namespace Controller
                 End If
 
             Loop While Not valid AndAlso retry >= 0
+            ping.Dispose()
 
             ' With IgnoreException set, a failed check returns quietly and the script goes on.
             If Not valid AndAlso Not action.IgnoreException Then
