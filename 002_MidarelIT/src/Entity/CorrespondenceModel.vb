@@ -79,7 +79,7 @@ Namespace Entity
             foo.SoftwareVersion = SoftwareVersion
             foo.WebVersion = WebVersion
             foo.UseConnectionSSL = UseConnectionSSL
-            foo.DefaultSetting = DefaultSetting
+            foo.DefaultSetting = If(DefaultSetting Is Nothing, Nothing, DefaultSetting.Clone())
             Return foo
         End Function
 
