@@ -249,7 +249,7 @@ Namespace Manager
 								
 							Catch ex As Exception
 								If Not action.IgnoreException Then
-									OnActionExecution(server, action, Nothing)
+									OnActionExecution(server, action, ex)
 								End If
 								If action.Response.ToLower() = "false" Then
 									isComplete = True
