@@ -130,18 +130,20 @@ Namespace Manager
             Dim entryCollection As New ArchiveFileCollection()
 
             entryCollection.AddFtpFiles(files)
-            If isConvert Then
-                Convert(entryCollection)
-            End If
-            Compress(entryCollection)
-
-            ' Local streams are closed only after Compress, because the entries are read from them
-            ' while zipping.
-            For Each file As FtpFile In files
-                If file.LocalStream IsNot Nothing Then
-                    file.LocalStream.Close()
+            Try
+                If isConvert Then
+                    Convert(entryCollection)
                 End If
-            Next
+                Compress(entryCollection)
+            Finally
+                ' Local streams are closed only after Compress, because the entries are read from them
+                ' while zipping.
+                For Each file As FtpFile In files
+                    If file.LocalStream IsNot Nothing Then
+                        file.LocalStream.Close()
+                    End If
+                Next
+            End Try
         End Sub
 
         Private Sub Compress(ByVal collection As ArchiveFileCollection)
