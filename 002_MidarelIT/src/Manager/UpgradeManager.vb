@@ -246,8 +246,13 @@ Namespace Manager
                     ' decide.
                     Dim regexNotNumeric As New Regex("[^0-9]")
                     Dim regexNumeric As New Regex("[0-9]")
-                    result = Convert.ToInt32(regexNotNumeric.Replace(sourceArrayElement, String.Empty)).CompareTo( _
-                                Convert.ToInt32(regexNotNumeric.Replace(destinationArrayElement, String.Empty)))
+                    Dim sourceDigits As String = regexNotNumeric.Replace(sourceArrayElement, String.Empty)
+                    Dim destinationDigits As String = regexNotNumeric.Replace(destinationArrayElement, String.Empty)
+                    If String.IsNullOrEmpty(sourceDigits) OrElse String.IsNullOrEmpty(destinationDigits) Then
+                        result = String.Compare(sourceDigits, destinationDigits, StringComparison.Ordinal)
+                    Else
+                        result = Convert.ToInt32(sourceDigits).CompareTo(Convert.ToInt32(destinationDigits))
+                    End If
                     If result = 0 Then
                         result = String.Compare(regexNumeric.Replace(sourceArrayElement, String.Empty), _
                                                 regexNumeric.Replace(destinationArrayElement, String.Empty))
@@ -310,7 +315,9 @@ Namespace Manager
             ' Parsing uses the invariant culture so that "." is always the decimal point, whatever
             ' the machine's regional settings.
             Dim ret As Decimal = New Decimal(-1, -1, -1, True, 0)
-            Decimal.TryParse(value, NumberStyles.Float, CultureInfo.InvariantCulture, ret)
+            If Not Decimal.TryParse(value, NumberStyles.Float, CultureInfo.InvariantCulture, ret) Then
+                ret = New Decimal(-1, -1, -1, True, 0)
+            End If
             Return ret
         End Function
 
