@@ -11,9 +11,9 @@ Public Class VersionAnalyzeManager
 		Dim endIndex As Integer
 		Dim versionAspect As String = """version"":"
 		Dim versionStartIndex As Integer = response.IndexOf(versionAspect)
+		If (versionStartIndex < 0) Then Throw New ApplicationException("バージョン情報が見つからない。")
 		endIndex = response.Substring(versionStartIndex + versionAspect.Length).IndexOf(",")
 		If (endIndex < 0) Then endIndex = response.Substring(versionStartIndex + versionAspect.Length).IndexOf("}")
-		If (versionStartIndex < 0) Then Throw New ApplicationException("バージョン情報が見つからない。")
 
 		server.Version = response.Substring(versionStartIndex + versionAspect.Length).Substring(0, endIndex).Trim(""""c)
 		' Release records the time of analysis, not a date from the response.
