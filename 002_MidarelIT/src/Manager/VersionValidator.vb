@@ -22,9 +22,9 @@ Namespace Manager
         ''' <param name="server">Server</param>
         ''' <param name="zipVersion">Zip</param>
         Private Sub ValidateLanguage(ByVal server As ServerEntity, ByVal zipVersion As ServerEntity)
-            ' Language codes are compared only for Amtc systems whose server type is ROUTER, and
+            ' Language codes are compared only for Amtc systems whose server type is not ROUTER, and
             ' the comparison ignores case.
-            If server.SystemType = SystemTypes.Amtc AndAlso server.ServerType = ServerTypes.ROUTER Then
+            If server.SystemType = SystemTypes.Amtc AndAlso server.ServerType <> ServerTypes.ROUTER Then
                 If server.Language.Equals(zipVersion.Language, StringComparison.InvariantCultureIgnoreCase) = False Then
                     Throw New ApplicationException(String.Format("言語Versionが一致しない。 Server:{0} - Zip:{1}", server.Language, zipVersion.Language))
                 End If
