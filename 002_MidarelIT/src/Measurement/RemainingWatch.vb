@@ -15,7 +15,7 @@ Namespace Measurement
         Private _wholeValue As Decimal
         Private _stopwatch As New Stopwatch
         Private _timer As Timer
-        Private _isStoped As Boolean = False
+        Private ReadOnly _tickLock As New Object
         Private _updated As EventHandler
 
         Public Property SynchronizingObject() As System.ComponentModel.ISynchronizeInvoke
@@ -61,12 +61,11 @@ Namespace Measurement
 
         Protected Sub Elapsed(ByVal sender As Object, ByVal e As ElapsedEventArgs)
             ' A tick that arrives while the previous tick's handlers are still running is dropped.
-            If _isStoped Then Exit Sub
+            If Not System.Threading.Monitor.TryEnter(_tickLock) Then Exit Sub
             Try
-                _isStoped = True
                 OnUpdated(e)
             Finally
-                _isStoped = False
+                System.Threading.Monitor.Exit(_tickLock)
             End Try
         End Sub
 
