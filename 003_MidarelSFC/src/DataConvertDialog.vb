@@ -57,7 +57,7 @@ Public Class DataConvertDialog
 	Private Sub SourceFilePathTextBox_TextChanged(sender As Object, e As EventArgs) Handles SourceFilePathTextBox.TextChanged
 		Me.IsSelectedValidSource = False
 		Me.CheckSourceFilePath()
-		Me.IsSelectedValidSource = True
+		Me.IsSelectedValidSource = IO.File.Exists(Me.SourceFilePathTextBox.Text)
 	End Sub
 
 	Private Sub SourceBrowseButton_Click(sender As Object, e As EventArgs) Handles SourceBrowseButton.Click
@@ -187,8 +187,8 @@ Public Class DataConvertDialog
 
 	Private Sub CheckSourceFilePath()
 
-		' An empty or missing path returns without reading, and the caller then marks the source
-		' as valid.
+		' An empty or missing path returns without reading, and the caller then leaves the source
+		' invalid.
 		If String.IsNullOrEmpty(Me.SourceFilePathTextBox.Text) = True Then Return
 		If IO.File.Exists(Me.SourceFilePathTextBox.Text) = False Then Return
 
