@@ -12,6 +12,7 @@ Public Class DownloadProgressDialog
 
 #Region "event handler"
     Private _restartable As Boolean
+    Private _lastAnimatedText As String
     ''' <summary>
     ''' タイマー処理
     ''' </summary>
@@ -33,6 +34,10 @@ Public Class DownloadProgressDialog
                 Return
             End If
             Dim patern As String = MessageLabel.Text
+            If patern <> _lastAnimatedText Then
+                ' A new message carries no dots from earlier ticks yet.
+                i = 0
+            End If
             ' This takes the last i characters, which are the dots added on the last tick, so
             ' they are stripped before the next count is appended.
             Dim dot As String = patern.Substring(patern.Length - i)
@@ -44,6 +49,7 @@ Public Class DownloadProgressDialog
                 i = 0
             End If
             MessageLabel.Text = patern + New String("."c, i)
+            _lastAnimatedText = MessageLabel.Text
         Catch ex As Exception
             ShowException(ex)
         Finally
