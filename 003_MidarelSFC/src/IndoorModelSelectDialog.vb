@@ -145,6 +145,8 @@ Public Class IndoorModelSelectDialog
 
         Dim bFlag As Boolean
 
+        Me.shtIndoor.BeginOperation()
+
         Try
             If Not DirectCast(sender, RadioButton).Checked Then
                 Exit Sub
@@ -259,8 +261,6 @@ Public Class IndoorModelSelectDialog
                 oIndoorCapacityList.Sort(comp)
             End If
 
-
-            Me.shtIndoor.BeginOperation()
 
             ' Zeroing MaxRows first drops the previous model's rows, so no stale value or tag
             ' survives a shorter list.
