@@ -82,11 +82,10 @@ Public Class LevelSettingDialog
         ' runs down through every later level that has the handler attached.
         If chk.Checked = False Then
             Dim ctlChk As Control = Me.Controls(String.Format("chkZone{0}", num + 1))
-            If ctlChk Is Nothing Then
-                Exit Sub
+            If ctlChk IsNot Nothing Then
+                Dim chkNextZone As CheckBox = DirectCast(ctlChk, CheckBox)
+                chkNextZone.Checked = chk.Checked
             End If
-            Dim chkNextZone As CheckBox = DirectCast(ctlChk, CheckBox)
-            chkNextZone.Checked = chk.Checked
         End If
 
         If Not TypeOf chk.Tag Is LevelEntity Then
