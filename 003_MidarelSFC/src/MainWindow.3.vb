@@ -144,8 +144,8 @@ Partial Public Class MainWindow
                 uploadWindow.ShowDialog(Me)
             End Using
         Catch ex As Exception
-            ' Failures here go only to Trace output; no message box is shown.
-            Trace.Write(ex)
+            ' Failures here are written to Trace output and shown to the user.
+            ShowException(ex)
         End Try
 
     End Sub
@@ -269,6 +269,9 @@ Partial Public Class MainWindow
 
                 Dim manager As New SettingManager
                 Dim settings As Settings = manager.Read(history.FilePath)
+                If settings Is Nothing Then
+                    Throw New ApplicationException(MessageManager.GetMessage(2)) ' "読込に失敗しました。"
+                End If
                 Execute(settings, history.FilePath)
 
             End If
