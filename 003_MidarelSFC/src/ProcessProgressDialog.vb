@@ -81,6 +81,8 @@ Public Class ProcessProgressDialog
 
             Dim _messageText As String = MessageLabel.Text
 
+            If (_index > _messageText.Length) Then _index = 0
+
             ' Example with "Saving..": index 2 takes "..", strips it, then index 3 shows
             ' "Saving..."; the next tick wraps to 0 and shows "Saving".
             Dim _messageEdge As String = _
