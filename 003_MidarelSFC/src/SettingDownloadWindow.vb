@@ -190,8 +190,10 @@ Public Class SettingDownloadWindow
 
         Dim ping As New PSC.Framework.Net.Sockets.Ping()
         For index As Integer = 1 To sendCount
-            Dim sendPing As New System.Net.NetworkInformation.Ping()
-            Dim reply As System.Net.NetworkInformation.PingReply = sendPing.Send(ipAddress)
+            Dim reply As System.Net.NetworkInformation.PingReply
+            Using sendPing As New System.Net.NetworkInformation.Ping()
+                reply = sendPing.Send(ipAddress)
+            End Using
             If reply.Status = System.Net.NetworkInformation.IPStatus.Success Then
                 result.AppendLine( _
                     String.Format(Me.MessageManager.GetMessage(1402), _
