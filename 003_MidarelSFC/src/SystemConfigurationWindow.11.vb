@@ -391,9 +391,9 @@ Partial Public Class SystemConfigurationWindow
                         'If a B product without central control address of B200 product was changed to ordinary 
                         'After the product of NON BL200 model of central control address will be free processing.
                         If oldPacblpFlag AndAlso i.ModelType <> ModelTypes.PACBLP Then
-                            ' Column 4 is the ModelNo column in ValueChanged. It is reset to 0
-                            ' only when the row leaves PACBLP.
-                            shtIndoor.SetValue(4, Me.shtIndoor.ActivePosition.Row, 0)
+                            ' Column 2 is the central address column in ValueChanged. It is
+                            ' cleared only when the row leaves PACBLP.
+                            shtIndoor.SetValue(2, Me.shtIndoor.ActivePosition.Row, Nothing)
                         End If
 
                         If Me.Settings.SystemType = SystemTypes.AE200 Then
