@@ -129,7 +129,7 @@ Partial Public Class SystemConfigurationWindow
 
             ' DragEventArgs gives screen coordinates, so the offset computed here is subtracted
             ' before the hit test, and a drop that lands on no node is ignored.
-            Dim p As Point = ZoneTreeView.PointToScreen(ZoneTreeView.Location)
+            Dim p As Point = ZoneTreeView.PointToScreen(Point.Empty)
             If ZoneTreeView.GetNodeAt(e.X - p.X, e.Y - p.Y) Is Nothing Then
                 Exit Sub
             End If
