@@ -415,6 +415,7 @@ Partial Public Class SystemConfigurationWindow
                 ' 容量
                 Dim capacity As Midarel.Entity.IndoorCapacity = Parameter.EquipmentEntity.GetIndoorCapacity(indoor.ModelType, indoor.CapacityNo)
                 If capacity Is Nothing Then
+                    Me.SetZoneFocus(zone)
                     Me.SetSheetFocus(7, indoorIndex, Me.shtIndoor)
                     Throw New ApplicationException(Me.MessageManager.GetMessage(284))
                 End If
