@@ -332,9 +332,9 @@ Partial Public Class SystemConfigurationWindow
                                 AndAlso (Me.Settings.SystemType = SystemTypes.AHU _
                                 OrElse Me.Settings.SystemType = SystemTypes.SkyEye) Then
                                 'AHU、SkyEye 本体部の場合
-                                pulseIf = Me.Settings.ControllerBuildInSetting.PulseInterface(pulse)
+                                pulseIf = Me.Settings.ControllerBuildInSetting.PulseInterface(p)
                             Else
-                                pulseIf = serverConfig.PulseInterface(pulse)
+                                pulseIf = serverConfig.PulseInterface(p)
                             End If
 
                             For c As Integer = 0 To pulseIf.Channels.Length - 1
@@ -344,7 +344,7 @@ Partial Public Class SystemConfigurationWindow
                                 If pulseChannel Is cnl Then Continue For
 
                                 If cnl.IOFunction = IOFunctions.Pulse AndAlso cnl.SerialNo = pulseChannel.SerialNo Then
-                                    Me.cmbServer.SelectedIndex = serverConfig.No
+                                    Me.cmbServer.SelectedIndex = serverConfig.No - 1
                                     SetSheetFocus(3, pulse * 8 + ch, shtInterfaceSettingPulse)
                                     Throw New ApplicationException(Me.MessageManager.GetMessage(291))
                                 End If
@@ -533,6 +533,7 @@ Partial Public Class SystemConfigurationWindow
 
         'フラグを初期化
         Dim isMultiFamily As Boolean = False
+        Dim isMultiFamilyShown As Boolean = False
 
         For Each zone As Midarel.Entity.ZoneComposite In Me.Settings.ZoneSetting.GetZoneList
             If StringUtility.HasExclusionCharacter(SystemDefault.ExclusionString, zone.Name, Me.Settings.SystemType) = True Then
@@ -622,7 +623,7 @@ Partial Public Class SystemConfigurationWindow
                     ' Bit-mask test: the indoor capacity's UnitType must contain every bit of the
                     ' outdoor UnitType. With outdoor 0b0100, indoor 0b0110 passes and indoor
                     ' 0b0010 fails.
-                    If (indoorCap.UnitType And outdoorConfig.UnitType) <> outdoorConfig.UnitType Then
+                    If indoorCap IsNot Nothing AndAlso (indoorCap.UnitType And outdoorConfig.UnitType) <> outdoorConfig.UnitType Then
                         SetZoneFocus(zone)
                         SetSheetFocus(7, row, shtIndoor)
 
@@ -638,6 +639,7 @@ Partial Public Class SystemConfigurationWindow
                 '設定容量master存在確認
                 Dim capacityMaster = Parameter.EquipmentEntity.GetIndoorCapacity(indoorConfig.ModelType, indoorConfig.CapacityNo)
                 If capacityMaster Is Nothing Then
+                    SetZoneFocus(zone)
                     SetSheetFocus(7, row, shtIndoor)
                     Throw New ApplicationException(Me.MessageManager.GetMessage(284))
                 End If
@@ -704,7 +706,8 @@ Partial Public Class SystemConfigurationWindow
 
             Next
 
-            If isMultiFamily = True Then
+            If isMultiFamily = True AndAlso isMultiFamilyShown = False Then
+                isMultiFamilyShown = True
                 ' Cancelling throws OperationCanceledException rather than ApplicationException,
                 ' so a user cancel stays separate from a validation failure.
                 If Me.MessageManager.Show(279, MessageBoxButtons.OKCancel, MessageBoxIcon.Information) <> DialogResult.OK Then
