@@ -311,6 +311,7 @@ Partial Public Class SystemConfigurationWindow
 
         ' 室内機
         Dim asked As Boolean = False
+        Dim shown As Boolean = False
         For Each zone1 As ZoneComposite In Settings.ZoneSetting.GetZoneList()
             Dim indoorListForZone As List(Of IndoorSetting)
             Dim indoorList As List(Of IndoorSetting)
@@ -449,7 +450,7 @@ Partial Public Class SystemConfigurationWindow
                     ' The indoor capacity's UnitType must contain every bit of the outdoor
                     ' UnitType. With outdoor 0b0010, indoor 0b0110 passes and indoor 0b0100
                     ' fails.
-                    If (multiIndoorCapacity.UnitType And outdoor.UnitType) <> outdoor.UnitType Then
+                    If multiIndoorCapacity IsNot Nothing AndAlso (multiIndoorCapacity.UnitType And outdoor.UnitType) <> outdoor.UnitType Then
                         Me.SetZoneFocus(zone1)
                         Me.SetSheetFocus(7, indoorIndex, Me.shtIndoor)
                         Dim indoorModel As IndoorModel = Parameter.EquipmentEntity.GetIndoorModel(Convert.ToInt32(indoor1.ModelType))
@@ -472,6 +473,7 @@ Partial Public Class SystemConfigurationWindow
                 ' to the model-name column.
                 If indoorCapacityEntity Is Nothing Then
                     ' 容量
+                    Me.SetZoneFocus(zone1)
                     Me.SetSheetFocus(7, indoorIndex, Me.shtIndoor)
                     Throw New ApplicationException(MessageManager.GetMessage(284))
                 End If
@@ -545,9 +547,12 @@ Partial Public Class SystemConfigurationWindow
 
             ' Cancel raises OperationCanceledException rather than ApplicationException, so a
             ' caller can tell a user cancel apart from a validation error.
-            If asked AndAlso Me.MessageManager.Show(279, MessageBoxButtons.OKCancel, MessageBoxIcon.Information) <> System.Windows.Forms.DialogResult.OK Then
-                ' 親子割付けをして下さい。
-                Throw New OperationCanceledException()
+            If asked AndAlso Not shown Then
+                shown = True
+                If Me.MessageManager.Show(279, MessageBoxButtons.OKCancel, MessageBoxIcon.Information) <> System.Windows.Forms.DialogResult.OK Then
+                    ' 親子割付けをして下さい。
+                    Throw New OperationCanceledException()
+                End If
             End If
 
             For serialRowNo As Integer = 0 To indoorListForZone.Count - 1
