@@ -337,6 +337,12 @@ Partial Public Class SystemConfigurationWindow
 
                         Dim indoorCapacity As IndoorCapacity = Parameter.EquipmentEntity.GetIndoorCapacity(CInt(indoor.ModelType), indoor.CapacityNo)
 
+                        If indoorCapacity Is Nothing Then
+                            Me.SetZoneFocus(zone)
+                            Me.SetSheetFocus(7, i, Me.shtIndoor)
+                            Throw New ApplicationException(Me.MessageManager.GetMessage(284))
+                        End If
+
                         ' UnitType is treated as bit flags, and the indoor capacity must contain
                         ' every bit of the outdoor type. For example, outdoor 2 with indoor 3
                         ' passes because 3 And 2 = 2, while indoor 1 fails because 1 And 2 = 0.
@@ -354,6 +360,7 @@ Partial Public Class SystemConfigurationWindow
                     Dim indoorCapacityCheckCapacity As IndoorCapacity = Parameter.EquipmentEntity.GetIndoorCapacity(CInt(indoor.ModelType), indoor.CapacityNo)
 
                     If indoorCapacityCheckCapacity Is Nothing Then
+                        Me.SetZoneFocus(zone)
                         Me.SetSheetFocus(7, i, Me.shtIndoor)
                         Throw New ApplicationException(Me.MessageManager.GetMessage(284))
                     End If
