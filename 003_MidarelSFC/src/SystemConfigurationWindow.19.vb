@@ -59,6 +59,7 @@ Partial Public Class SystemConfigurationWindow
         '確認フラグ
         '================================================================================
         Dim isHudConfirmed As Boolean = False
+        Dim isHudShown As Boolean = False
 
 
         'ゾーン毎並び順で
@@ -135,7 +136,7 @@ Partial Public Class SystemConfigurationWindow
                     ' Every UnitType bit of the outdoor unit must also be set in the capacity's
                     ' UnitType. Outdoor 4 with capacity 6 passes (6 And 4 = 4); capacity 2 fails
                     ' (2 And 4 = 0).
-                    If (parentCapa.UnitType And parentOutdoor.UnitType) <> parentOutdoor.UnitType Then
+                    If parentCapa IsNot Nothing AndAlso (parentCapa.UnitType And parentOutdoor.UnitType) <> parentOutdoor.UnitType Then
                         SetZoneFocus(zone)
                         Me.SetSheetFocus(7, i, shtIndoor)
                         Dim indoorModel As Midarel.Entity.IndoorModel = Parameter.EquipmentEntity.GetIndoorModel(Convert.ToInt32(indoor.ModelType))
@@ -159,6 +160,7 @@ Partial Public Class SystemConfigurationWindow
 
                 ' A model type and capacity pair with no matching capacity entry is rejected.
                 If ic Is Nothing Then
+                    SetZoneFocus(zone)
                     Me.SetSheetFocus(7, i, Me.shtIndoor)
                     Throw New ApplicationException(MessageManager.GetMessage(284))
                 End If
@@ -245,7 +247,8 @@ Partial Public Class SystemConfigurationWindow
             Next
 
             '正常にループし、ゾーンをまたいでごとの確定していればダイヤログを出す
-            If isHudConfirmed = True Then
+            If isHudConfirmed = True AndAlso isHudShown = False Then
+                isHudShown = True
                 'ゾーンをまたいだユニットが設定されています。よろしいですか？
 
                 If MessageManager.Show(279, MessageBoxButtons.OKCancel, MessageBoxIcon.Information) <> Windows.Forms.DialogResult.OK Then
