@@ -12,6 +12,9 @@ Imports Midarel.SFC.Sheets
 Partial Public Class SystemConfigurationWindow
     Inherits BaseWindow
 
+    ' DIO信号列(0,1)の元の幅
+    Private _dioColumnBaseWidths As Integer() = Nothing
+
     ''' <summary>
     ''' 切り替えたシステムのモデルに合わせて、チャンネル項目を切り替える
     ''' </summary>
@@ -119,11 +122,14 @@ Partial Public Class SystemConfigurationWindow
                 Me.shtInterfaceAddress.RowHeaders(0, 16).Caption = systemName
                 Me.shtInterfaceAddress.RowHeaders(0, 206).Caption = systemName
                 ' DIO信号各列幅を調整
-                wIdx = Me.shtInterfaceSettingDio.Columns(0).Width
-                ' The width is reduced from the current value, not set to a fixed one, so
-                ' every pass through this branch takes another 60 and 40 off these columns.
+                If _dioColumnBaseWidths Is Nothing Then
+                    _dioColumnBaseWidths = New Integer() {Me.shtInterfaceSettingDio.Columns(0).Width, Me.shtInterfaceSettingDio.Columns(1).Width}
+                End If
+                wIdx = _dioColumnBaseWidths(0)
+                ' The width is reduced from the width first seen here, so every pass through
+                ' this branch gives these columns the same result.
                 Me.shtInterfaceSettingDio.Columns(0).Width = wIdx - 60
-                wIdx = Me.shtInterfaceSettingDio.Columns(1).Width
+                wIdx = _dioColumnBaseWidths(1)
                 Me.shtInterfaceSettingDio.Columns(1).Width = wIdx - 40
                 ' アナログ番号の列ヘッダーをモデルに合わせて[（モデル）]に変更
                 CType(Me.shtOutdoor, GrapeCity.Win.ElTabelleSheet.Sheet).ColumnHeaders(1, 0).Caption = MessageManager.GetMessage(Messages.MultiConSettingModelAnalogNo)
@@ -300,6 +306,8 @@ Partial Public Class SystemConfigurationWindow
         ' 制御結線
         controlLinkSheets = New Sheets.ControlLinkSheets(Me.ControlLinkSheet, Settings)
         controlLinkSheets.SetValue()
+        RemoveHandler Me.ControlLinkSheet.CornerHeaders.HeaderClick, AddressOf Me.ControlLinkSheet_NoHeaderClick
+        RemoveHandler Me.ControlLinkSheet.ColumnHeaders.HeaderClick, AddressOf Me.ControlLinkSheet_HeaderClick
         AddHandler Me.ControlLinkSheet.CornerHeaders.HeaderClick, AddressOf Me.ControlLinkSheet_NoHeaderClick
         AddHandler Me.ControlLinkSheet.ColumnHeaders.HeaderClick, AddressOf Me.ControlLinkSheet_HeaderClick
         ChangeControlCommunicationEnabled(Me.ControlLinkDeleteButton, Me.ControlLinkSheet)
@@ -313,11 +321,13 @@ Partial Public Class SystemConfigurationWindow
         ' パートナー機器
         controlPartnerSheets = New Sheets.ControlPartnerSheets(Me.ControlPartnerSheet, Settings)
         controlPartnerSheets.SetValue()
+        RemoveHandler Me.ControlPartnerSheet.RowHeaders.HeaderClick, AddressOf Me.ControlPartnerSheet_SelectChanged
         AddHandler Me.ControlPartnerSheet.RowHeaders.HeaderClick, AddressOf Me.ControlPartnerSheet_SelectChanged
         ChangeControlCommunicationEnabled(Me.ControlPartnerDeleteButton, Me.ControlPartnerSheet)
 
         controlForeignDeviceSheets = New Sheets.ControlForeignDeviceSheets(Me.ControlForeignDeviceSheet, Settings)
         controlForeignDeviceSheets.SetValue()
+        RemoveHandler Me.ControlForeignDeviceSheet.RowHeaders.HeaderClick, AddressOf Me.ControlForeignDeviceSheet_SelectChanged
         AddHandler Me.ControlForeignDeviceSheet.RowHeaders.HeaderClick, AddressOf Me.ControlForeignDeviceSheet_SelectChanged
         ChangeControlCommunicationEnabled(Me.ControlForeignDeviceDeleteButton, Me.ControlForeignDeviceSheet)
 
