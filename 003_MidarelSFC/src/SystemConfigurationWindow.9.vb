@@ -140,9 +140,10 @@ Partial Public Class SystemConfigurationWindow
 
         ' While the sheet is not Reentrant, no confirmation or validation takes place.
         If Not Me.shtInterfaceSettingPulse.Reentrant Then Exit Sub
-        ' With no old value there is nothing to confirm. The same applies when the old function is
+        ' With no old function there is nothing to confirm. The same applies when the old function is
         ' None.
-        If e.OldValue Is Nothing Then Exit Sub
+        If e.OldValue Is Nothing AndAlso _
+            e.Position.Column = SystemConst.InterfaceSettingColumns.IOFunction Then Exit Sub
 
 
         Select Case e.Position.Column
