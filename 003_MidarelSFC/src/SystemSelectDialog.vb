@@ -45,6 +45,7 @@ Public Class SystemSelectDialog
             Execute()
             Me.Close()
         Catch ex As Exception
+            Me.DialogResult = System.Windows.Forms.DialogResult.None
             ShowException(ex)
         End Try
     End Sub
