@@ -454,7 +454,14 @@ Public Class TenantSettingDialog
         If Not TypeOf node.Tag Is ZoneComposite Then Return
 
         '要素があるなら、要素を検索して、要素の持たない場所を割り当てる。
-        Dim zone As ZoneComposite = CType(node.Tag, ZoneComposite)
+        Me.ClearDemandInfomation(demand, CType(node.Tag, ZoneComponent))
+    End Sub
+
+    ''' <summary>
+    ''' [要求の情報をクリアする]
+    ''' </summary>
+    Private Sub ClearDemandInfomation(ByVal demand As DemandEntity, ByVal zone As ZoneComponent)
+
         ' Zones that held the deleted recipient become unassigned. Higher numbers shift down to
         ' keep No = position + 1: deleting No 2 of 4 turns 3 into 2 and 4 into 3.
         If zone.DemandNo = demand.No Then
@@ -467,10 +474,12 @@ Public Class TenantSettingDialog
         End If
 
         '下位の階層を調整。
-        For Each child As Windows.Forms.TreeNode In node.Nodes
-            ' This walks tree nodes, so it reaches only zones that have a node at the moment.
-            Me.ClearDemandInfomation(demand, child)
-        Next child
+        If TypeOf zone Is ZoneComposite Then
+            For Each child As ZoneComponent In CType(zone, ZoneComposite).Children
+                ' This walks the data children, so it also reaches indoor units and zones without a node.
+                Me.ClearDemandInfomation(demand, child)
+            Next child
+        End If
     End Sub
 
     ''' <summary>
@@ -557,7 +566,7 @@ Public Class TenantSettingDialog
         ' head is the first child with a recipient. isMix records whether any later assigned child
         ' differs from it.
         For Each child As ZoneComponent In parent.Children
-            If TypeOf child Is ZoneComponent AndAlso child.DemandNo <> 0 Then
+            If TypeOf child Is ZoneComposite AndAlso child.DemandNo <> 0 Then
                 '要素がある場合のみ対応。最初の要求を保持。
                 If head Is Nothing Then
                     head = CType(child, ZoneComposite)
