@@ -4,6 +4,7 @@ Imports PSC.Framework.Net.Scripts
 Public Class UploadProgressDialog
 
     Private _restartable As Boolean
+    Private _lastAnimatedText As String
 
     Public Sub New()
 
@@ -25,11 +26,14 @@ Public Class UploadProgressDialog
             End If
             Dim str As String
             Dim labelText As String = MessageLabel.Text
+            If labelText <> _lastAnimatedText Then
+                ' A new message carries no dots from earlier ticks yet.
+                dotCount = 0
+            End If
             ' This strips the dots added on the last tick before adding 0 to 3 new ones. For
-            ' example, "Uploading.." with dotCount 2 becomes "Uploading...". The dot check keeps a
-            ' new message, which has no dots, from losing its own characters.
+            ' example, "Uploading.." with dotCount 2 becomes "Uploading...".
             str = labelText.Substring(labelText.Length - dotCount)
-            If str.Contains(".") Then
+            If str = New String("."c, dotCount) Then
                 labelText = labelText.Substring(0, labelText.Length - dotCount)
             End If
             dotCount += 1
@@ -37,6 +41,7 @@ Public Class UploadProgressDialog
                 dotCount = 0
             End If
             MessageLabel.Text = labelText & New String("."c, dotCount)
+            _lastAnimatedText = MessageLabel.Text
         Catch ex As Exception
             MyBase.ShowException(ex)
         Finally
