@@ -435,8 +435,10 @@ Public Class UploadWindow
 
         For index As Integer = 1 To totalCount
 
-            Dim pingSender As New System.Net.NetworkInformation.Ping
-            Dim replay As PingReply = pingSender.Send(address)
+            Dim replay As PingReply
+            Using pingSender As New System.Net.NetworkInformation.Ping
+                replay = pingSender.Send(address)
+            End Using
             If replay.Status = IPStatus.Success Then
                 builder.AppendLine(String.Format(Me.MessageManager.GetMessage(1402), replay.Address, replay.RoundtripTime, replay.Options.Ttl))
                 sucessCount += 1
@@ -1233,7 +1235,7 @@ Public Class UploadWindow
 
         ' The AddFileLog setting is a format with one placeholder for the timestamp. The folder is
         ' created if missing, and a log is written even when no file was added.
-        Dim logFile As String = Path.Combine(AppUtils.GetAppPath, String.Format(AppUtils.GetAppSetting("AddFileLog"), DateTime.Now.ToString("yyyyMMddhhmmss")))
+        Dim logFile As String = Path.Combine(AppUtils.GetAppPath, String.Format(AppUtils.GetAppSetting("AddFileLog"), DateTime.Now.ToString("yyyyMMddHHmmss")))
         If Not IO.Directory.Exists(Path.GetDirectoryName(logFile)) Then
             IO.Directory.CreateDirectory(Path.GetDirectoryName(logFile))
         End If
