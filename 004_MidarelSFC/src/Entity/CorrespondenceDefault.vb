@@ -326,39 +326,39 @@ Namespace Entity
         End Function
 
         ''' <summary>
-        ''' XORs the hash of each property Equals compares, so equal instances hash alike. The
-        ''' string properties start as "", since calling GetHashCode on a Nothing string throws.
+        ''' XORs the hash of each property Equals compares, so equal instances hash alike. A
+        ''' Nothing string hashes as "", as Equals treats Nothing and "" alike.
         ''' Changing a property while the instance is a dictionary key or set member loses it there.
         ''' </summary>
         Public Overrides Function GetHashCode() As Integer
-            Return Me.TemplateFilePath.GetHashCode Xor _
-                    Me.AddressFilePath.GetHashCode Xor _
-                    Me.AddressSheetName.GetHashCode Xor _
-                    Me.Language.GetHashCode Xor _
+            Return If(Me.TemplateFilePath, "").GetHashCode Xor _
+                    If(Me.AddressFilePath, "").GetHashCode Xor _
+                    If(Me.AddressSheetName, "").GetHashCode Xor _
+                    If(Me.Language, "").GetHashCode Xor _
                     Me.AllowSettingGraph.GetHashCode Xor _
                     Me.AllowGroupingPulseChannel.GetHashCode Xor _
                     Me.NeedWebReboot.GetHashCode Xor _
-                    Me.MailSetting.GetHashCode Xor _
-                    Me.SupportAuthentication.GetHashCode Xor _
+                    If(Me.MailSetting, "").GetHashCode Xor _
+                    If(Me.SupportAuthentication, "").GetHashCode Xor _
                     Me.SupportedSmtpConnectionSecurity.GetHashCode Xor _
-                    Me.AdditionalUploadFileExtensions.GetHashCode Xor _
+                    If(Me.AdditionalUploadFileExtensions, "").GetHashCode Xor _
                     Me.Overwrite.GetHashCode Xor _
-                    Me.UploadableAdditionalFile.GetHashCode Xor _
+                    If(Me.UploadableAdditionalFile, "").GetHashCode Xor _
                     Me.Convertion.GetHashCode Xor _
                     Me.AllowDualSetPointSchedule.GetHashCode Xor _
                     Me.CorrectSummerTime.GetHashCode Xor _
                     Me.AllowControlObjectVentilationMode.GetHashCode Xor _
                     Me.AllowControlObjectVentilationCapacity.GetHashCode Xor _
                     Me.AllowControlObjectVentilationOperation.GetHashCode Xor _
-                    Me.LocalIDMaskPattern.GetHashCode Xor _
-                    Me.DefaultLocalID.GetHashCode Xor _
+                    If(Me.LocalIDMaskPattern, "").GetHashCode Xor _
+                    If(Me.DefaultLocalID, "").GetHashCode Xor _
                     Me.EnableControlModels.GetHashCode Xor _
                     Me.MaximumAllOutdoorCount.GetHashCode Xor _
                     Me.TogetherRemoteMonitoring.GetHashCode Xor _
                     Me.TogetherRemoteMonitoringType.GetHashCode Xor _
                     Me.DetailSettingMode.GetHashCode Xor _
                     Me.AllowMiddleEastESMA.GetHashCode Xor _
-                    Me.SupportIpAddressSearch.GetHashCode
+                    If(Me.SupportIpAddressSearch, "").GetHashCode
         End Function
 
     End Class
