@@ -247,6 +247,7 @@ Public MustInherit Class AbstractExcelManager
         ' ExportTemplate runs on a thread-pool thread and this method returns at once. EndInvoke
         ' is never called, so the caller gets no completion signal from here.
         Dim handler As New ExportTemplateDelegate(AddressOf ExportTemplate)
+        _passProcess = 0
         handler.BeginInvoke(savePath, Nothing, Nothing)
     End Sub
 
@@ -258,6 +259,7 @@ Public MustInherit Class AbstractExcelManager
         ' The subclass's ImportTemplate runs on a worker thread, so events it raises arrive on
         ' that thread unless SynchronizingObject is set.
         Dim handler As New ImportTemplateDelegate(AddressOf ImportTemplate)
+        _passProcess = 0
         handler.BeginInvoke(openPath, Nothing, Nothing)
     End Sub
 
@@ -308,12 +310,11 @@ Public MustInherit Class AbstractExcelManager
             Throw New ApplicationException(Me(1801))
         End If
         Dim types() As String = value.ToString.Split(","c)
-        ' Array.BinarySearch only finds entries reliably when the comma list in cell A1 is sorted
-        ' ascending by the default string comparer. Entries are not trimmed, so "1,2,5" matches
+        ' The comma list in cell A1 may be in any order. Entries are not trimmed, so "1,2,5" matches
         ' system type 2 but "1, 2" does not.
-        If Array.BinarySearch(types, Convert.ToInt32(_systemDefault.SystemType).ToString) < 0 Then
+        If Array.IndexOf(types, Convert.ToInt32(_systemDefault.SystemType).ToString) < 0 Then
             ' 機種のシートでチェック
-            If Array.BinarySearch(types, SettingUtility.GetSystemServerType(_systemDefault.SystemType, _systemDefault.ServerType).ToString) < 0 Then
+            If Array.IndexOf(types, SettingUtility.GetSystemServerType(_systemDefault.SystemType, _systemDefault.ServerType).ToString) < 0 Then
                 Throw New ApplicationException(Me(1801))
             End If
         End If
@@ -669,9 +670,8 @@ Public MustInherit Class AbstractExcelManager
     ''' </summary>
     ''' <param name="message">メッセージ</param>
     Protected Sub SetProgress(ByVal message As String, ByVal countUp As Boolean)
-        ' _passProcess only increases and is never reset, so a second run on the same instance
-        ' continues from the previous total. The value passed on as "percentage" is this step
-        ' count.
+        ' _passProcess is reset when a Begin method starts a run. The value passed on as
+        ' "percentage" is this step count.
         If countUp Then _passProcess += 1
         OnProgressChange(_passProcess, message)
     End Sub
