@@ -104,6 +104,7 @@ Namespace Manager
             Next
 
             config.Save(ConfigurationSaveMode.Full)
+            _cultureName = _newCultureName
         End Sub
 
 #End Region
