@@ -2155,7 +2155,7 @@ NextData:
             Select Case key.ToUpperInvariant
                 ' Rounding runs only for these keys, and only when a second subValue gives the
                 ' digit count. ADD 20 with {"0.5","1"} gives 20.5, rounded to 1 digit.
-                Case "ADD", "DEF", "MUL", "DIV"
+                Case "ADD", "SUB", "MUL", "DIV"
                     If subValue.Count > 1 Then
                         answer = NumberUtils.RoundJis(Convert.ToDouble(answer), Integer.Parse(subValue(1)))
                     End If
