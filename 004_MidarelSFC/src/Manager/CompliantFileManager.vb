@@ -177,7 +177,7 @@ Namespace Manager
 						' lines(3) becomes "1,addr", lines(4) becomes "2,addr", and later slots
 						' become empty. A later index that has its own Master entry is refilled by
 						' the outer loop.
-						For j As Integer = 1 To lines.Length - 1
+						For j As Integer = 1 To lines.Length - i
 							lines(i + j - 1) = String.Empty
 							If Settings.SystemSetting.GatewayCount >= j Then
 								Dim s As Midarel.Entity.ServerSetting = Settings.CompliantSetting
@@ -196,7 +196,7 @@ Namespace Manager
 					ElseIf templateSource.StartsWith("ioipaddress", StringComparison.InvariantCultureIgnoreCase) Then
 						Dim pInfo As System.Reflection.PropertyInfo = GetType(Midarel.Entity.SystemSetting).GetProperty("IOKitCount")
 						If pInfo IsNot Nothing Then
-							lines(i) = CType(pInfo.GetValue(Settings.SystemSetting, Nothing), String()).ToString()
+							lines(i) = Convert.ToString(pInfo.GetValue(Settings.SystemSetting, Nothing), Globalization.CultureInfo.InvariantCulture)
 							Dim gatewayCount As Integer
 							If Integer.TryParse(lines(i), gatewayCount) AndAlso gatewayCount > 0 Then
 								Dim s As Midarel.Entity.IOKitInterface = Settings.IOKitSettings(0)
@@ -1098,6 +1098,7 @@ Namespace Manager
 			For i As Integer = 0 To buffer.Length - 1
 				buffer(i) = 0
 			Next
+			If Settings Is Nothing Then Return
 			Dim targetDate As DateTime = Settings.SystemSetting.DailyReport
 			' Bytes 0 and 1 hold the daily report hour and minute, and byte 2 holds the monthly
 			' report value.
