@@ -126,17 +126,16 @@ Namespace Manager
                         ' Only the text before the first comma of the format value is used as the
                         ' property name.
                         propertyName = propertyItems(0)
+                        value = ReflectionUtils.GetPropertyValue(propertyName, entity)
                         manufacture = String.Empty
+                        If value IsNot Nothing Then
+                            manufacture = value.ToString()
+                        End If
                         If propertyItems.Length > 1 Then
                             manufacture = ManufactureValue(propertyItems(1), manufacture, formatEntity.SubValue, False)
                         End If
 
-                        value = ReflectionUtils.GetPropertyValue(propertyName, entity)
-                        If value IsNot Nothing Then
-                            values(i) = value.ToString()
-                        Else
-                            values(i) = String.Empty
-                        End If
+                        values(i) = manufacture
                     Next
 
                     sw.Write(String.Format(lineFormat, values))
