@@ -112,7 +112,7 @@ Namespace Manager
             ' code file language, so there is one file per language.
             targetFilePath = String.Format("{0}\{1}", AppUtils.GetAppPath(), String.Format(AppUtils.GetAppSetting("GroupName"), settings.SystemSetting.CodeFileLanguage.ToUpperInvariant()))
             values = Me.GetParameter(targetFilePath)
-            top = Math.Min(settings.SystemSetting.Contacts.Length, values.Length)
+            top = Math.Min(settings.LevelSetting.Levels.Length, values.Length)
             For i As Integer = 0 To top - 1
                 level = settings.LevelSetting.Items(i)
                 ' Names the user has already entered are kept unless update is True.
@@ -132,8 +132,7 @@ Namespace Manager
             Dim top As Integer
             Dim level As Midarel.Entity.LevelEntity
 
-            ' Unlike SetGroupName, this uses the display language and the GroupNameTsc file, and
-            ' the count is bounded by the number of levels.
+            ' Unlike SetGroupName, this uses the display language and the GroupNameTsc file.
             targetFilePath = String.Format("{0}\{1}", AppUtils.GetAppPath(), String.Format(AppUtils.GetAppSetting("GroupNameTsc"), settings.SystemSetting.DisplayLanguage.ToUpperInvariant()))
             values = Me.GetParameter(targetFilePath)
             top = Math.Min(settings.LevelSetting.Levels.Length, values.Length)
@@ -191,7 +190,7 @@ Namespace Manager
 
             targetFilePath = String.Format("{0}\{1}", AppUtils.GetAppPath(), String.Format(AppUtils.GetAppSetting("GroupName"), settings.SystemSetting.CodeFileLanguage.ToUpperInvariant()))
             values = Me.GetParameter(targetFilePath)
-            top = Math.Min(settings.SystemSetting.Contacts.Length, values.Length)
+            top = Math.Min(settings.LevelSetting.Levels.Length, values.Length)
             For i As Integer = 0 To top - 1
                 level = settings.LevelSetting.Items(i)
                 If level.Name <> values(i) Then
