@@ -141,6 +141,8 @@ Namespace Manager
         ''' </summary>
         Private Sub ModelOutput(ByVal savePath As String)
             Try
+                If _excel IsNot Nothing Then _excel.Dispose()
+                _passProcess = 0
                 _excel = New ExcelController
                 _excel.Load(String.Format("{0}\{1}", _
                      PSC.Framework.Util.AppUtils.GetAppPath, _
