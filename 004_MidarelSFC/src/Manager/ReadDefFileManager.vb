@@ -347,7 +347,7 @@ Namespace Manager
             '************************************************
             '定義ファイル（ReadReportDef.bin）を一括読込み
             '************************************************
-            Using br As New BinaryReader(New FileStream(filename, FileMode.OpenOrCreate), template.Encoding) 'バイナリファイル読込み設定
+            Using br As New BinaryReader(New FileStream(filename, FileMode.Open, FileAccess.Read), template.Encoding) 'バイナリファイル読込み設定
                 ' For this template the header line value is the byte count to read. The decoding
                 ' below uses offsets 0 to 50, so at least 51 bytes must be present.
                 bytResult = br.ReadBytes(Integer.Parse(template.GetTemplate(FormatAreas.HeaderLine).Value))
