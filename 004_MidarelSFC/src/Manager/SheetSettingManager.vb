@@ -71,13 +71,13 @@ Namespace Manager
                     'Defaultの内容を更新する
                     For Each targetSheetSize As SheetSizeEntity In item.SheetSizeCollection
                         ' A matching entry keeps its place and takes the overlay's minimum sizes.
-                        ' A new entry is appended.
+                        ' A new entry is inserted at its sorted position.
                         Dim index As Integer = setting.SheetSizeCollection.BinarySearch(targetSheetSize)
                         If index > -1 Then
                             setting.SheetSizeCollection.Item(index).MinimumHeight = targetSheetSize.MinimumHeight
                             setting.SheetSizeCollection.Item(index).MinimumWidth = targetSheetSize.MinimumWidth
                         Else
-                            setting.SheetSizeCollection.Add(targetSheetSize)
+                            setting.SheetSizeCollection.Insert(Not index, targetSheetSize)
                         End If
                     Next
 
@@ -87,7 +87,7 @@ Namespace Manager
                         If index > -1 Then
                             setting.SheetInputCollection.Item(index).LimitInputByte = targetSheetInput.LimitInputByte
                         Else
-                            setting.SheetInputCollection.Add(targetSheetInput)
+                            setting.SheetInputCollection.Insert(Not index, targetSheetInput)
                         End If
                     Next
 
@@ -118,7 +118,7 @@ Namespace Manager
                             sheetSetting.SheetSizeCollection.Item(index).MinimumHeight = targetSheetSize.MinimumHeight
                             sheetSetting.SheetSizeCollection.Item(index).MinimumWidth = targetSheetSize.MinimumWidth
                         Else
-                            sheetSetting.SheetSizeCollection.Add(targetSheetSize)
+                            sheetSetting.SheetSizeCollection.Insert(Not index, targetSheetSize)
                         End If
                     Next
 
@@ -127,7 +127,7 @@ Namespace Manager
                         If index > -1 Then
                             sheetSetting.SheetInputCollection.Item(index).LimitInputByte = targetSheetInput.LimitInputByte
                         Else
-                            sheetSetting.SheetInputCollection.Add(targetSheetInput)
+                            sheetSetting.SheetInputCollection.Insert(Not index, targetSheetInput)
                         End If
                     Next
                     Exit For
