@@ -413,11 +413,11 @@ Namespace Manager
                             Select Case indoor.ModelType
 
                                 Case ModelTypes.PairPlan
-                                    ' dioIndex is zero-based. The required interface number is 65
-                                    ' plus that DIO interface's own number minus 1, so a DIO
-                                    ' interface numbered 2 requires 66.
+                                    ' dioIndex is the pair plan's DIO interface number minus 1, as
+                                    ' in the modelname column. The required interface number is 65
+                                    ' plus dioIndex, so a DIO interface numbered 2 requires 66.
                                     Dim dioIndex As Integer = (indoor.CapacityNo - 7) \ 12
-                                    Dim interfaceValue2 As Integer = DioInterfaceNoBase + setting.ControllerSetting.DigitalIOInterface(dioIndex).InterfaceNo - 1
+                                    Dim interfaceValue2 As Integer = DioInterfaceNoBase + dioIndex
 
                                     If indoor.InterfaceNo <> interfaceValue2 Then
                                         Throw New System.ApplicationException(String.Format(error1, Me(1805, Me(273)), (i + 1)))
