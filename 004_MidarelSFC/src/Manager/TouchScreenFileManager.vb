@@ -331,12 +331,12 @@ Namespace Manager
                     ElseIf setParameter.StartsWith("localserver", StringComparison.InvariantCultureIgnoreCase) Then
 
                         ' Fills this slot and the following ones, one per possible server, so any
-                        ' placeholders after "localserver" are taken over. splitIndex +
-                        ' parameters.Length - 2 must stay inside the array. A server up to
+                        ' placeholders after "localserver" are taken over. The loop stops at
+                        ' the end of the array. A server up to
                         ' GatewayCount gives "n,address" plus a line break; the remaining slots
                         ' are empty. Example: with GatewayCount 2, only the first two slots hold
                         ' addresses.
-                        For serverNo As Integer = 0 To parameters.Length - 2
+                        For serverNo As Integer = 0 To Math.Min(parameters.Length - 2, parameters.Length - 1 - splitIndex)
                             parameters(splitIndex + serverNo) = String.Empty
 
                             If Me.Settings.SystemSetting.GatewayCount >= (serverNo + 1) Then
@@ -1590,14 +1590,15 @@ Namespace Manager
                     Next
 
 
-                    ' Counted units are indoor units except EnergyMonitoring3, multi outdoor
-                    ' units, and one per digital IO board and per pulse interface.
-                    Dim unitCount As Integer
+                    ' Counted units are written indoor units except EnergyMonitoring3, written
+                    ' multi outdoor units, and one per digital IO board and per pulse interface.
+                    interface4 = String.Empty
+                    Dim unitCount As Integer = 0
                     For Each item As IndoorSetting In Me.Settings.ZoneSetting.GetIndoorListToServer(server.No)
-                        If item.ModelType <> ModelTypes.EnergyMonitoring3 Then unitCount += 1
+                        If item.FileWrite <> Permissions.Denied AndAlso item.ModelType <> ModelTypes.EnergyMonitoring3 Then unitCount += 1
                     Next
                     For Each item As OutdoorSetting In Me.Settings.OutdoorSettings.GetOutdoorListToServer(server.No, Me.EquipmentEntity, Me.Settings.ZoneSetting)
-                        If item.IsMulti Then unitCount += 1
+                        If item.FileWrite <> Permissions.Denied AndAlso item.IsMulti Then unitCount += 1
                     Next
 
                     unitCount += server.DigitalIOCount
@@ -1832,6 +1833,7 @@ Namespace Manager
                         interface1 = $"{interface1}{Convert.ToInt32(addressElement):X2}"
                     Next
 
+                    interface4 = String.Empty
                     Dim unitCount As Integer = 0
                     Dim capacityManagementNos As New System.Collections.Generic.List(Of Integer)
                     Dim managementNumber As Integer
