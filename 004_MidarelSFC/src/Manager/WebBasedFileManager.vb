@@ -855,8 +855,9 @@ Namespace Manager
 
             ' A "{0}" in the target file name becomes the configured code-file language, so one
             ' template can name a file per language.
-            If filePath.IndexOf("{"c) >= 0 Then
-                filePath = String.Format(filePath, Me.Settings.SystemSetting.CodeFileLanguage)
+            Dim nameStart As Integer = filePath.LastIndexOf("\"c) + 1
+            If filePath.IndexOf("{"c, nameStart) >= 0 Then
+                filePath = filePath.Substring(0, nameStart) & String.Format(filePath.Substring(nameStart), Me.Settings.SystemSetting.CodeFileLanguage)
             End If 'filePath.IndexOf("{") >= 0 Then
 
             Encoding = template.Encoding
