@@ -326,7 +326,7 @@ Namespace Sheets
 
             If TypeOf e.OldValue Is String = False Then Return
 
-            If Not e.Value.ToString.Equals(e.OldValue.ToString, StringComparison.Ordinal) Then Return
+            If e.Value.ToString.Equals(e.OldValue.ToString, StringComparison.Ordinal) Then Return
 
             ' Every "_" is removed before comparing, so a text of "10_" is compared as "10".
             Dim newValue As String = _sheets.ActiveCell.Text.Replace("_", String.Empty)
