@@ -807,11 +807,12 @@ Namespace Sheets
         ''' PCM及びリレー、パルス類、デジタルIOの番号を振り分ける（Compliant)
         ''' </summary>
         Private Sub NumberingAddressDataCompliant()
-            Dim compliantSetting As ServerSetting = Settings.ControllerSetting
+            Dim compliantSetting As ServerSetting = Settings.CompliantSetting
 
             'TCSﾊﾞｯｸｱｯﾌﾟﾃﾞｰﾀ
             '制御BOX中の見え方
-            Call NumberingAddressDataRepeatedly(0, compliantSetting.TcsNetInterface, 430)
+            ' Only the first two entries have rows (430 and 431); the pulse rows follow them.
+            Call NumberingAddressDataRepeatedly(0, compliantSetting.TcsNetInterface.Take(2).ToArray(), 430)
 
             'pulse
             Call NumberingAddressDataRepeatedly(compliantSetting.PulseCount,
