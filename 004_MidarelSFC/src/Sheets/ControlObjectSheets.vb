@@ -293,10 +293,11 @@ Public Class ControlObjectSheets
             Return
         End If
         For Each _controlObject As ControlObjectEntity In currentSetting.ControlCommunicationSetting.Objects
-            ' Defaults missing from the saved list are appended, and existing entries keep their
-            ' edited values. BinarySearch needs the list in the order that Sort gives.
-            If Not Settings.ControlCommunicationSetting.Objects.BinarySearch(_controlObject) > -1 Then
-                Settings.ControlCommunicationSetting.Objects.Add(_controlObject)
+            ' Defaults missing from the saved list are inserted at their sorted position, and existing
+            ' entries keep their edited values. BinarySearch needs the list in the order that Sort gives.
+            Dim index As Integer = Settings.ControlCommunicationSetting.Objects.BinarySearch(_controlObject)
+            If index < 0 Then
+                Settings.ControlCommunicationSetting.Objects.Insert(Not index, _controlObject)
             End If
         Next
         ' Sorting puts the objects back in order, so each one maps to its row block in SetValue.
