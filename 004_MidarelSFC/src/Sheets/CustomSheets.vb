@@ -74,6 +74,9 @@ Namespace Sheets
                     ' setting from it.
                     Me.Sheets.Rows(row).Tag = setting
 
+                    '台数
+                    Me.Sheets.SetValue(3, row, setting.PowerMeterChannel)
+
                     'パワーメータチャネル状態セルの変更
                     ChangePowerMeterChannelItem(row)
 
@@ -117,9 +120,6 @@ Namespace Sheets
                     'SDD使用フラグ
                     '使用を設定
                     Me.Sheets.SetValue(2, row, 1)
-
-                    '台数
-                    Me.Sheets.SetValue(3, row, setting.PowerMeterChannel)
 
                     '区分
                     Me.Sheets.SetValue(4, row, setting.FileWrite)
@@ -202,14 +202,14 @@ Namespace Sheets
             Dim count As Integer
 
             ' Stored numbers are used only when there is one per server. Otherwise every server
-            ' restarts from 0. The key count follows the stored string either way, and
+            ' restarts from 0. The key count covers both the servers and the stored string, and
             ' setting.Server must be one of those keys.
             If outdoorNumbers.Length = serverMax Then
                 For count = 0 To outdoorNumbers.Length - 1
                     outdoorNumberDictionary.Add(count, Convert.ToInt32(outdoorNumbers(count)))
                 Next
             Else
-                For count = 0 To outdoorNumbers.Length - 1
+                For count = 0 To Math.Max(serverMax, outdoorNumbers.Length) - 1
                     outdoorNumberDictionary.Add(count, 0)
                 Next
 
@@ -271,18 +271,21 @@ Namespace Sheets
                     'サーバー内系統の外機連番リストをチェックし、空き番号を設定する
 
                     baseCount = outdoorNumberDictionary.Item(setting.Server)
+                    If baseCount > outdoorNoMax Then baseCount = 0
 
                     serverCount = baseCount
 
 
                     ' The search starts just after the server's last number and wraps past
                     ' outdoorNoMax to 1. With last 47, max 48 and 48 and 1 used, it assigns 2.
-                    ' Coming back to the start stops the loop and leaves the number at 0.
+                    ' Coming back to the start stops the loop and leaves the number at 0. A last
+                    ' number of 0, or one above outdoorNoMax, searches 1 to outdoorNoMax once.
                     Do
 
                         serverCount = serverCount + 1
 
                         If serverCount > outdoorNoMax Then
+                            If baseCount = 0 Then Exit Do
 
                             '最大数を超えた場合、Ｖ最低0001にする
                             serverCount = 1
@@ -298,6 +301,7 @@ Namespace Sheets
                         If Not outdoorUnitNumberDictionary.Item(setting.Server).Contains(serverCount) Then
                             Me.Sheets.SetValue(5, row, serverCount)
                             setting.OutdoorUnitNo = serverCount
+                            outdoorUnitNumberDictionary.Item(setting.Server).Add(serverCount)
                             ' Only the last number advances. The next row on this server searches
                             ' after it, not from the start.
                             outdoorNumberDictionary.Item(setting.Server) = serverCount
