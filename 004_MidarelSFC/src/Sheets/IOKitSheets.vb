@@ -31,11 +31,11 @@ Public Class IOKitSheets
     ''' </summary>
     ''' <remarks></remarks>
     Public Sub ChangeChannelHidden()
+        If (Settings.SystemType <> SystemTypes.GC_System AndAlso Settings.SystemType <> SystemTypes.TORTENIX_System) Then
+            Return
+        End If
+        Sheets.BeginOperation()
         Try
-            If (Settings.SystemType <> SystemTypes.GC_System AndAlso Settings.SystemType <> SystemTypes.TORTENIX_System) Then
-                Return
-            End If
-            Sheets.BeginOperation()
             HiddenAll()
 
             If (Settings.SystemType = SystemTypes.GC_System OrElse Settings.SystemType = SystemTypes.TORTENIX_System) Then
@@ -67,12 +67,12 @@ Public Class IOKitSheets
     ''' </summary>
     ''' <remarks>无数据加载采集卡信息表</remarks>
     Public Overrides Sub SetValue()
+        If (Settings.SystemType <> SystemTypes.GC_System AndAlso Settings.SystemType <> SystemTypes.TORTENIX_System) Then
+            Return
+        End If
+        Sheets.BeginOperation()
         Try
 
-            If (Settings.SystemType <> SystemTypes.GC_System AndAlso Settings.SystemType <> SystemTypes.TORTENIX_System) Then
-                Return
-            End If
-            Sheets.BeginOperation()
             Dim IOKit As Midarel.Entity.IOKitInterface
             Dim row As GrapeCity.Win.ElTabelleSheet.Row
             With Sheets
