@@ -755,6 +755,7 @@ Namespace Sheets
                 ' Column 5 gets its byte limit from the parameter file.
                 Me.ChangeInputLimit(5)
             Finally
+                _isRun = False
                 Me.EndOperation()
             End Try
         End Sub
@@ -1159,6 +1160,7 @@ Namespace Sheets
 
                                 '最後の採番番号を更新
                                 lastOutdoorUnitNoDic(server) = serialNo
+                                usedDic(server).Add(serialNo)
 
                                 'これ以上ループは必要ない
                                 Exit Do
