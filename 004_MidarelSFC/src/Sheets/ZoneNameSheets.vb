@@ -916,9 +916,10 @@ Public Class ZoneNameSheets
 
     Public Sub SetAutoTenantName()
 
-        ' New tenants are appended to the current list. The last tenant number ends as the highest
+        ' The current list is replaced by the new tenants. The last tenant number ends as the highest
         ' monthly-report tenant number, or 0 if there are none.
         Settings.OptionSetting.LastTenantNameNo = 0
+        Settings.ZoneNameSetting.TenantNames.Clear()
 
         Dim newTenantName As ZoneNameEntity
         For Each monthlyReportTenant As ZoneNameEntity In Settings.ZoneNameSetting.MonthlyReportTenants
