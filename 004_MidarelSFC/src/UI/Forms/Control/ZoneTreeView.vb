@@ -24,6 +24,7 @@ Public Class ZoneTreeView
 
         '状態クリア
         _currentOverNode = Nothing
+        _hoverStartTime = DateTime.MinValue
     End Sub
 
     Protected Overrides Sub OnDragOver(ByVal drgevent As Windows.Forms.DragEventArgs)
@@ -76,11 +77,15 @@ Public Class ZoneTreeView
                 Else
                     drgevent.Effect = DragDropEffects.None
                 End If
-
-                _currentOverNode = currentNode
             End If
+
+            _currentOverNode = currentNode
         Else
-            drgevent.Effect = DragDropEffects.Copy
+            If currentNode IsNot Nothing AndAlso currentNode.IsSelected Then
+                drgevent.Effect = DragDropEffects.None
+            Else
+                drgevent.Effect = DragDropEffects.Copy
+            End If
         End If
     End Sub
 
@@ -93,6 +98,7 @@ Public Class ZoneTreeView
 
         '状態クリア
         _currentOverNode = Nothing
+        _hoverStartTime = DateTime.MinValue
     End Sub
 
     Protected Overrides Sub OnMouseUp(ByVal e As System.Windows.Forms.MouseEventArgs)
