@@ -374,7 +374,7 @@ Namespace Utility
           settings.ServerSettings(1).DefaultGateway = bms.DefaultGateway
         Case SystemTypes.TypeIM
           For i As Integer = 0 To 1
-            settings.ServerSettings.Add(New ServerSetting(0, settings.SystemType))
+            settings.ServerSettings.Add(New ServerSetting(i, settings.SystemType))
           Next
           Dim bmsMgr As New Midarel.Manager.BmsManager
           Dim bms As Midarel.Entity.BmsEntity = bmsMgr.GetBmsEntity(settings.SystemType, settings.ServerType)
