@@ -246,7 +246,7 @@ Namespace Utility
             ' range-checked.
             successfulParse = System.Net.IPAddress.TryParse(address, parseAddress)
 
-            If successfulParse = False Then
+            If successfulParse = False OrElse parseAddress.AddressFamily <> System.Net.Sockets.AddressFamily.InterNetwork Then
                 Return False
             End If
 
@@ -255,6 +255,7 @@ Namespace Utility
 
             ' FixAddressString drops leading zeros first, so "010" is read as 10.
             calcAddressList = StringUtility.FixAddressString(address).Split(StringUtility.AddressSplitChar)
+            If calcAddressList.Length <> 4 Then Return False
 
             For index As Integer = 0 To calcAddressList.Length - 1
                 calcAddress = calcAddressList(index)
@@ -274,23 +275,32 @@ Namespace Utility
         ''' <param name="subnetMask">サブネットマスク</param>
         ''' <returns>True:正常 False:不正</returns>
         ''' <remarks>
-        ''' * 各値が先頭から1、続いて0のみで構成されている場合のみ正常
+        ''' * 全体が先頭から1、続いて0のみで構成されている場合のみ正常
         ''' </remarks>
         Public Shared Function CheckValidSubnetMask(ByVal subnetMask As String) As Boolean
             Dim bitedaddressStrings As String
             Dim fullAddress As String
+            Dim zeroFound As Boolean = False
             Dim successfulParse As Boolean = False
             Dim parseAddress As System.Net.IPAddress = Nothing
 
             successfulParse = System.Net.IPAddress.TryParse(subnetMask, parseAddress)
 
-            If successfulParse = False Then
+            If successfulParse = False OrElse parseAddress.AddressFamily <> System.Net.Sockets.AddressFamily.InterNetwork Then
                 Return False
             End If
+            If StringUtility.FixAddressString(subnetMask).Split(StringUtility.AddressSplitChar).Length <> 4 Then Return False
 
             For Each tmpAddress In StringUtility.FixAddressString(subnetMask).Split(StringUtility.AddressSplitChar)
                 ' Each part becomes an 8-bit binary string; for example, 240 gives "11110000".
                 fullAddress = NumberUtils.IntegerToBinString(Convert.ToInt32(tmpAddress)).PadLeft(8, "0")
+
+                If zeroFound AndAlso fullAddress.Contains("1") Then
+                    Return False
+                End If
+                If fullAddress.Contains("0") Then
+                    zeroFound = True
+                End If
 
                 ' 先頭の1、続く0をすべて削除
                 bitedaddressStrings = fullAddress.TrimStart("1").TrimStart("0")
@@ -327,7 +337,10 @@ Namespace Utility
             ' The address and mask must also pass their own checks before any bits are compared.
             successfulParse = System.Net.IPAddress.TryParse(gateway, parseAddress)
 
-            If successfulParse = False Then
+            If successfulParse = False OrElse parseAddress.AddressFamily <> System.Net.Sockets.AddressFamily.InterNetwork Then
+                Return False
+
+            ElseIf StringUtility.FixAddressString(gateway).Split(StringUtility.AddressSplitChar).Length <> 4 Then
                 Return False
 
             ElseIf Not CheckValidIpAddress(address) Then
