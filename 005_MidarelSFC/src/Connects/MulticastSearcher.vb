@@ -59,6 +59,7 @@ Namespace Connects
       Finally
         ' Runs on every exit path, including the early Return inside the Using block.
         client.DropMulticastGroup(mulitcastAddress)
+        client.Close()
 
       End Try
 
