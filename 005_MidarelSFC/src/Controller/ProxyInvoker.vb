@@ -248,9 +248,9 @@ Namespace Controller
 
             Dim manager As New ManufactureManager
             manager.WorkDirectory = Path.GetDirectoryName(Me._recentFileName)
-            ' Zip name and password are rebuilt from the same data(3) string that
-            ' BackupManufacture received.
-            manager.ZipFileName = String.Format("{0}.zip", DateTime.Now.ToString(data(3).Split(Convert.ToChar("/"))(0)))
+            ' The zip name is the one BackupManufacture created, and the password comes from the
+            ' same data(3) string that BackupManufacture received.
+            manager.ZipFileName = Path.GetFileName(Me._recentFileName)
             manager.Password = data(3).Split(Convert.ToChar("/"))(1)
             manager.Server = server
             manager.AddSkipTxt(removeMap)
@@ -516,14 +516,19 @@ Namespace Controller
             Dim separatorIndex As Integer = timeStamp.LastIndexOf(" "c)
             Dim datePart As String = timeStamp.Substring(0, separatorIndex).Trim()
             Dim timePart As String = timeStamp.Substring(separatorIndex + 1)
-            ' When the date part has no year, DateTime.Parse supplies the current year.
+            ' When the date part has no year, DateTime.Parse supplies the current year; a date more
+            ' than a day ahead of today is then moved back a year.
             Dim parsedDate As DateTime = DateTime.Parse(datePart, System.Globalization.CultureInfo.InvariantCulture)
             If timePart.Contains(CultureInfo.InvariantCulture.DateTimeFormat.TimeSeparator) Then
                 Dim parsedTime As DateTime = DateTime.Parse(timePart, CultureInfo.InvariantCulture)
 
                 ' Only hour and minute are taken from the parsed time, whose own date is today and
                 ' is discarded.
-                Return parsedDate.AddHours(parsedTime.Hour).AddMinutes(parsedTime.Minute)
+                Dim result As DateTime = parsedDate.AddHours(parsedTime.Hour).AddMinutes(parsedTime.Minute)
+                If parsedDate > DateTime.Today.AddDays(1) Then
+                    result = result.AddYears(-1)
+                End If
+                Return result
             Else
                 Dim parsedYear As Integer = Int32.Parse(timePart, CultureInfo.InvariantCulture)
 
@@ -1684,8 +1689,14 @@ Namespace Controller
                 uploadFilePath = WorkDirectory & "\" & uploadInfo(1)
             End If
             If File.Exists(uploadFilePath) Then
-                OnProcessStateChange(ProcessState.Maximum, Path.GetFileName(uploadFilePath))
-                Dim ftpFile As FtpFile = ftp.Put(uploadFilePath, uploadInfo(2))
+                Try
+                    OnProcessStateChange(ProcessState.Maximum, Path.GetFileName(uploadFilePath))
+                    Dim ftpFile As FtpFile = ftp.Put(uploadFilePath, uploadInfo(2))
+                Finally
+                    If String.Equals(uploadInfo(1), "?TEMPORARY", StringComparison.InvariantCultureIgnoreCase) Then
+                        File.Delete(uploadFilePath)
+                    End If
+                End Try
             End If
             OnProcessStateChange(ProcessState.Maximum, String.Empty)
 
