@@ -39,10 +39,12 @@ Namespace Manager
                 Case "{ip.3}"
                     aacParameter.Value = String.Empty
                     Dim temp() As String = GetFileValue(aacParameter).Split(New Char() {"."c})
-                    For index As Integer = 0 To 2
-                        aacParameter.Value &= temp(index) & "."
-                    Next
-                    aacParameter.Value &= "1"
+                    If temp.Length > 2 Then
+                        For index As Integer = 0 To 2
+                            aacParameter.Value &= temp(index) & "."
+                        Next
+                        aacParameter.Value &= "1"
+                    End If
                 Case "{cov_add}"
                     aacParameter.Value = GetFileValue(aacParameter)
                 Case "{cov_uni}"
@@ -106,8 +108,9 @@ Namespace Manager
                         Continue While
                     End If
 
-                    If line.IndexOf(parameter.SearchString) > -1 Then
-                        Dim wStr As String = line.Substring(parameter.SearchString.Length)
+                    Dim pos As Integer = line.IndexOf(parameter.SearchString)
+                    If pos > -1 Then
+                        Dim wStr As String = line.Substring(pos + parameter.SearchString.Length)
                         Dim wArr() As String = wStr.Split(New Char() {parameter.Separator})
                         ' If ChangeIndex is past the last field, the line is rebuilt unchanged.
                         If wArr.Length > parameter.ChangeIndex Then
@@ -116,7 +119,7 @@ Namespace Manager
 
                         ' Example: SearchString "addr=", Separator ",", line "addr=a,b,c",
                         ' ChangeIndex 1, Value "x" gives "addr=a,x,c".
-                        line = line.Substring(0, parameter.SearchString.Length)
+                        line = line.Substring(0, pos + parameter.SearchString.Length)
                         For index As Integer = 0 To wArr.Length - 1
                             line &= wArr(index) & parameter.Separator
                         Next
@@ -169,7 +172,9 @@ Namespace Manager
                             ' line leaves no next line to read.
                             Case "{IP}", "{IP.3}"
                                 line = reader.ReadLine
-                                value = line.Substring(parameter.GetDataPosition)
+                                If line IsNot Nothing Then
+                                    value = line.Substring(parameter.GetDataPosition)
+                                End If
                             Case Else
                                 ' Other placeholders take the zero-based comma field, e.g. "a,b,c"
                                 ' with position 2 gives "c".
