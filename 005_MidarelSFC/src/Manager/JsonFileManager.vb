@@ -46,7 +46,7 @@ Namespace Manager
             If Not System.IO.File.Exists(System.IO.Path.Combine(directory, fileName)) Then Return result
             Using rd As New StreamReader(System.IO.Path.Combine(directory, fileName), template.Encoding)
                 Dim temp As String = rd.ReadToEnd()
-                Dim json = temp.Trim(New Char() {"{"c, "}"c})
+                Dim json = temp.Trim().Trim(New Char() {"{"c, "}"c})
                 Dim strs = json.Split(New Char() {CChar(template.LineSeparator)})
                 For Each s In strs
                     ' The split limit of 2 keeps separators inside the value. With ":", "t:12:30"
