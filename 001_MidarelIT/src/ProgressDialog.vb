@@ -15,6 +15,7 @@ Public Class ProgressDialog
     Private _canceling As Boolean
     Private _canceled As Boolean
     Private _remainingWatch As RemainingWatch
+    Private _lastAnimatedText As String
 
     Public Property Server As Midarel.Entity.ServerEntity
 
@@ -47,6 +48,10 @@ Public Class ProgressDialog
             ProgressTimer.Stop()
             If (String.IsNullOrEmpty(MessageLabel.Text)) Then Exit Sub
             Dim last As String = MessageLabel.Text
+            If last <> _lastAnimatedText Then
+                ' A new message carries no dots from earlier ticks yet.
+                counter = 0
+            End If
             ' The counter cycles 0 to 3 and the old dots are stripped before new ones are added.
             ' With "Copying" the text goes "Copying.", "Copying..", "Copying...", then back to
             ' "Copying".
@@ -59,6 +64,7 @@ Public Class ProgressDialog
                 counter = 0
             End If
             MessageLabel.Text = last & New String("."c, counter)
+            _lastAnimatedText = MessageLabel.Text
         Catch ex As Exception
             ShowException(ex)
         Finally
