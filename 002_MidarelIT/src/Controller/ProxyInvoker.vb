@@ -1715,7 +1715,9 @@ Namespace Controller
                 If Zip.Read("version.txt") > 0 Then
                     Dim dataModel As SystemModelDefault = CType(server.GetParameter("SystemDefault"), SystemModelDefault)
                     Dim soft As ServerEntity = New ServerEntity()
-                    Dim version As Integer = (New VersionStream(Zip.BaseStream, dataModel.GetTemplateFullPath())).Read(soft)
+                    Using sm As VersionStream = New VersionStream(Zip.BaseStream, dataModel.GetTemplateFullPath())
+                        Dim version As Integer = sm.Read(soft)
+                    End Using
                     ' Main-only validation: the archive's UI, web and EM versions are blanked
                     ' before comparing.
                     soft.UIVersion = String.Empty
@@ -2014,7 +2016,11 @@ Namespace Controller
                         writer.Flush()
                     ElseIf tokens(1).StartsWith(software_Start, StringComparison.InvariantCultureIgnoreCase) Then
                         ' 'MSG2029,Software Start,mmsgw VER1.01.06 Program start up'
-                        Dim m = tokens(2).Replace("VER ", String.Empty)
+                        Dim m = tokens(2)
+                        Dim vi = m.IndexOf("VER", StringComparison.Ordinal)
+                        If vi > -1 Then
+                            m = m.Substring(vi + 3).TrimStart()
+                        End If
                         Dim si = m.IndexOf(" ", StringComparison.InvariantCultureIgnoreCase)
                         If si > -1 Then
                             m = m.Substring(0, si)
