@@ -1922,13 +1922,15 @@ Namespace Controller
             Dim index As Integer = timeStamp.LastIndexOf(" "c)
             Dim datepart As String = timeStamp.Substring(0, index).Trim()
             Dim timepart As String = timeStamp.Substring(index + 1)
-            ' When the date part has no year, Parse uses the current year. The year branch below
-            ' replaces it.
+            ' When the date part has no year, Parse uses the current year, and a date more than a
+            ' day ahead of today is moved back a year. The year branch below replaces it.
             Dim returndt As DateTime = DateTime.Parse(datepart, CultureInfo.InvariantCulture)
             If timepart.Contains(CultureInfo.InvariantCulture.DateTimeFormat.TimeSeparator) Then
                 Dim time As DateTime = DateTime.Parse(timepart, CultureInfo.InvariantCulture)
                 ' Only hours and minutes are carried over. Seconds in the time field are dropped.
-                Return returndt.AddHours(time.Hour).AddMinutes(time.Minute)
+                Dim stamp As DateTime = returndt.AddHours(time.Hour).AddMinutes(time.Minute)
+                If returndt > DateTime.Today.AddDays(1) Then stamp = stamp.AddYears(-1)
+                Return stamp
             End If
 
             Dim year As Integer = Integer.Parse(timepart, CultureInfo.InvariantCulture)
