@@ -443,9 +443,11 @@ Namespace Controller
             Next
             Dim files As New List(Of String)(args(1).ToString.Split(Convert.ToChar(";")))
             ' Picks the first successfully transferred file whose name matches one of the
-            ' ';'-separated names, ignoring case. If none matches, file is Nothing and the next
-            ' line throws.
+            ' ';'-separated names, ignoring case. If none matches, nothing is read.
             Dim file As FtpFile = source.FindAll(Function(x) x.Status = FtpFileStatus.Success).Find(Function(x) files.Exists(Function(y) Path.GetFileName(x.RemoteFileName).Equals(y, StringComparison.OrdinalIgnoreCase)))
+            If file Is Nothing Then
+                Return
+            End If
             Dim list As New List(Of String)
             Using reader As New StreamReader(file.LocalStream)
                 ' The condition is checked before each read, so at most four lines are read, with
@@ -589,9 +591,13 @@ Namespace Controller
                         sw.WriteLine(String.Format("{0}:{1}", manager.GetBACnetLibKey, version))
                         sw.Flush()
                     ElseIf split(2).StartsWith(software, StringComparison.InvariantCultureIgnoreCase) Then
-                        ' A field 3 of "VER 3.1 x" gives "3.1". With no specificKey the line is
-                        ' written as ":3.1".
-                        Dim version As String = split(3).Replace("VER ", String.Empty)
+                        ' A field 3 of "VER 3.1 x" or "OdCs3 VER3.1 x" gives "3.1". With no
+                        ' specificKey the line is written as ":3.1".
+                        Dim version As String = split(3)
+                        Dim markIndex As Integer = version.IndexOf("VER", StringComparison.Ordinal)
+                        If markIndex > -1 Then
+                            version = version.Substring(markIndex + 3).TrimStart()
+                        End If
                         Dim cutIndex As Integer = version.IndexOf(" ", StringComparison.InvariantCultureIgnoreCase)
                         If cutIndex > -1 Then
                             version = version.Substring(0, cutIndex)
@@ -1847,6 +1853,7 @@ Namespace Controller
                     Threading.Thread.Sleep(sleeptime)
                 End If
             Loop While Not pingResponse AndAlso timeCount >= 0
+            ping.Dispose()
 
             ' With IgnoreException set, a failed wait only shows in the logged events.
             If Not pingResponse AndAlso Not script.IgnoreException Then
