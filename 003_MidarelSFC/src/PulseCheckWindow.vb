@@ -410,10 +410,12 @@ Public Class PulseCheckWindow
         Dim successCount As Integer = 0
 
         For i = 1 To tryCount
-            Dim p As New System.Net.NetworkInformation.Ping()
             ' An exception thrown here ends the whole run. It reaches RunWorkerCompleted as
             ' e.Error, and no summary is shown.
-            Dim result As System.Net.NetworkInformation.PingReply = p.Send(address)
+            Dim result As System.Net.NetworkInformation.PingReply
+            Using p As New System.Net.NetworkInformation.Ping()
+                result = p.Send(address)
+            End Using
 
             If result.Status = System.Net.NetworkInformation.IPStatus.Success Then
                 builder.AppendLine(String.Format(Me.MessageManager.GetMessage(1402), result.Address, result.RoundtripTime, result.Options.Ttl))
