@@ -11,7 +11,9 @@ Partial Public Class SplashWindow
         Dim imagePath As String = String.Format("{0}\image\splash.png", PSC.Framework.Util.AppUtils.GetAppPath())
         ' The image is optional; if the file is missing, the designer background stays.
         If (System.IO.File.Exists(imagePath) = True) Then
-            Me.BackgroundImage = Image.FromFile(imagePath)
+            Using loaded As Image = Image.FromFile(imagePath)
+                Me.BackgroundImage = New Bitmap(loaded)
+            End Using
         End If
         ' Breaks the line after each period: "A. B" shows as "A." and " B" on two lines.
         Me.CopyrightLabel.Text = Me.Copyright.Replace(".", "." & vbCrLf)
