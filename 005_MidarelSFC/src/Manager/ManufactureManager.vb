@@ -127,16 +127,18 @@ Namespace Manager
 			Dim collection As New ArchiveFileCollection()
 			collection.AddFtpFiles(files)
 
-			If isConvert Then
-				Convert(collection)
-			End If
+			Try
+				If isConvert Then
+					Convert(collection)
+				End If
 
-			Compress(collection)
-
-			' Streams are closed only after Compress, because the archive entries read from them.
-			For Each file As FtpFile In files
-				If file.LocalStream IsNot Nothing Then file.LocalStream.Close()
-			Next
+				Compress(collection)
+			Finally
+				' Streams are closed only after Compress, because the archive entries read from them.
+				For Each file As FtpFile In files
+					If file.LocalStream IsNot Nothing Then file.LocalStream.Close()
+				Next
+			End Try
 		End Sub
 
 		Private Sub Compress(ByVal collection As ArchiveFileCollection)
