@@ -127,8 +127,8 @@ Namespace Entity
             Return DirectCast(CloneableClone(), CorrespondenceModel)
         End Function
         Private Function CloneableClone() As Object Implements System.ICloneable.Clone
-            ' DefaultSetting copies the reference, not the object. The clone and the original
-            ' share one CorrespondenceDefault, so a change made through either is seen by both.
+            ' DefaultSetting is copied too, so a change made through the clone leaves the original
+            ' as it is.
             Return New CorrespondenceModel With {.SystemType = Me.SystemType, _
                                                  .No = Me.No, _
                                                  .DefaultModel = Me.DefaultModel, _
@@ -138,7 +138,7 @@ Namespace Entity
                                                  .SoftwareVersion = Me.SoftwareVersion, _
                                                  .WebVersion = Me.WebVersion, _
                                                  .UseConnectionSSL = Me.UseConnectionSSL, _
-                                                 .DefaultSetting = Me.DefaultSetting}
+                                                 .DefaultSetting = If(Me.DefaultSetting Is Nothing, Nothing, Me.DefaultSetting.Clone())}
         End Function
 
         ''' <summary>
