@@ -259,7 +259,7 @@ Partial Public Class BACnetExcelManager
                         If Not SetIndoorSetting(indoorItem, capacityNo) Then
                             Throw New ApplicationException(String.Format(wordSetting, Me(1809, indoorItem.ModelName), currentRow + 1))
                         End If
-                        If indoorItem.UnitType = UnitTypes.NullType OrElse indoorItem.ModelType = ModelTypes.NullType Then
+                        If indoorItem.UnitType = UnitTypes.none OrElse indoorItem.ModelType = ModelTypes.None Then
                             Throw New ApplicationException(String.Format(wordSetting, Me(1832, indoorItem.ModelName), currentRow + 1))
                         End If
 

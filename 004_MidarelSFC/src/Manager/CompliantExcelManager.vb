@@ -304,8 +304,8 @@ Namespace Manager
                                 Throw New ApplicationException(String.Format(errorMessage, Me(1809, indoor.ModelName), rowIndex + 1))
                             End If
 
-                            ' A model found but with UnitType or ModelType 0 is unsupported.
-                            If indoor.UnitType = 0 OrElse indoor.ModelType = 0 Then
+                            ' A model found but left without UnitType or ModelType is unsupported.
+                            If indoor.UnitType = UnitTypes.none OrElse indoor.ModelType = ModelTypes.None Then
                                 '処理状態:{0}は、非対応の機種です。
                                 Throw New ApplicationException(String.Format(errorMessage, Me(1832, indoor.ModelName), rowIndex + 1))
                             End If

@@ -307,7 +307,7 @@ Namespace Manager
                                 Throw New System.ApplicationException(String.Format(error1, Me(1809, indoor.ModelName), (i + 1)))
                             End If
 
-                            If indoor.UnitType = UnitTypes.Empty OrElse indoor.ModelType = ModelTypes.Empty Then
+                            If indoor.UnitType = UnitTypes.none OrElse indoor.ModelType = ModelTypes.None Then
                                 Throw New System.ApplicationException(String.Format(error1, Me(1832, indoor.ModelName), (i + 1)))
                             End If
 

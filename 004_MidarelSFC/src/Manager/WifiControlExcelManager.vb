@@ -460,7 +460,7 @@ Namespace Manager
             If Me.SetIndoorSetting(indoor, capacityNo) = False Then
                 Throw New ImportExcelException(row + 1, Me(1809, indoor.ModelName))
             End If
-            If indoor.UnitType = UnitTypes.Unknown OrElse indoor.ModelType = ModelTypes.Unknown Then
+            If indoor.UnitType = UnitTypes.none OrElse indoor.ModelType = ModelTypes.None Then
                 Throw New ImportExcelException(row + 1, Me(1832, indoor.ModelName))
             End If
             ' The first true flag wins, so a unit flagged both custom and multi gets only the
