@@ -2356,15 +2356,18 @@ Namespace Sheets
         ''' Returns the first number after setSerialNo that is not in localSerialNo, wrapping from
         ''' maxSerialNo back to 1. It returns 0 when the search comes back to the start value,
         ''' meaning every number is taken. Example: start 510, max 512, used {511, 512}: 511 and 512
-        ''' are used, so the result is 1.
+        ''' are used, so the result is 1. A start of 0, or one above maxSerialNo, searches 1 to
+        ''' maxSerialNo once.
         ''' </summary>
         Private Function GetFreeSerialNo(ByVal setSerialNo As Integer, ByVal maxSerialNo As Integer, ByVal localSerialNo As List(Of Integer)) As Integer
+            If setSerialNo > maxSerialNo Then setSerialNo = 0
             Dim oldSerialNo As Integer = setSerialNo
 
             Do While True
                 setSerialNo = setSerialNo + 1
 
                 If setSerialNo > maxSerialNo Then
+                    If oldSerialNo = 0 Then Return 0
                     setSerialNo = 1
                 End If
 

@@ -1132,12 +1132,15 @@ Namespace Sheets
 
                         '採番元番号を取得
                         serialNo = lastOutdoorUnitNoDic(server)
+                        If serialNo > maxUnit Then serialNo = 0
                         ' Searches forward from the last number given on this server, wrapping
                         ' from maxUnit to 1. Example: last 47 with maxUnit 48 tries 48, then 1, 2
-                        ' and so on.
+                        ' and so on. A last number of 0, or one above maxUnit, searches 1 to
+                        ' maxUnit once.
                         Do
                             serialNo = serialNo + 1
                             If serialNo > maxUnit Then
+                                If lastOutdoorUnitNoDic(server) = 0 OrElse lastOutdoorUnitNoDic(server) > maxUnit Then Exit Do
                                 serialNo = 1
                             End If
 
@@ -1297,6 +1300,8 @@ Namespace Sheets
                         Do
                             serialNo = serialNo + 1
                             If serialNo > maxUnit Then
+                                ' A last number of 0 searches 1 to maxUnit once.
+                                If lastOutdoorUnitNoDic(sheetServerNo) = 0 Then Exit Do
                                 serialNo = 1
                             End If
 
