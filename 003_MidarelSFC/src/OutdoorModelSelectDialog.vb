@@ -36,24 +36,24 @@ Public Class OutdoorModelSelectDialog
         'Effects   : None
         'Exceptions: EXC　invalid state
 
+        'チェックされたUnitRadioButtonか？
+        Dim radio As RadioButton = DirectCast(sender, RadioButton)
+
+        ' CheckedChanged also fires for the button being unchecked, including the ones cleared
+        ' below, so only the newly checked button refills the sheet.
+        If radio.Checked = False Then
+            Return
+        End If
+
+        shtOutdoor.BeginOperation()
+
         Try
-
-            'チェックされたUnitRadioButtonか？
-            Dim radio As RadioButton = DirectCast(sender, RadioButton)
-
-            ' CheckedChanged also fires for the button being unchecked, including the ones cleared
-            ' below, so only the newly checked button refills the sheet.
-            If radio.Checked = False Then
-                Return
-            End If
 
             'チェックされたUnitRadioButton以外のチェックを外す
             ClearRadioButtonCheck(radio)
 
             '室外機容量を取得する。
             Dim lstOutdoorCapacity As List(Of Midarel.Entity.OutdoorCapacity) = Parameter.GetOutdoorCapacites(DirectCast(radio.Tag, UnitTypes))
-
-            shtOutdoor.BeginOperation()
 
             '行数を最新の行数に変更する。
             shtOutdoor.MaxRows = lstOutdoorCapacity.Count
