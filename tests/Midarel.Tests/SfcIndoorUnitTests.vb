@@ -19,6 +19,7 @@ Public Class SfcIndoorUnitTests
         Private _boxes As Integer
         Private _count As String
         Private _tenants As Queue(Of String)
+        Private _deleteFirst As Boolean
 
         ''' <summary>
         ''' Message boxes are answered with OK and counted, the model dialogs with their first model (the indoor one: its first
@@ -61,13 +62,18 @@ Public Class SfcIndoorUnitTests
             Dim zone As TreeNode = tree.Nodes(0).Nodes(0)
             dialog.GetType().GetMethod("ZoneTreeView_NodeMouseClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(dialog,
                 {tree, New TreeNodeMouseClickEventArgs(zone, MouseButtons.Left, 1, zone.Bounds.X + 1, zone.Bounds.Y + zone.Bounds.Height \ 2)})
+            If _deleteFirst Then
+                Part(Of ComboBox)(dialog, "cmbDemandList").SelectedIndex = 0
+                Part(Of ToolStripMenuItem)(dialog, "TreeDeleteToolStripMenuItem").PerformClick()
+            End If
             Part(Of ToolStripMenuItem)(dialog, "FileSaveToolStripMenuItem").PerformClick()
             Part(Of ToolStripMenuItem)(dialog, "FileExitToolStripMenuItem").PerformClick()
         End Sub
 
-        ''' <summary>Operation > 請求先別空調機振り分け with the tenants added and the last one given to the first zone.</summary>
-        Public Sub AssignTenants(ByVal ParamArray names As String())
+        ''' <summary>Operation > 請求先別空調機振り分け with the tenants added and the last one given to the first zone (then the first one deleted).</summary>
+        Public Sub AssignTenants(ByVal deleteFirst As Boolean, ByVal ParamArray names As String())
             _tenants = New Queue(Of String)(names)
+            _deleteFirst = deleteFirst
             Handle("OperationFilteringToolStripMenuItem", Nothing)
         End Sub
 
@@ -306,22 +312,25 @@ Public Class SfcIndoorUnitTests
     End Sub
 
     ' Web: two tenants added in the tenant dialog are listed at once, the second given to the zone of the three units
-    ' (issue 37); saved and opened again, DEF output's OWNER.CSV lists the tenants and OWNER_INDOOR.CSV the units with it.
-    <Fact>
-    Public Sub TenantAssignmentReachesDefOutput()
+    ' (and the first deleted, so the second and its units take number 1); saved and opened again, DEF output's OWNER.CSV
+    ' lists the tenants and OWNER_INDOOR.CSV the units with theirs.
+    <Theory>
+    <InlineData(False, "1,Alpha" & vbCrLf & "2,Beta" & vbCrLf, "^1,2\r\n2,2\r\n3,2\r\n$")>
+    <InlineData(True, "1,Beta" & vbCrLf, "^1,1\r\n2,1\r\n3,1\r\n$")>
+    Public Sub TenantAssignmentReachesDefOutput(ByVal deleteFirst As Boolean, ByVal owners As String, ByVal units As String)
         Dim folder As String = MidarelITDeviceTests.NewFolder()
         Dim file As String = Path.Combine(folder, "units.set")
         WithNewFile(Midarel.SystemTypes.Web, 1,
                     Sub(program)
                         program.Fill(0)
                         program.AddUnits()
-                        program.AssignTenants("Alpha", "Beta")
+                        program.AssignTenants(deleteFirst, "Alpha", "Beta")
                         program.SaveAndClose(file)
                         program.Reopen(file, SystemSettingRows.LocalID)
                         program.OutputDef(folder)
                     End Sub)
-        Assert.Equal("1,Alpha" & vbCrLf & "2,Beta" & vbCrLf, IO.File.ReadAllText(Path.Combine(folder, "OWNER.CSV")))
-        Assert.Matches("^1,2\r\n2,2\r\n3,2\r\n$", IO.File.ReadAllText(Path.Combine(folder, "OWNER_INDOOR.CSV")))
+        Assert.Equal(owners, IO.File.ReadAllText(Path.Combine(folder, "OWNER.CSV")))
+        Assert.Matches(units, IO.File.ReadAllText(Path.Combine(folder, "OWNER_INDOOR.CSV")))
         Directory.Delete(folder, True)
     End Sub
 
