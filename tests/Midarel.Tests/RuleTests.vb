@@ -28,4 +28,14 @@ Public Class RuleTests
         Assert.InRange(estimate, 150L, 400L)
     End Sub
 
+    ' Tool > Upgrade's version check: segments compare as numbers, and segments without digits by their text.
+    <Fact>
+    Public Sub UpgradeVersionsCompareSegmentBySegment()
+        Dim manager As New Midarel.IT.Manager.UpgradeManager()
+        Dim compare = Function(source As String, destination As String) Math.Sign(manager.CompareTargetVersion("ROM", New Hashtable From {{"ROM", source}}, New Hashtable From {{"ROM", destination}}))
+        Assert.Equal(1, compare("1.10", "1.9"))
+        Assert.Equal(-1, compare("1.00.beta", "1.00.rc"))
+        Assert.Equal(-1, compare("1.x", "1.0a"))
+    End Sub
+
 End Class
