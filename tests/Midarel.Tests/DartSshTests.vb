@@ -40,6 +40,7 @@ Public Class DartSshTests
             Assert.True(ftp.Connected)
             ftp.SetDirectory(folder)
             ftp.Put(local, "a.txt")
+            ftp.Put(local, "a.txt.old")
             ftp.Invoke(FtpCommand.DoMakeDirectory, "sub")
             ftp.Invoke(FtpCommand.DoMakeDirectory, "empty")
             Using stream As New MemoryStream(Text.Encoding.ASCII.GetBytes("12345"))
@@ -52,6 +53,8 @@ Public Class DartSshTests
             Assert.Equal(EntryType.Directory, Find(listing, "sub").Type)
             Assert.Equal(EntryType.File, Find(ftp.List("b", "sub/", True), "b.txt").Type)
             Assert.Null(Find(ftp.List("b", True), "a.txt"))
+            ' A wildcard matches the end of the name.
+            Assert.Equal({"a.txt"}, ftp.List("*.txt", True).Select(Function(e) e.Name).ToArray())
 
             ftp.Get("a.txt", back)
             Assert.Equal("settings of the controller", File.ReadAllText(back))
