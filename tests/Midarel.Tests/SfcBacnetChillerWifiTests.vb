@@ -156,7 +156,7 @@ Public Class SfcBacnetChillerWifiTests
         Directory.Delete(folder, True)
     End Sub
 
-    ' ControlCommunication > object / priority on a BACnet interface file (issue 37): AI_06's COV turned off in the object
+    ' ControlCommunication > object / priority on a BACnet interface file: AI_06's COV turned off in the object
     ' sheet and the thermostat controller's priority set to 3 reach DEF output's control_object.xml.
     <Fact>
     Public Sub BACnetObjectAndPriorityEditsReachDefOutput()

@@ -5,7 +5,7 @@ Imports Midarel.SFC
 Imports Xunit
 
 ''' <summary>
-''' A new MidarelSFC file of each shipped system type filled as a user does (issues 27, 28): the rows its checks require,
+''' A new MidarelSFC file of each shipped system type filled as a user does: the rows its checks require,
 ''' indoor units added, copied and deleted with Operation > 室内機 (Web: into a zone added under the root, every other
 ''' type on the root zone), outdoor units, their models from the model dialogs; then save, open and DEF output.
 ''' </summary>
@@ -334,7 +334,7 @@ Public Class SfcIndoorUnitTests
         Directory.Delete(folder, True)
     End Sub
 
-    ' A file of three units opened again, the Indoor tab shown with no cell clicked (issues 37, 41): 下へ twice moves the
+    ' A file of three units opened again, the Indoor tab shown with no cell clicked: 下へ twice moves the
     ' first unit to the bottom and 上へ back above the third, マルチコピー with a typed count of 2 copies the moved unit twice
     ' (names counted on from Room0), without a message; DEF output holds the three in their new order and the copies after them.
     <Fact>

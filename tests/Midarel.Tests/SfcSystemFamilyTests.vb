@@ -4,7 +4,7 @@ Imports Midarel.SFC.Manager
 Imports Xunit
 
 ''' <summary>
-''' MidarelSFC's Tool > data convert for the Touch screen and Web system types (issue 17), run in the
+''' MidarelSFC's Tool > data convert for the Touch screen and Web system types, run in the
 ''' program's domain with its shipped data files (models, BMS list, templates).
 ''' </summary>
 <Collection("controller stand-in")>

@@ -5,7 +5,7 @@ Imports NPOI.SS.UserModel
 Imports Xunit
 
 ''' <summary>
-''' MidarelSFC's Tool > テンプレート出力 and Tool > インポート (issue 20), clicked in the main window of the
+''' MidarelSFC's Tool > テンプレート出力 and Tool > インポート, clicked in the main window of the
 ''' program's own domain, the file dialogs answered with a file and the message boxes with OK.
 ''' </summary>
 <Collection("controller stand-in")>

@@ -2082,7 +2082,6 @@ Namespace Sheets
         End Sub
 
         ''' <summary>Web</summary>
-        ''' <remarks>Issue-ID:46</remarks>
         Public Sub NumberingSerialNoMissing()
 
 
