@@ -69,18 +69,18 @@ Namespace Entity
         ''' クローンを実施します
         ''' </summary>
         Private Shadows Function CloneableClone() As Object Implements System.ICloneable.Clone
-            Dim foo As New CorrespondenceModel
-            foo.SystemType = SystemType
-            foo.No = No
-            foo.DefaultModel = DefaultModel
-            foo.ModelName = ModelName
-            foo.TargetServerType = TargetServerType
-            foo.Update = Update
-            foo.SoftwareVersion = SoftwareVersion
-            foo.WebVersion = WebVersion
-            foo.UseConnectionSSL = UseConnectionSSL
-            foo.DefaultSetting = If(DefaultSetting Is Nothing, Nothing, DefaultSetting.Clone())
-            Return foo
+            Dim copy As New CorrespondenceModel
+            copy.SystemType = SystemType
+            copy.No = No
+            copy.DefaultModel = DefaultModel
+            copy.ModelName = ModelName
+            copy.TargetServerType = TargetServerType
+            copy.Update = Update
+            copy.SoftwareVersion = SoftwareVersion
+            copy.WebVersion = WebVersion
+            copy.UseConnectionSSL = UseConnectionSSL
+            copy.DefaultSetting = If(DefaultSetting Is Nothing, Nothing, DefaultSetting.Clone())
+            Return copy
         End Function
 
         Public Function CompareTo(ByVal obj As Object) As Integer Implements System.IComparable.CompareTo

@@ -18,11 +18,11 @@ Namespace Entity
         Private Shadows Function CloneableClone() As Object Implements System.ICloneable.Clone
             ' Each element is cloned as well, so changing a model in the copy does not change this
             ' collection's models.
-            Dim foo As New CorrespondenceModelCollection
+            Dim copy As New CorrespondenceModelCollection
             For Each model As CorrespondenceModel In Me
-                foo.Add(model.Clone())
+                copy.Add(model.Clone())
             Next
-            Return foo
+            Return copy
         End Function
 
         ''' <summary>

@@ -174,7 +174,7 @@ Namespace Entity
         ''' </summary>
         <System.Xml.Serialization.XmlArray("SheetSettings")>
         <System.Xml.Serialization.XmlArrayItem("SheetSetting", GetType(SheetSetting))>
-        Public ReadOnly Property cn As List(Of SheetSetting)
+        Public ReadOnly Property SheetSettings As List(Of SheetSetting)
             Get
                 ' Returns the live list, not a copy. The read-only property still lets
                 ' XmlSerializer fill the list in place on load.

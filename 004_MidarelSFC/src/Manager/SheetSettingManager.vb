@@ -53,7 +53,7 @@ Namespace Manager
         Public Function GetSheetSetting(ByVal systemType As SystemTypes, ByVal serverType As ServerTypes) As SheetSetting
             Dim setting As SheetSetting = Nothing
 
-            For Each item As SheetSetting In Read.cn
+            For Each item As SheetSetting In Read.SheetSettings
                 ' Default entries have SystemType -1. When another type is asked for, the last
                 ' default seen before the matching system entry is the base, so a default must
                 ' come before the system entries in the file.
@@ -109,7 +109,7 @@ Namespace Manager
             ' Server type 0 means there is no server-specific overlay.
             If serverType = 0 Then Exit Sub
 
-            For Each item As SheetSetting In Read.cn
+            For Each item As SheetSetting In Read.SheetSettings
                 ' Only the first entry matching both system and server type is applied.
                 If item.SystemType = systemType AndAlso item.ServerType = serverType Then
                     For Each targetSheetSize As SheetSizeEntity In item.SheetSizeCollection
