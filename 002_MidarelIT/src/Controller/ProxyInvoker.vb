@@ -1698,7 +1698,7 @@ Namespace Controller
                     Dim dataModel As SystemModelDefault = CType(server.GetParameter("SystemDefault"), SystemModelDefault)
                     Dim soft As ServerEntity = New ServerEntity()
                     Using sm As VersionStream = New VersionStream(Zip.BaseStream, dataModel.GetTemplateFullPath())
-                        Dim version As Integer = sm.Read(soft)
+                        sm.Read(soft)
                     End Using
                     VersionValidator.Validate(server, soft, True)
                 End If
@@ -1716,7 +1716,7 @@ Namespace Controller
                     Dim dataModel As SystemModelDefault = CType(server.GetParameter("SystemDefault"), SystemModelDefault)
                     Dim soft As ServerEntity = New ServerEntity()
                     Using sm As VersionStream = New VersionStream(Zip.BaseStream, dataModel.GetTemplateFullPath())
-                        Dim version As Integer = sm.Read(soft)
+                        sm.Read(soft)
                     End Using
                     ' Main-only validation: the archive's UI, web and EM versions are blanked
                     ' before comparing.

@@ -314,9 +314,9 @@ Namespace Manager
         Private Function ParseVersion(ByVal value As String) As Decimal
             ' Parsing uses the invariant culture so that "." is always the decimal point, whatever
             ' the machine's regional settings.
-            Dim ret As Decimal = New Decimal(-1, -1, -1, True, 0)
+            Dim ret As Decimal = Decimal.MinValue
             If Not Decimal.TryParse(value, NumberStyles.Float, CultureInfo.InvariantCulture, ret) Then
-                ret = New Decimal(-1, -1, -1, True, 0)
+                ret = Decimal.MinValue
             End If
             Return ret
         End Function
