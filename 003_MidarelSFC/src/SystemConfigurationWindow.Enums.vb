@@ -1,7 +1,7 @@
 Partial Public Class SystemConfigurationWindow
 
     ''' <summary>
-    ''' Message numbers (Message.xml) of the checks in SystemConfigurationWindow.5.vb and
+    ''' Message numbers (Message.xml) of the checks in SystemConfigurationWindow.UnitToolbar.vb and
     ''' SystemConfigurationWindow.Generated.vb. The arguments the callers pass fill {0}, {1}...
     ''' </summary>
     Private Enum MessageCodes
@@ -49,7 +49,7 @@ Partial Public Class SystemConfigurationWindow
         DuplicateLocalSerialNo = 292
     End Enum
 
-    ''' <summary>Message numbers (Message.xml) of the sheet captions set in SystemConfigurationWindow.23.vb.</summary>
+    ''' <summary>Message numbers (Message.xml) of the sheet captions set in SystemConfigurationWindow.SheetLayout.vb.</summary>
     Private Enum Messages
         ''' <summary>"{0} name".</summary>
         SystemNameItem = 289
@@ -111,7 +111,7 @@ Partial Public Class SystemConfigurationWindow
         DataStartRow = 0
     End Enum
 
-    ''' <summary>Sheet columns that SystemConfigurationWindow.9.vb reads under SystemConst.</summary>
+    ''' <summary>Sheet columns that SystemConfigurationWindow.InterfaceSheetEvents.vb reads under SystemConst.</summary>
     Private NotInheritable Class SystemConst
 
         ''' <summary>

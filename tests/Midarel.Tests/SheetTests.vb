@@ -1,6 +1,6 @@
 ' The settings editor's control link sheet (SystemConfigurationWindow > controller communication >
 ' link): 004 Sheets/ControlLinkSheets on a SettingSheet with the layout the window's designer reads
-' from its .resx, its changes handed to the wrapper as the window's handlers do (SCW.12.vb).
+' from its .resx, its changes handed to the wrapper as the window's handlers do (SystemConfigurationWindow.ZoneEvents.vb).
 Imports System.ComponentModel
 Imports GrapeCity.Win.ElTabelleSheet
 Imports Midarel.Entity
