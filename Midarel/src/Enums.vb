@@ -594,10 +594,10 @@ End Enum
 
 ''' <summary>
 ''' The job a ServerEntity is run for. The value is the script number: CommandManager.Execute runs
-''' the device script whose Operation is this value, and 001 ProgressDialog takes 3 for Upgrade.
+''' the device script whose Operation is this value, and MidarelIT's ProgressDialog takes 3 for Upgrade.
 ''' </summary>
 ''' <summary>
-''' The jobs of MidarelIT. Each value is the index of the job's script and follows 002's
+''' The jobs of MidarelIT. Each value is the index of the job's script and follows Midarel.IT's
 ''' Operation list (Initialize, Setting, Truncate, Update, Backup, Restore, Download,
 ''' DownloadSpecificFile); the progress dialog takes 3 as the upgrade.
 ''' </summary>

@@ -6,10 +6,10 @@
 ''' </summary>
 Public Class ControllerDisk
 
-	''' <summary>ROM version lines, e.g. "&lt;VERSION&gt; 1.00" (002 ProxyInvoker get_rom_version).</summary>
+	''' <summary>ROM version lines, e.g. "&lt;VERSION&gt; 1.00" (MidarelIT's ProxyInvoker get_rom_version).</summary>
 	Public Const RomVersionFile As String = "/etc/rom_version"
 
-	''' <summary>Interface settings, lines NAME=value (005 ProxyInvoker ifcfg-eth0).</summary>
+	''' <summary>Interface settings, lines NAME=value (MidarelSFC's ProxyInvoker ifcfg-eth0).</summary>
 	Public Const InterfaceFile As String = "/etc/ifcfg-eth0"
 
 	Private ReadOnly _root As String

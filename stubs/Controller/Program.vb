@@ -1,7 +1,7 @@
 ' Stand-in for the building controller that MidarelIT and MidarelSFC talk to: this console program
-' answers what no Debian package does, the Telnet console of the scripts (002 CommandManager's
-' Telnet and Internal telnet steps, 002/005 Connects FrameworkTelnetClient) and the multicast
-' address search of 005 Connects (MulticastSearcher). vsftpd, configured and started by start.sh,
+' answers what no Debian package does, the Telnet console of the scripts (Midarel.IT's CommandManager's
+' Telnet and Internal telnet steps, the programs' FrameworkTelnetClient) and the multicast
+' address search of MidarelSFC (MulticastSearcher). vsftpd, configured and started by start.sh,
 ' serves the same folder by FTP. It is a plain stand-in, not a rebuilt controller: it reads the
 ' folder that plays the controller's disk and answers prompts, nothing more.
 Imports System.Net

@@ -1,4 +1,4 @@
-' Stand-in for the controller's answer to the multicast address search of 005 Connects
+' Stand-in for the controller's answer to the multicast address search of MidarelSFC
 ' (MulticastSearcher, MulticastMultiSearcher): the request FF 10 48 02 00 to 224.0.0.1:31048 gets
 ' a 78-byte reply, sent straight back to the requesting address and port. The reply suits both
 ' parsers as they are written: bytes 0-4 FF 10 48 12 01 (MulticastMultiSearcher.Detect), 8-11 the

@@ -1,5 +1,5 @@
 ' Stand-in for the controller's Telnet port: the listener the scripts' "login" step connects to
-' (002 CommandManager, Telnet service; 002/005 Connects FrameworkTelnetClient). Each connection gets
+' (Midarel.IT's CommandManager, Telnet service; the programs' FrameworkTelnetClient). Each connection gets
 ' a TelnetSession; "reboot" drops every connection and closes the port for a while, as the
 ' "telnet noneresponsereboot" step expects.
 Imports System.Net

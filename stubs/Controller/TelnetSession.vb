@@ -1,7 +1,7 @@
 ' Stand-in for one login on the controller's Telnet console, shaped by the client that drives it:
-' 002 CommandManager logs in with "login <pass> <prompt>" (waits for "word :", sends the password,
+' Midarel.IT's CommandManager logs in with "login <pass> <prompt>" (waits for "word :", sends the password,
 ' waits for the prompt) or "login <user> <pass> <prompt>", sends each other script Request + CR
-' (BACnetCommandManager: CRLF) and waits for the step's Response; the replies are read by 002/005
+' (BACnetCommandManager: CRLF) and waits for the step's Response; the replies are read by the programs'
 ' ProxyInvoker (get_rom_version: a "<VERSION> v" line; network_status: "Network Mask" and "Default
 ' Gateway" lines). The text is euc-jp, as the client's Charset says.
 Imports System.Net.Sockets

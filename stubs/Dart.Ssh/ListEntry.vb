@@ -1,7 +1,7 @@
 ' Stand-in for Dart.Ssh.ListEntry and Dart.Ssh.SftpFileAttributes (outside library): one entry of a remote
 ' directory and the attributes of a remote path, built from SSH.NET's attributes.
 '
-' ListEntry is Friend and seen by Midarel.IT alone (AssemblyInfo.vb): 005 ProxyInvoker imports Dart.Ssh and
+' ListEntry is Friend and seen by Midarel.IT alone (AssemblyInfo.vb): MidarelSFC's ProxyInvoker imports Dart.Ssh and
 ' PSC.Framework.Net.Ftp together and means the framework's ListEntry, which a public Dart.Ssh.ListEntry
 ' would make ambiguous.
 

@@ -2,7 +2,7 @@
 
 ''' <summary>
 ''' Message is the SFTP status followed by the path in parentheses, e.g. "No such file (/data/a.xml)":
-''' 005 ProxyInvoker tolerates a missing remote file by the prefix "No such file (".
+''' MidarelSFC's ProxyInvoker tolerates a missing remote file by the prefix "No such file (".
 ''' </summary>
 Public Class SftpException
     Inherits Exception

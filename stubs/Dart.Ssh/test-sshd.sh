@@ -1,7 +1,7 @@
 #!/bin/bash
 # Stand-in for the SSH/SFTP service of a controller in the tests: a separate OpenSSH server (Debian's
 # openssh-server) on 127.0.0.1 port 22, with its own config, host key and a throwaway user, for
-# tests/Midarel.Tests/DartSshTests.vb. Port 22 because 002's DartSftpClient and DartSshClient always use it.
+# tests/Midarel.Tests/DartSshTests.vb. Port 22 because Midarel.IT's DartSftpClient and DartSshClient always use it.
 #   bash stubs/Dart.Ssh/test-sshd.sh        set up and (re)start it
 #   bash stubs/Dart.Ssh/test-sshd.sh stop   stop it
 # Needs root and the apt package openssh-server.

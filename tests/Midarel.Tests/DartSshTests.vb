@@ -4,7 +4,7 @@ Imports Midarel.IT.Connects
 Imports PSC.Framework.Net.Ftp
 
 ''' <summary>
-''' 002's SFTP and SSH clients (the connections of models whose UseConnectionSSL asks for SSH) against the test
+''' Midarel.IT's SFTP and SSH clients (the connections of models whose UseConnectionSSL asks for SSH) against the test
 ''' OpenSSH server on 127.0.0.1:22 that .ci/run starts with stubs/Dart.Ssh/test-sshd.sh.
 ''' </summary>
 Public Class DartSshTests
@@ -61,7 +61,7 @@ Public Class DartSshTests
             Dim files As FtpFile() = ftp.Get("sub/", "b", False)
             Assert.Equal("12345", Text.Encoding.ASCII.GetString(DirectCast(files.Single().LocalStream, MemoryStream).ToArray()))
 
-            ' A missing remote file comes back as the SftpException that 005 ProxyInvoker tolerates. Compared by name:
+            ' A missing remote file comes back as the SftpException that MidarelSFC's ProxyInvoker tolerates. Compared by name:
             ' once another test's AppDomain has loaded the program's copy of Dart.Ssh, Mono may hand this domain a second one.
             Dim missing = Assert.ThrowsAny(Of Exception)(Function() ftp.Get("missing.txt", back))
             Assert.Equal(GetType(Dart.Ssh.SftpException).FullName, missing.GetType().FullName)

@@ -3,7 +3,7 @@ Imports Xunit
 Imports Midarel.SFC.Controller
 Imports NPOI.HSSF.UserModel
 
-' Through 004 Controller/ExcelController.vb, as the template export and import use it: load an
+' Through MidarelSFC's Controller/ExcelController.vb, as the template export and import use it: load an
 ' .xls, read and write cells, drop a sheet, add a hidden one, save and read back.
 Public Class ExcelTests
 

@@ -6,7 +6,7 @@ Public Class MessageTests
 
     Private Shared Function ProgramFile(relativePath As String) As String
         Dim folder As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
-        Do Until Directory.Exists(Path.Combine(folder.FullName, "001_MidarelIT"))
+        Do Until Directory.Exists(Path.Combine(folder.FullName, "MidarelIT"))
             folder = folder.Parent
         Loop
         Return Path.Combine(folder.FullName, relativePath)
@@ -14,11 +14,11 @@ Public Class MessageTests
 
     <Fact>
     Public Sub EveryMessageIdHasAText()
-        Dim it As New MessageManager With {.Resource = ProgramFile("001_MidarelIT/src/Message.xml")}
+        Dim it As New MessageManager With {.Resource = ProgramFile("MidarelIT/src/Message.xml")}
         For Each id As Integer In [Enum].GetValues(GetType(Midarel.IT.MessageID))
             Assert.False(String.IsNullOrEmpty(it.GetMessage(id)), "IT message " & id)
         Next
-        Dim sfc As New MessageManager With {.Resource = ProgramFile("003_MidarelSFC/src/Message.xml")}
+        Dim sfc As New MessageManager With {.Resource = ProgramFile("MidarelSFC/src/Message.xml")}
         For Each id As Integer In [Enum].GetValues(GetType(Midarel.SFC.MessageID))
             Assert.False(String.IsNullOrEmpty(sfc.GetMessage(id)), "SFC message " & id)
         Next

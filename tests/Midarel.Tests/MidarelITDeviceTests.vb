@@ -7,7 +7,7 @@ Imports Midarel.Entity
 
 ''' <summary>
 ''' The MidarelIT device jobs against the controller stand-in (stubs/Controller/start.sh, started by
-''' the test run on 127.0.0.1): each job runs its script from 001's Data/Script.xml through
+''' the test run on 127.0.0.1): each job runs its script from MidarelIT's Data/Script.xml through
 ''' CommandManager and ProxyInvoker wired as MainWindow.Execute wires them, in an application domain
 ''' set up as the installed program (its folder and MidarelIT.exe.config), and the test then looks at
 ''' the device's disk by FTP. Every test first puts the sample disk back.
@@ -89,7 +89,7 @@ Public Class MidarelITDeviceTests
     End Class
 
     Private Shared Function WithRunner(Of T)(ByVal use As Func(Of JobRunner, T)) As T
-        Dim program As String = Path.Combine(Root, "001_MidarelIT", "src", "bin", "Debug", "net48")
+        Dim program As String = Path.Combine(Root, "MidarelIT", "src", "bin", "Debug", "net48")
         Dim setup As New AppDomainSetup() With {.ApplicationBase = program & Path.DirectorySeparatorChar,
                                                 .ConfigurationFile = Path.Combine(program, "MidarelIT.exe.config")}
         Dim domain As AppDomain = AppDomain.CreateDomain("MidarelIT", Nothing, setup)

@@ -19,7 +19,7 @@ Public Class MidarelITTests
         Return dir
     End Function
 
-    Private Shared ReadOnly Program As String = Path.Combine(Root, "001_MidarelIT", "src", "bin", "Debug", "net48")
+    Private Shared ReadOnly Program As String = Path.Combine(Root, "MidarelIT", "src", "bin", "Debug", "net48")
 
 #Region " The window, in the program's own domain "
 
@@ -312,7 +312,7 @@ Public Class MidarelITTests
         Next
         Dim copyRunner As String = Path.Combine(copy, Path.GetFileName(runner))
         Dim config As String = copyRunner & ".config"
-        File.Copy(Path.Combine(Root, "001_MidarelIT", "src", "App.config"), config, True)
+        File.Copy(Path.Combine(Root, "MidarelIT", "src", "App.config"), config, True)
 
         Dim start As New ProcessStartInfo("mono", String.Format("""{0}"" ""{1}"" -method ""{2}""", copyRunner, Path.Combine(AppDomain.CurrentDomain.BaseDirectory, Path.GetFileName(GetType(MidarelITTests).Assembly.Location)),
                                                                 GetType(MidarelITTests).FullName & "." & NameOf(ChangingTheLanguageRewritesTheProgramsConfig))) With {

@@ -19,7 +19,7 @@ Public Class MidarelSFCTests
         While Not File.Exists(Path.Combine(dir, "Midarel.sln"))
             dir = Path.GetDirectoryName(dir.TrimEnd(Path.DirectorySeparatorChar))
         End While
-        Return Path.Combine(dir, "003_MidarelSFC", "src", "bin", "Debug", "net48")
+        Return Path.Combine(dir, "MidarelSFC", "src", "bin", "Debug", "net48")
     End Function
 
     ''' <summary>Works the program's classes inside the program's domain.</summary>

@@ -13,8 +13,8 @@ Imports PSC.Framework.Net.Scripts
 Imports PSC.Framework.Serialization
 
 ''' <summary>
-''' stubs/PSC.Framework through 002's clients: FTP and Telnet against loopback peers on 127.0.0.1 that the
-''' tests start, the script file through XmlFileSerializer, and the values of 002's TruncateGroup.
+''' stubs/PSC.Framework through Midarel.IT's clients: FTP and Telnet against loopback peers on 127.0.0.1 that the
+''' tests start, the script file through XmlFileSerializer, and the values of Midarel.IT's TruncateGroup.
 ''' </summary>
 Public Class PscFrameworkTests
 

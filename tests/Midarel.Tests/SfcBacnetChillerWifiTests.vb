@@ -119,7 +119,7 @@ Public Class SfcBacnetChillerWifiTests
         While Not File.Exists(Path.Combine(program, "Midarel.sln"))
             program = Path.GetDirectoryName(program.TrimEnd(Path.DirectorySeparatorChar))
         End While
-        program = Path.Combine(program, "003_MidarelSFC", "src", "bin", "Debug", "net48")
+        program = Path.Combine(program, "MidarelSFC", "src", "bin", "Debug", "net48")
         Dim domain As AppDomain = AppDomain.CreateDomain("MidarelSFC", Nothing, New AppDomainSetup() With {
             .ApplicationBase = program & Path.DirectorySeparatorChar, .ConfigurationFile = Path.Combine(program, "MidarelSFC.exe.config")})
         Try

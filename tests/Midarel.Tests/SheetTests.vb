@@ -1,5 +1,5 @@
 ' The settings editor's control link sheet (SystemConfigurationWindow > controller communication >
-' link): 004 Sheets/ControlLinkSheets on a SettingSheet with the layout the window's designer reads
+' link): MidarelSFC's Sheets/ControlLinkSheets on a SettingSheet with the layout the window's designer reads
 ' from its .resx, its changes handed to the wrapper as the window's handlers do (SystemConfigurationWindow.ZoneEvents.vb).
 Imports System.ComponentModel
 Imports GrapeCity.Win.ElTabelleSheet

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Columns of the indoor unit sheet (shtIndoor) as 004 Sheets/IndoorSheets.vb names them; the
+''' Columns of the indoor unit sheet (shtIndoor) as Sheets/IndoorSheets.vb names them; the
 ''' positions are those of IndoorSettingColumns.
 ''' </summary>
 Public Enum ElementIndex
