@@ -88,10 +88,16 @@ Public Class MidarelITDeviceTests
 
     End Class
 
-    Private Shared Function WithRunner(Of T)(ByVal use As Func(Of JobRunner, T)) As T
+    ''' <summary>script: another file than Data/Script.xml as the app setting Script.</summary>
+    Private Shared Function WithRunner(Of T)(ByVal use As Func(Of JobRunner, T), Optional ByVal script As String = Nothing) As T
         Dim program As String = Path.Combine(Root, "MidarelIT", "src", "bin", "Debug", "net48")
-        Dim setup As New AppDomainSetup() With {.ApplicationBase = program & Path.DirectorySeparatorChar,
-                                                .ConfigurationFile = Path.Combine(program, "MidarelIT.exe.config")}
+        Dim config As String = Path.Combine(program, "MidarelIT.exe.config")
+        If script IsNot Nothing Then
+            Dim copy As String = Path.Combine(NewFolder(), "MidarelIT.exe.config")
+            IO.File.WriteAllText(copy, IO.File.ReadAllText(config).Replace("Data\Script.xml", script))
+            config = copy
+        End If
+        Dim setup As New AppDomainSetup() With {.ApplicationBase = program & Path.DirectorySeparatorChar, .ConfigurationFile = config}
         Dim domain As AppDomain = AppDomain.CreateDomain("MidarelIT", Nothing, setup)
         Try
             Dim runner = CType(domain.CreateInstanceFromAndUnwrap(GetType(JobRunner).Assembly.Location, GetType(JobRunner).FullName), JobRunner)
@@ -103,8 +109,9 @@ Public Class MidarelITDeviceTests
 
     Private Shared Function RunJob(ByVal systemType As SystemTypes, ByVal modelNo As Integer, ByVal operation As OperationTypes, ByVal group As TruncateGroup,
                                    Optional ByVal restoreDirectory As String = Nothing, Optional ByVal workDirectory As String = Nothing,
-                                   Optional ByVal parameter As String = Nothing, Optional ByVal sameVersionAnswer As Boolean = True) As String
-        Return WithRunner(Function(runner) runner.Run(systemType, modelNo, operation, group, restoreDirectory, If(workDirectory, NewFolder()), parameter, sameVersionAnswer))
+                                   Optional ByVal parameter As String = Nothing, Optional ByVal sameVersionAnswer As Boolean = True,
+                                   Optional ByVal script As String = Nothing) As String
+        Return WithRunner(Function(runner) runner.Run(systemType, modelNo, operation, group, restoreDirectory, If(workDirectory, NewFolder()), parameter, sameVersionAnswer), script)
     End Function
 
 #End Region
@@ -307,6 +314,17 @@ Public Class MidarelITDeviceTests
         Assert.Equal("Complete", RunJob(SystemTypes.ITZ, 1, OperationTypes.Download, TruncateGroup.None, workDirectory:=work))
         Assert.Equal(ReadDevice("/data/setting/system.def"), IO.File.ReadAllText(Path.Combine(work, "data", "setting", "system.def")))
         Assert.True(IO.File.Exists(Path.Combine(work, "data", "history", "20240101", "history.log")))
+    End Sub
+
+    ' A Telnet step without a Response takes the first text the device sends back (the ROM version) and goes on.
+    <Fact>
+    Public Sub TelnetStepWithoutResponseTakesTheReply()
+        Dim script As String = Path.Combine(NewFolder(), "Script.xml")
+        IO.File.WriteAllText(script, "<Command><Device SystemType=""Unicenter""><Script Operation=""Download"">" &
+                             "<Action Service=""Telnet"" Request=""login controller &quot;controller# &quot;"" />" &
+                             "<Action Service=""Telnet"" Request=""version"" Identifier=""rom_version"" />" &
+                             "<Action Service=""Telnet"" Request=""logoff"" /></Script></Device></Command>")
+        Assert.Equal("Complete", RunJob(SystemTypes.Unicenter, 1, OperationTypes.Download, TruncateGroup.None, script:=script))
     End Sub
 
     ' Tool > searchObjectLog Download: the search-object logs under the work folder.

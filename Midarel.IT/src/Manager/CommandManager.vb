@@ -443,12 +443,13 @@ Namespace Manager
 								Else
 									' Any request other than login or logoff is sent as the whole
 									' Request line followed by CR. Response is the text to wait
-									' for.
+									' for; without one, the first text the device sends back is
+									' taken.
 									telnet.Send(action.Request & Chr(13))
 									If Not String.IsNullOrEmpty(action.Response) Then
 										response &= telnet.WaitFor(action.Response)
 									Else
-										While True
+										While response.Length = 0
 											response &= telnet.Stream.Read()
 										End While
 										
