@@ -70,7 +70,7 @@ Public Class UploadProgressDialog
                             ' A failed version check action gets its own message, and other script
                             ' errors keep 1506. Only non-script exceptions are traced.
                             If action IsNot Nothing AndAlso action.Identifier IsNot Nothing AndAlso action.Identifier.Equals("confirm_rom_version") Then
-                                message = 1507
+                                message = 1508
                             End If
                         Else
                             Midarel.Common.Trace.Write(e.Exception)

@@ -155,6 +155,17 @@ Public Class SfcDeviceJobTests
             Return String.Join("|", found)
         End Function
 
+        ''' <summary>The upload's progress dialog told that the script stopped at the step identifier; returns the messages shown.</summary>
+        Public Function FailUpload(ByVal identifier As String) As String
+            _user.Start()
+            Dim dialog As New Midarel.SFC.UploadProgressDialog()
+            dialog.Show()
+            dialog.ProcessStateChanged(dialog, New PSC.Framework.UI.Forms.Control.ProcessStateChangedEventArgs(PSC.Framework.UI.Forms.Control.ProcessState.Failure,
+                New PSC.Framework.Net.Scripts.ScriptException(New PSC.Framework.Net.Scripts.ActionEntity With {.Identifier = identifier})))
+            _user.Stop()
+            Return String.Join("|", _seen)
+        End Function
+
         ''' <summary>Tool > usb download after its drive dialog, folder standing for the drive's root: the settings the helper builds.</summary>
         Public Sub OutputUsbDownload(ByVal folder As String)
             Dim settings As New Midarel.Entity.Settings With {.SystemType = Midarel.SystemTypes.BACnet, .ServerType = Midarel.ServerTypes.BacNetInterWorksServer,
@@ -219,6 +230,12 @@ Public Class SfcDeviceJobTests
     <Fact>
     Public Sub AddressSearchFindsTheController()
         WithProgram(Sub(program) Assert.Equal("127.0.0.1|127.0.0.1", program.SearchAddresses()))
+    End Sub
+
+    ' File > アップロード: a script stopped by the controller's version check says that the versions differ.
+    <Fact>
+    Public Sub UploadStoppedByTheVersionCheckSaysSo()
+        WithProgram(Sub(program) Assert.Equal("The version of the controller does not match the setting data.", program.FailUpload("confirm_rom_version")))
     End Sub
 
     ' Tool > usb download: the package in the folder standing for the drive's root holds the text file that
