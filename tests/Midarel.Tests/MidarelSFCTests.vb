@@ -187,6 +187,20 @@ Public Class MidarelSFCTests
         System.IO.File.Delete(file)
     End Sub
 
+    ' The upload steps' remote folder: the folders of the path that the controller lacks are made.
+    <Fact>
+    Public Sub MakeDirectoryRecursivelyMakesTheMissingFolders()
+        Dim ftp As New Midarel.SFC.Connects.FrameworkFtpClient() With {.Server = "127.0.0.1", .Username = "controller", .Password = "controller"}
+        Try
+            Midarel.SFC.Connects.FtpClientHelper.MakeDirectoryRecursively(ftp, "/data/setting/hist/7")
+            Assert.Equal({"7"}, MidarelITDeviceTests.Names("/data/setting/hist"))
+            ftp.Invoke(PSC.Framework.Net.Ftp.FtpCommand.RemoveDirectory, "/data/setting/hist/7")
+            ftp.Invoke(PSC.Framework.Net.Ftp.FtpCommand.RemoveDirectory, "/data/setting/hist")
+        Finally
+            ftp.Close()
+        End Try
+    End Sub
+
     ' Upload: the folder's .network file goes to /data/setting on the controller stand-in (Data/Script.xml
     ' script 0, mapping "upload"); a file the mapping does not name stays behind.
     <Fact>

@@ -16,8 +16,8 @@ Namespace Connects
 
 
   ''' <summary>
-  ''' Visits each prefix from the root, e.g. "a//b/" gives "/a" then "/a/b". Empty segments are
-  ''' skipped, and the client is always left at "/".
+  ''' Makes each prefix from the root, e.g. "a//b/" gives "/a" then "/a/b"; one that exists is
+  ''' refused without error. Empty segments are skipped, and the client is always left at "/".
   ''' </summary>
   Public Sub MakeDirectoryRecursively(ByVal ftp As Midarel.IT.Connects.IFtpClient, ByVal remoteDirectory As String)
     ftp.SetDirectory("/")
@@ -25,7 +25,7 @@ Namespace Connects
     Dim path As String = ""
     For Each item As String In remoteDirectory.Split(New [String]() {"/"}, StringSplitOptions.RemoveEmptyEntries)
       path &= "/" & item
-      Dim result As Invoke = ftp.Invoke(FtpCommand.ListDetails, path, False)
+      Dim result As Invoke = ftp.Invoke(FtpCommand.MakeDirectory, path, False)
       ftp.SetDirectory(path)
     Next item
     ftp.SetDirectory("/")
