@@ -54,6 +54,21 @@ Public Class SfcTemplateTests
             Return Application.OpenForms.OfType(Of Midarel.SFC.SystemConfigurationWindow)().Any()
         End Function
 
+        ''' <summary>The system's Excel manager exports its template to file in the background; returns the end it reports.</summary>
+        Public Function ExportInBackground(ByVal system As Midarel.SystemTypes, ByVal file As String) As String
+            Dim model = New Midarel.SFC.Manager.SystemModelDefaultManager().GetSystemModelDefault(system, 1, True)
+            Dim manager = New Midarel.SFC.Manager.ExcelManagerFactory().GetExcelManager(_main.MessageManager, model, _main.Parameter)
+            Dim ended As New Threading.ManualResetEvent(False)
+            Dim result As String = "no end"
+            AddHandler manager.ProcessStateChanged, Sub(sender, e)
+                                                        result = If(e.State = PSC.Framework.UI.Forms.Control.ProcessState.Completed, "done", "failed " & e.Exception.GetType().Name)
+                                                        ended.Set()
+                                                    End Sub
+            manager.BeginExportTemplate(file)
+            ended.WaitOne(30000)
+            Return result
+        End Function
+
         Public Function Message(ByVal id As Integer) As String
             Return _main.MessageManager.GetMessage(id)
         End Function
@@ -142,6 +157,18 @@ Public Class SfcTemplateTests
         For Each line As String In units.Split("|"c)
             Assert.Contains(line, written)
         Next
+    End Sub
+
+    ' The export in the background tells its end: the workbook written, or the error of a folder that does not exist.
+    <Fact>
+    Public Sub BackgroundExportReportsItsEnd()
+        Dim workbook As String = WithMainWindow(
+            Sub(program, file)
+                Assert.Equal("done", program.ExportInBackground(Midarel.SystemTypes.MultiRemote, file))
+                Assert.Equal("failed DirectoryNotFoundException", program.ExportInBackground(Midarel.SystemTypes.MultiRemote, Path.Combine(file & ".missing", "address.xls")))
+            End Sub)
+        Assert.True(File.Exists(workbook))
+        File.Delete(workbook)
     End Sub
 
     ' インポート of a workbook whose second unit has no parent number shows the message naming that

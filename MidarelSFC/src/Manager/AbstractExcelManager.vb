@@ -244,11 +244,20 @@ Public MustInherit Class AbstractExcelManager
     ''' </summary>
     ''' <param name="savePath">ファイル名</param>
     Public Sub BeginExportTemplate(ByVal savePath As String)
-        ' ExportTemplate runs on a thread-pool thread and this method returns at once. EndInvoke
-        ' is never called, so the caller gets no completion signal from here.
+        ' ExportTemplate runs on a thread-pool thread and this method returns at once.
+        ' EndExportTemplate reports its end as ProcessStateChanged.
         Dim handler As New ExportTemplateDelegate(AddressOf ExportTemplate)
         _passProcess = 0
-        handler.BeginInvoke(savePath, Nothing, Nothing)
+        handler.BeginInvoke(savePath, AddressOf EndExportTemplate, handler)
+    End Sub
+
+    Private Sub EndExportTemplate(ByVal result As IAsyncResult)
+        Try
+            DirectCast(result.AsyncState, ExportTemplateDelegate).EndInvoke(result)
+            Me.OnProcessStateChange(PSC.Framework.UI.Forms.Control.ProcessState.Completed)
+        Catch ex As Exception
+            Me.OnProcessStateChange(PSC.Framework.UI.Forms.Control.ProcessState.Failed, ex)
+        End Try
     End Sub
 
     ''' <summary>
