@@ -28,6 +28,21 @@ Public Class RuleTests
         Assert.InRange(estimate, 150L, 400L)
     End Sub
 
+    ' The touch screen's apparatus file: the header id ends with the octets of the server written, the controller on a
+    ' system other than the intelligent touch manager.
+    <Fact>
+    Public Sub ApparatusHeaderIdHoldsTheControllersAddress()
+        Dim settings As New Midarel.Entity.Settings(Midarel.SystemTypes.MultiLocal)
+        settings.ControllerSetting.IPAddress = "192.168.0.10"
+        Dim template As New Midarel.Entity.TemplateEntity With {.FileName = "apparatus.txt", .SourceType = "apparatus"}
+        template.Items.Add(New Midarel.Entity.FormatEntity With {.Area = Midarel.FormatAreas.Body, .Column = "-1", .Value = "{0}"})
+        template.Items.Add(New Midarel.Entity.FormatEntity With {.Area = Midarel.FormatAreas.Line, .Column = "0", .Value = "header"})
+        Dim folder As String = MidarelITDeviceTests.NewFolder()
+        Call New Midarel.SFC.Manager.TouchScreenFileManager(settings, New Midarel.Entity.EquipmentEntity(), New Midarel.Entity.TemplateCollection From {template}).OutputFiles(folder)
+        Assert.EndsWith("01C0A8000A", IO.File.ReadAllLines(IO.Path.Combine(folder, "apparatus.txt"))(0))
+        IO.Directory.Delete(folder, True)
+    End Sub
+
     ' Tool > Upgrade's version check: segments compare as numbers, and segments without digits by their text.
     <Fact>
     Public Sub UpgradeVersionsCompareSegmentBySegment()

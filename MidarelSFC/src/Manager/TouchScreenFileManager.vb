@@ -1581,10 +1581,9 @@ Namespace Manager
                     interface1 = $"0x{today.Year Mod 100:X2}{today.Month:X2}{today.Day:X2}"
                     interface1 = $"{interface1}{lineCount:X2}"
 
-                    ' The octets always come from IntelligentServerSettings(serverNo), whatever
-                    ' the system type; the server picked above only selects the unit lists.
-                    ' Convert.ToInt32 throws on a part that is not a number.
-                    Dim ipAddress As String = Me.Settings.IntelligentServerSettings(serverNo).IPAddress
+                    ' The octets come from the server picked above. Convert.ToInt32 throws on a
+                    ' part that is not a number.
+                    Dim ipAddress As String = server.IPAddress
                     For Each addressElement As String In ipAddress.Split(CChar("."))
                         interface1 = $"{interface1}{Convert.ToInt32(addressElement):X2}"
                     Next
@@ -1828,7 +1827,7 @@ Namespace Manager
                     interface1 = $"0x{today.Year Mod 100:X2}{today.Month:X2}{today.Day:X2}"
                     interface1 = $"{interface1}{lineCount:X2}"
 
-                    Dim ipAddress As String = Me.Settings.IntelligentServerSettings(serverNo).IPAddress
+                    Dim ipAddress As String = server.IPAddress
                     For Each addressElement As String In ipAddress.Split(CChar("."))
                         interface1 = $"{interface1}{Convert.ToInt32(addressElement):X2}"
                     Next
