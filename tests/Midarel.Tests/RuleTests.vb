@@ -28,6 +28,19 @@ Public Class RuleTests
         Assert.InRange(estimate, 150L, 400L)
     End Sub
 
+    ' Web: the default names of the pulse and digital I/O channels carry their server's number, so that two servers' channels differ.
+    <Fact>
+    Public Sub WebChannelNamesCarryTheirServersNumber()
+        Dim settings As New Midarel.Entity.Settings(Midarel.SystemTypes.Web)
+        For i As Integer = 0 To 1
+            settings.ServerSettings.Add(New Midarel.Entity.ServerSetting(i, Midarel.SystemTypes.Web) With {.PulseCount = 1})
+        Next
+        Call New Midarel.SFC.Sheets.PulseSheets(Nothing, settings).SetName()
+        Call New Midarel.SFC.Sheets.DigitalIOSheets(Nothing, settings).SetName()
+        Assert.Equal({"WHE-1-0_1", "WHE-2-0_1", "DIO-1-0_IN-1", "DIO-2-0_IN-1"},
+                     settings.ServerSettings.Select(Function(s) s.PulseInterface(0).Channels(0).Name).Concat(settings.ServerSettings.Select(Function(s) s.DigitalIOInterface(0).Channels(0).Name)))
+    End Sub
+
     ' The touch screen's apparatus file: the header id ends with the octets of the server written, the controller on a
     ' system other than the intelligent touch manager.
     <Fact>

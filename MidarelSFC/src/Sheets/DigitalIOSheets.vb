@@ -641,7 +641,7 @@ Namespace Sheets
 						channel = relay.Channels(x)
 						' Web names number outputs straight on from the inputs, so channel 9
 						' becomes OUT-10.
-						channel.Name = String.Format("DIO-{0}-{1}_{2}-{3}", IIf(i = 0, 1, i), relay.InterfaceNo, IIf(x < 8, "IN", "OUT"), x + 1)
+						channel.Name = String.Format("DIO-{0}-{1}_{2}-{3}", i + 1, relay.InterfaceNo, IIf(x < 8, "IN", "OUT"), x + 1)
 
 					Next
 

@@ -331,10 +331,9 @@ Namespace Sheets
 
                     For k As Integer = 0 To relayInterface.Channels.Length - 1
                         channel = relayInterface.Channels(k)
-                        ' Servers 0 and 1 both get prefix 1, and from server 2 on the prefix is
-                        ' the server index. The channel suffix is 1-based, so interface 3's first
-                        ' channel on server 0 is "WHE-1-3_1".
-                        channel.Name = String.Format("WHE-{0}-{1}_{2}", IIf(i = 0, 1, i), relayInterface.InterfaceNo, (k + 1))
+                        ' Server i gets prefix i + 1. The channel suffix is 1-based, so interface
+                        ' 3's first channel on server 0 is "WHE-1-3_1".
+                        channel.Name = String.Format("WHE-{0}-{1}_{2}", i + 1, relayInterface.InterfaceNo, (k + 1))
                     Next
                 Next
 
