@@ -10,6 +10,19 @@ Imports Xunit
 
 Public Class SheetTests
 
+    ''' <summary>A sheet with the layout of the window's sheet named (its .resx data).</summary>
+    Private Shared Function NewSheet(ByVal name As String) As SettingSheet
+        Dim resources As New ComponentResourceManager(GetType(Midarel.SFC.SystemConfigurationWindow))
+        Dim sheet As New SettingSheet()
+        CType(sheet, ISupportInitialize).BeginInit()
+        sheet.Data = CType(resources.GetObject(name & ".Data"), SheetData)
+        sheet.Dock = DockStyle.Fill
+        sheet.Reentrant = True
+        sheet.SortKey = -1
+        CType(sheet, ISupportInitialize).EndInit()
+        Return sheet
+    End Function
+
     ''' <summary>Links in the settings, the sheet filled by the wrapper on a shown form, and the window's handlers.</summary>
     Private Shared Sub WithLinkSheet(ByVal ports As Integer(), ByVal check As Action(Of SettingSheet, Settings))
         Dim settings As New Settings(SystemTypes.RemoteControllerCascadeMaster) With {.ServerType = ServerTypes.Modbus}
@@ -19,14 +32,7 @@ Public Class SheetTests
         Next
 
         Using form As New Form()
-            Dim resources As New ComponentResourceManager(GetType(Midarel.SFC.SystemConfigurationWindow))
-            Dim sheet As New SettingSheet()
-            CType(sheet, ISupportInitialize).BeginInit()
-            sheet.Data = CType(resources.GetObject("ControlLinkSheet.Data"), SheetData)
-            sheet.Dock = DockStyle.Fill
-            sheet.Reentrant = True
-            sheet.SortKey = -1
-            CType(sheet, ISupportInitialize).EndInit()
+            Dim sheet As SettingSheet = NewSheet("ControlLinkSheet")
             form.Controls.Add(sheet)
             form.Show()
 
@@ -125,6 +131,21 @@ Public Class SheetTests
                 Call New ControlLinkSheets(sheet, settings).Sort(5)
                 Assert.Equal({1, 4, 2, 3}, order())
             End Sub)
+    End Sub
+
+    ' Web: the digital I/O sheet of a server shows the signal logic column and hides the general signal, which BACnet alone has.
+    <Fact>
+    Public Sub WebDigitalIOShowsSignalLogicButNotGeneralSignal()
+        Dim settings As New Settings(SystemTypes.Web)
+        settings.ServerSettings.Add(New ServerSetting(0, SystemTypes.Web) With {.DigitalIOCount = 1})
+        Using form As New Form()
+            Dim sheet As SettingSheet = NewSheet("shtInterfaceSettingDio")
+            form.Controls.Add(sheet)
+            form.Show()
+            Call New DigitalIOSheets(sheet, settings).ChangeInterfaceHidden(0)
+            Assert.False(sheet.Columns(Midarel.SFC.InterfaceDigitalIOColumns.SignalLogical).Hidden)
+            Assert.True(sheet.Columns(Midarel.SFC.InterfaceDigitalIOColumns.GeneralSignal).Hidden)
+        End Using
     End Sub
 
 End Class

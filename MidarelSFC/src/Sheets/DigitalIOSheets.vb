@@ -148,7 +148,7 @@ Namespace Sheets
 			Next
 
 			' 通用信号隐藏
-			Sheets.Columns(1).Hidden = True
+			Sheets.Columns(2).Hidden = True
 
 		End Sub
 
