@@ -148,4 +148,26 @@ Public Class SheetTests
         End Using
     End Sub
 
+    ' Web: an input that a unit uses as its fire alarm or power meter (by the Web channel number) counts as used, so
+    ' that a change of its function asks first (message 201) instead of dropping the unit's link.
+    <Fact>
+    Public Sub WebChannelsThatAUnitUsesCountAsUsed()
+        Dim settings As New Settings(SystemTypes.Web)
+        settings.ServerSettings.Add(New ServerSetting(0, SystemTypes.Web) With {.DigitalIOCount = 1, .PulseCount = 1})
+        Dim zone As New ZoneComposite("1F")
+        settings.ZoneSetting.Add(zone)
+        zone.Add(New IndoorSetting With {.FireAlarmChannel = 2, .PowerMeterChannel = 3})
+        Using form As New Form()
+            Dim dio As SettingSheet = NewSheet("shtInterfaceSettingDio")
+            Dim pulse As SettingSheet = NewSheet("shtInterfaceSettingPulse")
+            form.Controls.AddRange({dio, pulse})
+            form.Show()
+            Call New DigitalIOSheets(dio, settings).SetValue(0)
+            Call New PulseSheets(pulse, settings).SetValue(0)
+            Dim row = Function(sheet As SettingSheet, channel As Channel) Enumerable.Range(0, sheet.MaxRows).First(Function(r) sheet.Rows(r).Tag Is channel)
+            Assert.True(New DigitalIOSheets(dio, settings).CheckUsedIoFunction(row(dio, settings.ServerSettings(0).DigitalIOInterface(0).Channels(1)), IOFunctions.FireAlarm))
+            Assert.True(New PulseSheets(pulse, settings).CheckUsedIoFunction(row(pulse, settings.ServerSettings(0).PulseInterface(0).Channels(2)), IOFunctions.IndoorPowerMeter))
+        End Using
+    End Sub
+
 End Class

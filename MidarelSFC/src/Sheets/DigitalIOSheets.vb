@@ -1329,7 +1329,7 @@ Namespace Sheets
 								outChannelSetting = x + 1
 								Select Case Settings.SystemType
 
-									Case Midarel.SystemTypes.WebBased, Midarel.SystemTypes.BacNet
+									Case Midarel.SystemTypes.WebBased, Midarel.SystemTypes.Web, Midarel.SystemTypes.BacNet
 
 										' Web and BACnet location numbers are built here instead
 										' of by GetInterfaceUniqueNo. The formula assumes 4 boxes

@@ -490,8 +490,8 @@ Namespace Sheets
                         Dim channel As Channel = relay.Channels(j)
 
                         If currentChannel.Equals(channel) Then
-                            If Settings.SystemType = SystemTypes.SmartWebBMS Then
-                                ' Web BMS numbering assumes 4 pulse interfaces per server and 8
+                            If Settings.SystemType = SystemTypes.SmartWebBMS OrElse Settings.SystemType = SystemTypes.Web Then
+                                ' Web numbering assumes 4 pulse interfaces per server and 8
                                 ' channels per interface, counted from 1. For example, server 1,
                                 ' interface 2, channel 3 gives (1*4+2)*8+3+1 = 52.
                                 uniqueNo = (k * 4 + i) * 8 + j + 1
