@@ -42,17 +42,28 @@ Public Class RuleTests
     End Sub
 
     ' The touch screen's apparatus file: the header id ends with the octets of the server written, the controller on a
-    ' system other than the intelligent touch manager.
+    ' system other than the intelligent touch manager; a child unit's row starts with its parent's serial.
     <Fact>
-    Public Sub ApparatusHeaderIdHoldsTheControllersAddress()
+    Public Sub ApparatusFileHoldsTheControllersAddressAndTheParentsSerials()
         Dim settings As New Midarel.Entity.Settings(Midarel.SystemTypes.MultiLocal)
         settings.ControllerSetting.IPAddress = "192.168.0.10"
+        Dim zone As New Midarel.Entity.ZoneComposite("1F")
+        settings.ZoneSetting.Add(zone)
+        For i As Integer = 1 To 3
+            zone.Add(New Midarel.Entity.IndoorSetting With {.ModelID = i, .ParentID = If(i = 3, 1, 0), .LocalSerialNo = i, .ModelType = CType(1, Midarel.ModelTypes), .CapacityNo = 1})
+        Next
+        Dim equipment As New Midarel.Entity.EquipmentEntity()
+        equipment.Indoor.Add(New Midarel.Entity.IndoorModel With {.No = 1})
+        equipment.Indoor(0).Capacity.Add(New Midarel.Entity.IndoorCapacity With {.No = 1, .ManagementNo = 1})
+        equipment.ParameterTables.Add(New Midarel.Entity.ParameterTable With {.ManagementNo = 1})
         Dim template As New Midarel.Entity.TemplateEntity With {.FileName = "apparatus.txt", .SourceType = "apparatus"}
         template.Items.Add(New Midarel.Entity.FormatEntity With {.Area = Midarel.FormatAreas.Body, .Column = "-1", .Value = "{0}"})
         template.Items.Add(New Midarel.Entity.FormatEntity With {.Area = Midarel.FormatAreas.Line, .Column = "0", .Value = "header"})
         Dim folder As String = MidarelITDeviceTests.NewFolder()
-        Call New Midarel.SFC.Manager.TouchScreenFileManager(settings, New Midarel.Entity.EquipmentEntity(), New Midarel.Entity.TemplateCollection From {template}).OutputFiles(folder)
-        Assert.EndsWith("01C0A8000A", IO.File.ReadAllLines(IO.Path.Combine(folder, "apparatus.txt"))(0))
+        Call New Midarel.SFC.Manager.TouchScreenFileManager(settings, equipment, New Midarel.Entity.TemplateCollection From {template}).OutputFiles(folder)
+        Dim lines As String() = IO.File.ReadAllLines(IO.Path.Combine(folder, "apparatus.txt"))
+        Assert.EndsWith("01C0A8000A", lines(0))
+        Assert.StartsWith("0x2001,0x2003,", lines(5))
         IO.Directory.Delete(folder, True)
     End Sub
 

@@ -1631,10 +1631,9 @@ Namespace Manager
                     For Each indoor As IndoorSetting In indoorList
                         If indoor.FileWrite <> Permissions.Denied AndAlso indoor.ModelType <> ModelTypes.EnergyMonitoring3 Then
                             readedUnitCount += 1
-                            ' Keyed by the parent's No and looked up by a child's ParentID. Add
-                            ' throws if two written parents share a No. The lookup at the child
-                            ' throws if its parent was filtered out.
-                            If indoor.ParentID = 0 Then parentIndoorNos.Add(indoor.No, $"0x{readedUnitCount:X4}")
+                            ' Keyed by the parent's ModelID, which a child's ParentID names. The
+                            ' lookup at the child throws if its parent was filtered out.
+                            If indoor.ParentID = 0 Then parentIndoorNos.Add(indoor.ModelID, $"0x{readedUnitCount:X4}")
                         End If
                     Next
 
